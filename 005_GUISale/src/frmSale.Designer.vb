@@ -1,0 +1,66 @@
+Partial Class frmSale
+	Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	Public WithEvents _cmdCtrlF_114 As System.Windows.Forms.Button
+	Public WithEvents lblShift As System.Windows.Forms.Label
+    Public WithEvents lblCtrl As System.Windows.Forms.Label
+    Public WithEvents lblAlt As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_0 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_1 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_2 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_3 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_4 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_5 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_6 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_7 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_8 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_9 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_10 As System.Windows.Forms.Label
+	Public WithEvents _lblTapesF_11 As System.Windows.Forms.Label
+	Public WithEvents fraKeyboard As System.Windows.Forms.GroupBox
+	Public WithEvents lblPayCurrency As System.Windows.Forms.Label
+	Public WithEvents fraPayCurrency As System.Windows.Forms.GroupBox
+	Public WithEvents cboPaymentTypeCode As System.Windows.Forms.ComboBox
+	Public WithEvents cmdCalculate As System.Windows.Forms.Button
+    Public WithEvents cboPaymentType As System.Windows.Forms.ComboBox
+    Public WithEvents lblPaymentType As System.Windows.Forms.Label
+    Public WithEvents lblAmountType As System.Windows.Forms.Label
+	Public WithEvents _fraOperation_1 As System.Windows.Forms.GroupBox
+	Public WithEvents lblCAEUR As System.Windows.Forms.Label
+	Public WithEvents lblCA As System.Windows.Forms.Label
+	Public WithEvents fraCA As System.Windows.Forms.GroupBox
+	Public WithEvents tmrSale As System.Windows.Forms.Timer
+	Public WithEvents GEcboOperation As GXECombo.GECombo
+	Public WithEvents cmdDelete As System.Windows.Forms.Button
+	Public WithEvents cmdModify As System.Windows.Forms.Button
+	Public WithEvents cmdAdd As System.Windows.Forms.Button
+	Public WithEvents lblTotalAmountEUR As System.Windows.Forms.Label
+	Public WithEvents lblTotalAmount As System.Windows.Forms.Label
+	Public WithEvents fraPayed As System.Windows.Forms.GroupBox
+	Public WithEvents chkDeposit As System.Windows.Forms.CheckBox
+	Public WithEvents lblSupp As System.Windows.Forms.Label
+    Public WithEvents lblLinkTicket As System.Windows.Forms.Label
+	Public WithEvents lblTicketPrice As System.Windows.Forms.Label
+	Public WithEvents fraPU As System.Windows.Forms.GroupBox
+	Public WithEvents lblTAmountNoFormat As System.Windows.Forms.Label
+	Public WithEvents lblTAmount As System.Windows.Forms.Label
+	Public WithEvents fraAmount As System.Windows.Forms.GroupBox
+	Public WithEvents mskQuantity As System.Windows.Forms.TextBox
+	Public WithEvents mskVoucher As System.Windows.Forms.TextBox
+	Public WithEvents GComboContractCustomer As GXCombo.GCombo
+	Public WithEvents GComboPriceGroup As GXCombo.GCombo
+	Public WithEvents GComboCompany As GXCombo.GCombo
+	Public WithEvents lblCTLabel As System.Windows.Forms.Label
+	Public WithEvents lblStartValidityDate As System.Windows.Forms.Label
+	Public WithEvents lblEndValidityDate As System.Windows.Forms.Label
+	Public WithEvents lblValidityDate As System.Windows.Forms.Label
+    Public WithEvents lblStartEnd As System.Windows.Forms.Label
+	Public WithEvents lblPriceGroup As System.Windows.Forms.Label
+	Public WithEvents lblContractCustomer As System.Windows.Forms.Label
+	Public WithEvents lblCompany As System.Windows.Forms.Label
+	Public WithEvents lblTicket As System.Windows.Forms.Label
+	Public WithEvents lblQuantity As System.Windows.Forms.Label
+    Public WithEvents lblVoucher As System.Windows.Forms.Label
+    Public WithEvents _fraOperation_0 As System.Windows.Forms.GroupBox
+#End Region 
+End Class
