@@ -291,11 +291,11 @@ Public Class frmWelcome
     End Sub
 
     Private Function GetG7RootPath() As String
-        Return "C:\Geski7"
+        Return If(Environment.GetEnvironmentVariable("G7ROOT"), "C:\Geski7")
     End Function
 
     Private Function GetWebSitePath() As String
-        Return "C:\Geski7\WebLoyalty"
+        Return System.IO.Path.Combine(GetG7RootPath(), "WebLoyalty")
     End Function
 
     Private Function GetWebServicePath() As String
