@@ -28,7 +28,7 @@ Module DMain
   Public _printers As New List(Of GDevice.GPrinterDriver)
 
   Public TSK As GGTSKPrinting
-  Public TskStartMode As GTskPrinting.StartModeEnum
+  Public TskStartMode As GDevice.GTskPrinting.StartModeEnum
 
   Public Enum TskModeEnum
     Run = 0
@@ -51,7 +51,7 @@ Module DMain
   Public Sub ErrorDisplay(msg As String, Optional title As String = "")
     Trace(GBasicCS.TraceLevel.WARNING, msg)
     ' Automatic start never shows a dialog; the message only goes to the trace.
-    If TskStartMode <> GTskPrinting.StartModeEnum.automatic Then
+    If TskStartMode <> GDevice.GTskPrinting.StartModeEnum.automatic Then
       If title = "" Then
         MsgBox(msg, MsgBoxStyle.Exclamation)
       Else
@@ -85,13 +85,13 @@ Module DMain
         If pd IsNot Nothing Then
           ' One printer failing Init or its status check aborts the whole load, and startup stops
           ' with SignalStatus false.
-          If Not pd.Init(TskStartMode = GTskPrinting.StartModeEnum.automatic, strErrorMessage) Then
+          If Not pd.Init(TskStartMode = GDevice.GTskPrinting.StartModeEnum.automatic, strErrorMessage) Then
             If String.IsNullOrEmpty(strErrorMessage) Then
               strErrorMessage = String.Format("{0}: Unknown error", pr.PrinterName)
             Else
               strErrorMessage = String.Format("{0}: {1}", pr.PrinterName, strErrorMessage)
               Trace(GBasicCS.TraceLevel.WARNING, strErrorMessage)
-              If TskStartMode = GTskPrinting.StartModeEnum.manual Then
+              If TskStartMode = GDevice.GTskPrinting.StartModeEnum.manual Then
                 MsgBox(strErrorMessage, MsgBoxStyle.Critical, _
                   pr.PrinterName)
               End If
@@ -106,7 +106,7 @@ Module DMain
             statusPrinter = pd.GetStatus
             If Not (statusPrinter = GDevice.GDeclaration.ERequestStatus.ESuccess) Then
               Dim statutLabel As String = GDeviceGDevGlobal_definst.GDev.GetStatus(statusPrinter)
-              If TskStartMode = GTskPrinting.StartModeEnum.manual Then
+              If TskStartMode = GDevice.GTskPrinting.StartModeEnum.manual Then
                 mssg = statutLabel & " : " & statusPrinter
                 If MsgBoxResult.Cancel = GUI.GMessageBox.RetryCancel(mssg, MMessage.FindMessage(MyDomain, ELabel.EErrorLoad) & " " & pr.PrinterName) Then
                   Return False
@@ -145,7 +145,7 @@ Module DMain
     InitFailed = 100
   End Enum
 
-  Private Function UpdateFirmare(printerTypeCode As GDeclaration.EPrinterType, commParams As String) As UpdateFirmareResult
+  Private Function UpdateFirmare(printerTypeCode As GDevice.GDeclaration.EPrinterType, commParams As String) As UpdateFirmareResult
     TSK = New GGTSKPrinting
     If Not TSK.Init() Then
       Return UpdateFirmareResult.InitFailed
@@ -168,7 +168,7 @@ Module DMain
       End If
 
       Dim strErrorMessage As String = ""
-      If Not pd.Init(TskStartMode = GTskPrinting.StartModeEnum.automatic, strErrorMessage) Then
+      If Not pd.Init(TskStartMode = GDevice.GTskPrinting.StartModeEnum.automatic, strErrorMessage) Then
         Return UpdateFirmareResult.InitPrinterFailed
       End If
 
@@ -230,8 +230,8 @@ Module DMain
         .Visible = True
       End With
 
-      GTskPrinting.SetStartMode(Command())
-      TskStartMode = GTskPrinting.GetStartMode()
+      GDevice.GTskPrinting.SetStartMode(Command())
+      TskStartMode = GDevice.GTskPrinting.GetStartMode()
 
       ' The current process counts itself, so an upper bound above 0 means another instance is
       ' running. Exit Sub still runs the Finally block.
@@ -245,19 +245,19 @@ Module DMain
       If Not TSK.Init Then Return
 
       'signaler au système que l'on passe en mode opérationel
-      GTskPrinting.SignalStart()
+      GDevice.GTskPrinting.SignalStart()
 
       ' Stale INPROCESS files are settled before any printer is loaded.
       CheckOldRequest()
 
       Dim mes As String = Nothing
       If Not LoadPrinters(mes) Then
-        GTskPrinting.SignalStatus(False, mes)
+        GDevice.GTskPrinting.SignalStatus(False, mes)
         Exit Sub
       End If
       HandleFirmwareUpdate()
 
-      GTskPrinting.SignalStatus(True, Nothing)
+      GDevice.GTskPrinting.SignalStatus(True, Nothing)
 
       Trace(GBasicCS.TraceLevel.INFORMATION, "Start")
 
@@ -304,7 +304,7 @@ Module DMain
     ' Updates from all loaded printers go into one call; the second argument is True only for
     ' automatic start.
     If updatesWithDevice.Count <> 0 Then
-      GDevice.frmFirmwareUpdate.UpdateFirmwares(updatesWithDevice.ToArray(), TskStartMode = GTskPrinting.StartModeEnum.automatic)
+      GDevice.frmFirmwareUpdate.UpdateFirmwares(updatesWithDevice.ToArray(), TskStartMode = GDevice.GTskPrinting.StartModeEnum.automatic)
     End If
   End Sub
 

@@ -134,7 +134,7 @@ Partial Friend Class frmGTSKPrinting
          lPreviousIcon = .Icon
          .Text = GGPLApplication_definst.GetApplicationName(ApplicationEnum.APPLI_GTSKPrinting)
          Select Case mode
-            Case TskModeEnum.Running
+            Case TskModeEnum.Run
                .Icon = GGPLApplication_definst.GetApplicationIcon(ApplicationEnum.APPLI_GTSKPrinting)
             Case Else
                .Text &= " - " & MMessage.FindMessage(EUITSKPDomain.EUITDfrmGTSKP, ELabel.EPause)

@@ -1,0 +1,43 @@
+''' <summary>One file, named by Path.</summary>
+Public Class GBasicFile
+    Public Property Path As String
+
+    ''' <summary>True when the file exists and can be opened; ShowError shows why it can't.</summary>
+    Public Function IsAccessible(Optional ByVal ShowError As Boolean = False) As Boolean
+        Try
+            Using File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            End Using
+            Return True
+        Catch ex As Exception
+            If ShowError Then MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Return False
+        End Try
+    End Function
+
+    Public Function Copy(ByVal Destination As String) As Boolean
+        Try
+            Directory.CreateDirectory(System.IO.Path.GetDirectoryName(Destination))
+            File.Copy(Path, Destination, True)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Public Function Delete() As Boolean
+        Try
+            File.Delete(Path)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Moves the file; raises error 58 (file already exists) when Destination exists.</summary>
+    Public Function Move(ByVal Destination As String) As Boolean
+        If File.Exists(Destination) Then Err.Raise(58, "GBasicFile.Move", "File already exists")
+        File.Move(Path, Destination)
+        Path = Destination
+        Return True
+    End Function
+End Class

@@ -1,0 +1,74 @@
+''' <summary>Hands out the one GGBasic engine of the process.</summary>
+Public Class GBGlobal
+    Private Shared ReadOnly m_GB As New GGBasic()
+
+    Public ReadOnly Property GB() As GGBasic
+        Get
+            Return m_GB
+        End Get
+    End Property
+End Class
+
+''' <summary>
+''' The basic engine: the roots of the installation and the file helpers. Every root comes from
+''' the G7ROOT setting (the C:\Geski7 folder on Windows).
+''' </summary>
+Public Class GGBasic
+    Public Enum EInitMessages
+        EimCannotReadMsgPrtConfig
+        EimCannotReadMessage
+    End Enum
+
+    Private m_G7Path As String
+
+    Public ReadOnly Property FSystem As New GFSystem()
+
+    ''' <summary>Text of an init failure, given before any message file can be read.</summary>
+    Public Shared Function MessageForInit(ByVal message As EInitMessages) As String
+        Select Case message
+            Case EInitMessages.EimCannotReadMsgPrtConfig
+                Return "Cannot read the message file name in the configuration file"
+            Case Else
+                Return "Cannot read the message file"
+        End Select
+    End Function
+
+    ''' <summary>Reads the roots; with Reload False, roots already read are kept.</summary>
+    Public Function Init(Optional ByVal Reload As Boolean = True) As Boolean
+        If Reload OrElse m_G7Path Is Nothing Then
+            m_G7Path = If(Environment.GetEnvironmentVariable("G7ROOT"), "C:\Geski7")
+            GBasicCS.GTrace.Folder = ConcatDirectoryFile(GLocalPath, "TRACE")
+        End If
+        Return Directory.Exists(m_G7Path)
+    End Function
+
+    Public ReadOnly Property G7Path() As String
+        Get
+            Return m_G7Path
+        End Get
+    End Property
+
+    Public ReadOnly Property GPath() As String
+        Get
+            Return m_G7Path
+        End Get
+    End Property
+
+    Public ReadOnly Property GLocalPath() As String
+        Get
+            Return m_G7Path
+        End Get
+    End Property
+
+    ''' <summary>Joins a folder and a file name with one backslash between them.</summary>
+    Public Function ConcatDirectoryFile(ByVal Directory As String, ByVal FileName As String) As String
+        If Directory.EndsWith("\") OrElse Directory.EndsWith("/") Then Return Directory & FileName
+        Return Directory & "\" & FileName
+    End Function
+End Class
+
+Public Class GFSystem
+    Public Sub Sleep(ByVal Milliseconds As Integer)
+        Threading.Thread.Sleep(Milliseconds)
+    End Sub
+End Class

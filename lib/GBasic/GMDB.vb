@@ -1,0 +1,43 @@
+''' <summary>
+''' A connection to one database, named by its DSN. A DSN names the file GPath\DB\&lt;DSN&gt;.MDB.
+''' </summary>
+Public Class GMDB
+    Implements IDisposable
+
+    Private m_Database As SqlEngine.SqlDatabase
+
+    Public Function Init(ByVal Dsn As String) As Boolean
+        Dim gb As GGBasic = New GBGlobal().GB
+        Try
+            m_Database = New SqlEngine.SqlDatabase(gb.ConcatDirectoryFile(gb.GPath, "DB\" & Dsn & ".MDB"))
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Runs a query whose values are given as @p0, @p1, ...; Result gets its rows.</summary>
+    Public Function ExecuteQueryWithResultNoNbr(ByVal Sql As String, ByRef Result As DataTable, ByVal ParamArray Values() As Object) As Boolean
+        Try
+            Result = m_Database.Query(Sql, Values)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Runs a statement whose values are given as @p0, @p1, ...</summary>
+    Public Function ExecuteQuery(ByVal Sql As String, ByVal ParamArray Values() As Object) As Boolean
+        Try
+            m_Database.Execute(Sql, Values)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If m_Database IsNot Nothing Then m_Database.Dispose()
+        m_Database = Nothing
+    End Sub
+End Class

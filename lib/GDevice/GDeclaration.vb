@@ -1,0 +1,36 @@
+Public Module GDeclaration
+    ''' <summary>State of a request, as kept in its INPROCESS file.</summary>
+    Public Enum ERequestStatus
+        EAttente = 0
+        EInProcess = 1
+        ESuccess = 2
+        EError = 3
+        ESuccessImmediatePrint = 4
+        ECanceled = 5
+        EWaitPrinterResponse = 6
+        EPrinterOff = 7
+        ETicketNumberControlError = 8
+        EWrongTicketReading = 9
+        EWrongTicketWriting = 10
+        EDuplicate = 11
+    End Enum
+
+    ''' <summary>What the print task is asked to do with a request.</summary>
+    Public Enum ERequestType
+        ERTicket = 0
+        EPrint = 1
+        EReadTransaction = 2
+        ERecycle = 3
+        EWriteRental = 4
+        EReadRental = 5
+        EReadSerialNumber = 6
+        EMonetic = 7
+    End Enum
+
+    Public Enum EPrinterType
+        ePrinterTicket = 1
+        ePrinterDocument = 2
+        ePrinterLabel = 3
+        ePaymentTerminal = 4
+    End Enum
+End Module
