@@ -37,14 +37,9 @@ Public Class GGDevice
     Public Function Init() As Boolean
         Directory.CreateDirectory(PrintFolder("WAIT"))
         Directory.CreateDirectory(PrintFolder("INPROCESS"))
-        If DB Is Nothing Then
-            DB = New GMDB()
-            If Not DB.Init("GDevice") Then
-                DB = Nothing
-                Return False
-            End If
-        End If
-        Return True
+        If DB IsNot Nothing Then DB.Dispose()
+        DB = New GMDB()
+        Return DB.Init("GDevice")
     End Function
 
     ''' <summary>Label of a request status.</summary>

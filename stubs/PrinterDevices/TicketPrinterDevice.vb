@@ -29,13 +29,15 @@ Public Class TicketPrinterDevice
         Return True
     End Function
 
-    ''' <summary>Prints one ticket with the next serial number of the device.</summary>
+    ''' <summary>Prints one ticket; one with no serial number gets the device's next one.</summary>
     Public Overrides Function Edit(ByVal Request As GRequest, ByRef Data As String) As ERequestStatus
         Dim serialFile As String = Path.Combine(Folder, "SERIAL")
         Try
-            Dim serial As Integer = If(File.Exists(serialFile), CInt(File.ReadAllText(serialFile).Trim()), 0) + 1
-            File.WriteAllText(serialFile, CStr(serial))
-            Request.SerialNumber.Value = Printer.LocalPrinterCode & Format(serial, "00000000")
+            If Request.SerialNumber.Value = "" Then
+                Dim serial As Integer = If(File.Exists(serialFile), CInt(File.ReadAllText(serialFile).Trim()), 0) + 1
+                File.WriteAllText(serialFile, CStr(serial))
+                Request.SerialNumber.Value = Printer.LocalPrinterCode & Format(serial, "00000000")
+            End If
             If Request.RTicketsCodes.Count > 0 AndAlso Request.RTicketsCodes(1).PermissionSerialNumber = "" Then Request.RTicketsCodes(1).PermissionSerialNumber = Request.SerialNumber.Value
             Data = Output(Request, Request.Code.Value & " " & Request.MainTicketCode.Value & " No " & Request.GetControlNumber() & " Serial " & Request.SerialNumber.Value)
         Catch ex As Exception

@@ -1,0 +1,65 @@
+Imports Mono.Data.Sqlite
+
+''' <summary>
+''' A fresh G7ROOT folder for one test, laid out as the start command lays it: the shipped files
+''' of data/ and the database files built from their schemas.
+''' </summary>
+Public Class TestRoot
+    Public ReadOnly Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "g7test-" & Guid.NewGuid().ToString("N"))
+
+    Public Shared ReadOnly Property DataFolder As String
+        Get
+            Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+        End Get
+    End Property
+
+    Public Sub New()
+        For Each source As String In Directory.GetFiles(DataFolder, "*", SearchOption.AllDirectories)
+            Dim target As String = IO.Path.Combine(Path, source.Substring(DataFolder.Length + 1))
+            Directory.CreateDirectory(IO.Path.GetDirectoryName(target))
+            If source.EndsWith(".sql") Then
+                Using connection As New SqliteConnection("Data Source=" & IO.Path.ChangeExtension(target, ".MDB"))
+                    connection.Open()
+                    Using command As New SqliteCommand(File.ReadAllText(source), connection)
+                        command.ExecuteNonQuery()
+                    End Using
+                End Using
+            Else
+                File.Copy(source, target)
+            End If
+        Next
+        Environment.SetEnvironmentVariable("G7ROOT", Path)
+    End Sub
+
+    Public Function Combine(ByVal ParamArray parts() As String) As String
+        Return IO.Path.Combine({Path}.Concat(parts).ToArray())
+    End Function
+
+    ''' <summary>Waits up to the given seconds for a condition.</summary>
+    Public Shared Function WaitFor(ByVal condition As Func(Of Boolean), ByVal seconds As Integer) As Boolean
+        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do Until condition()
+            If DateTime.Now > until Then Return False
+            Threading.Thread.Sleep(100)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Closes the dialogs that a call opens, clicking their accept button.</summary>
+    Public Shared Function AnsweringDialogs(ByVal action As Action, ByVal ParamArray keep() As Form) As Integer
+        Dim answered As Integer = 0
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each dialog As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If Not keep.Contains(dialog) AndAlso dialog.Visible AndAlso dialog.Modal Then
+                                           answered += 1
+                                           If dialog.AcceptButton IsNot Nothing Then dialog.AcceptButton.PerformClick() Else dialog.Close()
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        action()
+        timer.Dispose()
+        Return answered
+    End Function
+End Class
