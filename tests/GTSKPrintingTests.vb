@@ -229,7 +229,7 @@ Public Class GTSKPrintingTests
         DMain.TreatRequest(r)
         Assert.StartsWith("Send:", r.TraceData.Single())
 
-        Assert.Equal(1, TestRoot.AnsweringDialogs(Sub() DMain.frmPrinting.mnuPrinter_Click(DMain.MyNotifyIcon.ContextMenu.MenuItems(0), EventArgs.Empty), DMain.frmPrinting))
+        Assert.Equal(1, TestRoot.AnsweringDialogs(Sub() DMain.frmPrinting.mnuPrinter_Click(DMain.MyNotifyIcon.ContextMenu.MenuItems(0), EventArgs.Empty)))
         Assert.True(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "OUT", "TEST.txt")))
         Assert.False(DMain.bPausedByConfig)
 

@@ -36,21 +36,7 @@ Public Class GUISetupLoyaltyTests
 
     ''' <summary>Clicks Deploy, answering each port prompt in turn with the given texts.</summary>
     Private Shared Function Deploy(ByVal form As frmWelcome, ByVal ParamArray answers() As String) As Integer
-        Dim asked As Integer = 0
-        Dim timer As New Timer With {.Interval = 200}
-        AddHandler timer.Tick, Sub()
-                                   For Each prompt As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If prompt IsNot form AndAlso prompt.Visible AndAlso asked < answers.Length Then
-                                           prompt.Controls.OfType(Of TextBox)().First().Text = answers(asked)
-                                           asked += 1
-                                           prompt.AcceptButton.PerformClick()
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        form.cmdDeploy.PerformClick()
-        timer.Dispose()
-        Return asked
+        Return TestRoot.AnsweringDialogs(Sub() form.cmdDeploy.PerformClick(), answers)
     End Function
 
     Private Function IISConfig() As XDocument

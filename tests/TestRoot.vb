@@ -45,13 +45,17 @@ Public Class TestRoot
         Return True
     End Function
 
-    ''' <summary>Closes the dialogs that a call opens, clicking their accept button.</summary>
-    Public Shared Function AnsweringDialogs(ByVal action As Action, ByVal ParamArray keep() As Form) As Integer
+    ''' <summary>
+    ''' Runs an action and answers each modal dialog it opens: the first text box gets the next of
+    ''' the answers, if any, and the accept button is clicked. Returns the number of dialogs.
+    ''' </summary>
+    Public Shared Function AnsweringDialogs(ByVal action As Action, ByVal ParamArray answers() As String) As Integer
         Dim answered As Integer = 0
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    For Each dialog As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If Not keep.Contains(dialog) AndAlso dialog.Visible AndAlso dialog.Modal Then
+                                       If dialog.Visible AndAlso dialog.Modal Then
+                                           If answered < answers.Length Then dialog.Controls.OfType(Of TextBox)().First().Text = answers(answered)
                                            answered += 1
                                            If dialog.AcceptButton IsNot Nothing Then dialog.AcceptButton.PerformClick() Else dialog.Close()
                                        End If

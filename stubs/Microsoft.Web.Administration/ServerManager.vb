@@ -4,6 +4,20 @@
 ' and CommitChanges writes it back. Only the members that GUISetupLoyalty calls are here.
 Imports System.IO
 
+''' <summary>An entry of the configuration file.</summary>
+Public MustInherit Class ConfigurationElement
+    Protected ReadOnly m_Element As XElement
+
+    Protected Sub New(ByVal element As XElement)
+        m_Element = element
+    End Sub
+
+    ''' <summary>The child entry whose attribute has the value, ignoring case; Nothing when none.</summary>
+    Protected Function FindChild(ByVal childName As String, ByVal attribute As String, ByVal value As String) As XElement
+        Return m_Element.Elements(childName).FirstOrDefault(Function(e) String.Equals(CStr(e.Attribute(attribute)), value, StringComparison.OrdinalIgnoreCase))
+    End Function
+End Class
+
 Public Class ServerManager
     Private ReadOnly m_Document As XDocument
 
@@ -40,15 +54,15 @@ Public Class ServerManager
 End Class
 
 Public Class ApplicationPoolCollection
-    Private ReadOnly m_Element As XElement
+    Inherits ConfigurationElement
 
     Friend Sub New(ByVal element As XElement)
-        m_Element = element
+        MyBase.New(element)
     End Sub
 
     Default Public ReadOnly Property Item(ByVal name As String) As ApplicationPool
         Get
-            Dim pool As XElement = m_Element.Elements("add").FirstOrDefault(Function(e) String.Equals(CStr(e.Attribute("name")), name, StringComparison.OrdinalIgnoreCase))
+            Dim pool As XElement = FindChild("add", "name", name)
             Return If(pool Is Nothing, Nothing, New ApplicationPool(pool))
         End Get
     End Property
@@ -62,10 +76,10 @@ Public Class ApplicationPoolCollection
 End Class
 
 Public Class ApplicationPool
-    Private ReadOnly m_Element As XElement
+    Inherits ConfigurationElement
 
     Friend Sub New(ByVal element As XElement)
-        m_Element = element
+        MyBase.New(element)
     End Sub
 
     Public ReadOnly Property Name() As String
@@ -85,15 +99,15 @@ Public Class ApplicationPool
 End Class
 
 Public Class SiteCollection
-    Private ReadOnly m_Element As XElement
+    Inherits ConfigurationElement
 
     Friend Sub New(ByVal element As XElement)
-        m_Element = element
+        MyBase.New(element)
     End Sub
 
     Default Public ReadOnly Property Item(ByVal name As String) As Site
         Get
-            Dim site As XElement = m_Element.Elements("site").FirstOrDefault(Function(e) String.Equals(CStr(e.Attribute("name")), name, StringComparison.OrdinalIgnoreCase))
+            Dim site As XElement = FindChild("site", "name", name)
             Return If(site Is Nothing, Nothing, New Site(site))
         End Get
     End Property
@@ -111,10 +125,10 @@ Public Class SiteCollection
 End Class
 
 Public Class Site
-    Private ReadOnly m_Element As XElement
+    Inherits ConfigurationElement
 
     Friend Sub New(ByVal element As XElement)
-        m_Element = element
+        MyBase.New(element)
     End Sub
 
     Public ReadOnly Property Bindings() As BindingCollection
@@ -168,27 +182,27 @@ Public Class Binding
 End Class
 
 Public Class ApplicationCollection
-    Private ReadOnly m_Site As XElement
+    Inherits ConfigurationElement
 
     Friend Sub New(ByVal site As XElement)
-        m_Site = site
+        MyBase.New(site)
     End Sub
 
     Public Function Add(ByVal path As String, ByVal physicalPath As String) As Application
-        If m_Site.Elements("application").Any(Function(e) String.Equals(CStr(e.Attribute("path")), path, StringComparison.OrdinalIgnoreCase)) Then
+        If FindChild("application", "path", path) IsNot Nothing Then
             Throw New InvalidOperationException("Cannot add duplicate application " & path)
         End If
         Dim app As New XElement("application", New XAttribute("path", path), New XAttribute("physicalPath", physicalPath))
-        m_Site.Add(app)
+        m_Element.Add(app)
         Return New Application(app)
     End Function
 End Class
 
 Public Class Application
-    Private ReadOnly m_Element As XElement
+    Inherits ConfigurationElement
 
     Friend Sub New(ByVal element As XElement)
-        m_Element = element
+        MyBase.New(element)
     End Sub
 
     Public Property ApplicationPoolName() As String

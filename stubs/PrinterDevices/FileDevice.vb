@@ -51,6 +51,11 @@ Public MustInherit Class FileDevice
             Request.StatusText = ex.Message
             Return ERequestStatus.EError
         End Try
+        Return Printed(Request)
+    End Function
+
+    ''' <summary>Counts one more copy printed and writes the request's state.</summary>
+    Protected Function Printed(ByVal Request As GRequest) As ERequestStatus
         Request.NumberOfPrinted += 1
         Request.Status = ERequestStatus.ESuccess
         Request.UpdateInProcess()

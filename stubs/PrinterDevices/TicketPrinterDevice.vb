@@ -44,10 +44,7 @@ Public Class TicketPrinterDevice
             Request.StatusText = ex.Message
             Return ERequestStatus.EError
         End Try
-        Request.NumberOfPrinted += 1
-        Request.Status = ERequestStatus.ESuccess
-        Request.UpdateInProcess()
-        Return Request.Status
+        Return Printed(Request)
     End Function
 
     Public Function ReadPermission(ByVal Request As GRequest) As Boolean Implements IPrinterReadPermission.ReadPermission
