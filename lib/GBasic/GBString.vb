@@ -1,6 +1,34 @@
-''' <summary>A string value.</summary>
+''' <summary>A string value, and its form in SQL.</summary>
 Public Class GBString
     Public Property Value As String = ""
+
+    ''' <summary>A value read from a database field, a column or a plain value; Null gives "".</summary>
+    Public Shared Function ConvertFromSQL(ByVal Field As Object) As String
+        Dim value As Object = GBConvert.FieldValue(Field)
+        Return If(value Is Nothing, "", CStr(value))
+    End Function
+
+    Public Sub SQLToVB(ByVal Field As Object)
+        Value = ConvertFromSQL(Field)
+    End Sub
+
+    ''' <summary>A string as an SQL literal: quoted, with its quotes doubled.</summary>
+    Public Shared Function VBtoSQL(ByVal Value As String) As String
+        Return "'" & If(Value, "").Replace("'", "''") & "'"
+    End Function
+
+    Public Function VBtoSQL(Optional ByVal BaseType As EDBDriverType = EDBDriverType.GDBDRIVER_Access) As String
+        Return VBtoSQL(Value)
+    End Function
+
+    ''' <summary>"=" followed by the literal, to end a WHERE condition.</summary>
+    Public Shared Function VBtoSQLEgal(ByVal Value As String) As String
+        Return "=" & VBtoSQL(Value)
+    End Function
+
+    Public Function VBtoSQLEgal() As String
+        Return VBtoSQLEgal(Value)
+    End Function
 
     ''' <summary>
     ''' Splits Value at the first Separator: Before gets the text before it, After the text after
@@ -16,9 +44,4 @@ Public Class GBString
             After = Mid(Value, position + Len(Separator))
         End If
     End Sub
-End Class
-
-''' <summary>An integer value.</summary>
-Public Class GBInteger
-    Public Property Value As Integer
 End Class
