@@ -26,6 +26,23 @@ Public Class GMDB
         End Try
     End Function
 
+    ''' <summary>Runs a query; Result reads its rows.</summary>
+    Public Function ExecuteQueryWithResultNoNbr(ByVal Sql As String, ByRef Result As GMDBResultSet) As Boolean
+        Dim rows As DataTable = Nothing
+        If Not ExecuteQueryWithResultNoNbr(Sql, rows) Then Return False
+        Result = New GMDBResultSet(rows)
+        Return True
+    End Function
+
+    ''' <summary>Runs a query; Result reads its rows and Number gets how many there are.</summary>
+    Public Function ExecuteQueryWithResult(ByVal Sql As String, ByRef Result As GMDBResultSet, ByRef Number As Integer) As Boolean
+        Dim rows As DataTable = Nothing
+        If Not ExecuteQueryWithResultNoNbr(Sql, rows) Then Return False
+        Result = New GMDBResultSet(rows)
+        Number = rows.Rows.Count
+        Return True
+    End Function
+
     ''' <summary>Runs a statement whose values are given as @p0, @p1, ...</summary>
     Public Function ExecuteQuery(ByVal Sql As String, ByVal ParamArray Values() As Object) As Boolean
         Try
