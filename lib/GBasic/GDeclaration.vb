@@ -4,4 +4,19 @@ Public Module GDeclaration
         GDBDRIVER_Access = 0
         GDBDRIVER_SQLServer = 1
     End Enum
+
+    ''' <summary>How serious an error is, from none to fatal.</summary>
+    Public Enum EErrorLevel
+        ENoError = 0
+        ENotice = 1
+        easy = 2
+        ERLWarning = 3
+        ALERT_MSGBOX = 4
+        EError = 5
+        ELError = 6
+        ERROR_SystemError = 7
+        Critical = 8
+        ECRitical = 9
+        ELFatal = 10
+    End Enum
 End Module

@@ -17,21 +17,40 @@ Public Class GGBasic
     Public Enum EInitMessages
         EimCannotReadMsgPrtConfig
         EimCannotReadMessage
+        EIMInitMessageFailed
+        EIMFileNotFound
+        EFIMMessage
+        EFIMDefaultMessage
+        Ini
+        Message
     End Enum
 
     Private m_G7Path As String
 
     Public ReadOnly Property FSystem As New GFSystem()
 
+    ''' <summary>The last error of the engine.</summary>
+    Public ReadOnly Property [Error] As New GError()
+
     ''' <summary>Text of an init failure, given before any message file can be read.</summary>
     Public Shared Function MessageForInit(ByVal message As EInitMessages) As String
         Select Case message
-            Case EInitMessages.EimCannotReadMsgPrtConfig
+            Case EInitMessages.EimCannotReadMsgPrtConfig, EInitMessages.EFIMDefaultMessage
                 Return "Cannot read the message file name in the configuration file"
+            Case EInitMessages.EIMFileNotFound
+                Return "File not found:"
+            Case EInitMessages.Ini
+                Return "Cannot read the configuration file"
             Case Else
                 Return "Cannot read the message file"
         End Select
     End Function
+
+    ''' <summary>Records an init failure as a critical error and shows it to the user.</summary>
+    Public Sub ErrorInitMessage(ByVal Message As String, ByVal [Class] As String, ByVal Method As String, ByVal Info As String)
+        [Error].InitWithString(Message, EErrorLevel.Critical, [Class], Method, Info, "", 0, "")
+        MsgBox(Message & If(Info = "", "", vbCrLf & Info), MsgBoxStyle.Critical)
+    End Sub
 
     ''' <summary>Reads the roots; with Reload False, roots already read are kept.</summary>
     Public Function Init(Optional ByVal Reload As Boolean = True) As Boolean
