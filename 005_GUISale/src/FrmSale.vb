@@ -92,9 +92,6 @@ Partial Friend Class frmSale
 	Private MessCTime As String
 
 	Private bComponentsLoaded As Boolean
-	Private DomainOperationVoucher As EUISaleDomain
-	Private DomainOperationSale As EUISaleDomain
-	Private NormalFormTitle As String
     Private EscapeKey As Boolean 'Si l'agent a appuye sur escape quand on ne veut pas penser le ticket.
     Private bEnterTicketCode As Boolean 'true si l'agent a entre un code ticket
 

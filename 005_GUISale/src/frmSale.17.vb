@@ -17,7 +17,6 @@ Partial Friend Class frmSale
     Inherits System.Windows.Forms.Form
 
 
-    Private dtGridSale As DataTable
 
     ''' <summary>
     ''' Set by UpdateDomainSaleOperation from the current cancel right.
@@ -305,14 +304,6 @@ Partial Friend Class frmSale
         Error_NoSupportCancel
     End Enum
 
-    Public WithEvents TDBGridSale As C1.Win.C1TrueDBGrid.C1TrueDBGrid
-    Friend WithEvents mnuConnectSuper As System.Windows.Forms.MenuItem
-    Friend WithEvents mskStartValidityDate As GXMask.GMask
-
-    Friend WithEvents StatusPanelMessage As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents StatusPanelDate As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents StatusPanelTime As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents StatusPanelAccessControlServer As System.Windows.Forms.ToolStripStatusLabel
 
 
 #Region " Procedure "

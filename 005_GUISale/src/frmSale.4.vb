@@ -46,7 +46,6 @@ Partial Friend Class frmSale
     End Property
 #End Region
 
-    Private WithEvents tmrRefreshDateTime As System.Windows.Forms.Timer
 
 #Region "Variables"
 

@@ -19,4 +19,11 @@ Public Module GDeclaration
         ECRitical = 9
         ELFatal = 10
     End Enum
+
+    ''' <summary>How a number is rounded to its precision.</summary>
+    Public Enum ERoundDoubleMode
+        Nearest = 0
+        Up = 1
+        Down = 2
+    End Enum
 End Module

@@ -33,4 +33,38 @@ Public Module GDeclaration
         ePrinterLabel = 3
         ePaymentTerminal = 4
     End Enum
+
+    ''' <summary>Where a printer takes the paper or card from.</summary>
+    Public Enum EPaperSource
+        EPaperSourceDefault = 0
+        EPaperSourceAuto = 1
+        EPSFrontKeyCard = 2
+        EPSExternalTokenZone = 3
+        EPSOnitContactLess = 4
+        EPSOnitPistoneroCF = 5
+        EPSOnitPistoneroCT = 6
+    End Enum
+
+    Public Enum EReaderType
+        ERTLocal = 0
+        EReaderSAGEM_T = 1
+        ESheetFeeder = 2
+    End Enum
+
+    ''' <summary>The media a support is made of.</summary>
+    Public Enum MediaTypeEnum
+        All = 0
+        Paper = 1
+        Card = 2
+    End Enum
+
+    Public Enum SupportTypeEnum
+        EPrintSupport = 0
+        EPaper = 1
+        EKeycard = 2
+        EStoCardInfo = 3
+        Support = 4
+        CSupport = 5
+        Printer = 6
+    End Enum
 End Module
