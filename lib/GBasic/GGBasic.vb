@@ -13,7 +13,7 @@ End Class
 ''' The basic engine: the roots of the installation and the file helpers. Every root comes from
 ''' the G7ROOT setting (the C:\Geski7 folder on Windows).
 ''' </summary>
-Public Class GGBasic
+Partial Public Class GGBasic
     Public Enum EInitMessages
         EimCannotReadMsgPrtConfig
         EimCannotReadMessage
@@ -57,6 +57,11 @@ Public Class GGBasic
         If Reload OrElse m_G7Path Is Nothing Then
             m_G7Path = If(Environment.GetEnvironmentVariable("G7ROOT"), "C:\Geski7")
             GBasicCS.GTrace.Folder = ConcatDirectoryFile(GLocalPath, "TRACE")
+            Config.Init(ConcatDirectoryFile(GPath, "ini\GBasic.ini"))
+            Dim season As New GConfig()
+            season.Init(ConcatDirectoryFile(GPath, "INI\GSeason.ini"))
+            season.ReadString("Season", "Code", "", ActiveSeasonCode, False)
+            season.ReadString("Season", "Label", "", ActiveSeasonLabel, False)
         End If
         Return Directory.Exists(m_G7Path)
     End Function
@@ -68,6 +73,17 @@ Public Class GGBasic
     End Property
 
     Public ReadOnly Property GPath() As String
+        Get
+            Return m_G7Path
+        End Get
+    End Property
+
+    ''' <summary>The season in use (GPath\INI\GSeason.ini [Season] Code and Label).</summary>
+    Public Property ActiveSeasonCode As String = ""
+    Public Property ActiveSeasonLabel As String = ""
+
+    ''' <summary>The data root of the current season.</summary>
+    Public ReadOnly Property GCurrentPath() As String
         Get
             Return m_G7Path
         End Get
