@@ -5,6 +5,7 @@ Imports GSDControl
 Imports GBasic.EgfFind
 Imports GSale.GDeclaration
 Imports GDeclaration
+Imports EMoreInfoType = GData.GDeclaration.EMoreInfoType
 
 #If VB_DEBUG Then
 Imports GUISale.ProxyLSO
