@@ -45,3 +45,24 @@ Public Class GBString
         End If
     End Sub
 End Class
+
+''' <summary>A ticket code with its usage and company: "ABC2" is ticket ABC, usage 2.</summary>
+Public Class GTicketCodeUsage
+    Public ReadOnly Property CompanyCode As String
+    Public ReadOnly Property Code As String
+    Public ReadOnly Property Usage As Integer
+
+    Public Sub New(ByVal CompanyCode As String, ByVal Code As String, ByVal Usage As Integer)
+        Me.CompanyCode = CompanyCode
+        Me.Code = Code
+        Me.Usage = Usage
+    End Sub
+
+    ''' <summary>A full ticket code: the digits that end it are the usage.</summary>
+    Public Sub New(ByVal CompanyCode As String, ByVal FullCode As String)
+        Dim digits As Integer = FullCode.Length - FullCode.TrimEnd("0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c).Length
+        Me.CompanyCode = CompanyCode
+        Code = FullCode.Substring(0, FullCode.Length - digits)
+        Usage = If(digits = 0, 0, CInt(FullCode.Substring(FullCode.Length - digits)))
+    End Sub
+End Class

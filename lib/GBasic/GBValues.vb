@@ -55,6 +55,43 @@ End Class
 Public Class GBDate
     Public Property Value As Date
 
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal Value As Date)
+        Me.Value = Value
+    End Sub
+
+    ''' <summary>The day of the value at 00:00:00.</summary>
+    Public ReadOnly Property StartOfDay As Date
+        Get
+            Return Value.Date
+        End Get
+    End Property
+
+    ''' <summary>The day of the value at 23:59:59.</summary>
+    Public ReadOnly Property EndOfDay As Date
+        Get
+            Return Value.Date.AddDays(1).AddSeconds(-1)
+        End Get
+    End Property
+
+    ''' <summary>The time of day as the user reads it, hh:mm:ss.</summary>
+    Public ReadOnly Property TimeFormatString As String
+        Get
+            Return Value.ToString("HH:mm:ss")
+        End Get
+    End Property
+
+    ''' <summary>The value in a Visual Basic 6 format, where nn stands for the minutes.</summary>
+    Public Function FormatString(ByVal Style As String) As String
+        Return Format(Value, Style.Replace("nn", "mm").Replace("hh", "HH"))
+    End Function
+
+    Public Function IsInfTo(ByVal Other As Object) As Boolean
+        Return Value < ToDate(Other)
+    End Function
+
     Public ReadOnly Property DateIsNull As Boolean
         Get
             Return Value = Date.MinValue

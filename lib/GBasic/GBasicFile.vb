@@ -40,4 +40,24 @@ Public Class GBasicFile
         Path = Destination
         Return True
     End Function
+
+    ''' <summary>The file name with its extension.</summary>
+    Public Function GetName() As String
+        Return System.IO.Path.GetFileName(Path)
+    End Function
+
+    ''' <summary>The file name without its extension.</summary>
+    Public Function GetPrefix() As String
+        Return System.IO.Path.GetFileNameWithoutExtension(Path)
+    End Function
+
+    ''' <summary>The extension, without its dot.</summary>
+    Public Function GetExtension() As String
+        Return System.IO.Path.GetExtension(Path).TrimStart("."c)
+    End Function
+
+    ''' <summary>The size in bytes; 0 when the file is missing.</summary>
+    Public Function GetSize() As Long
+        Return If(File.Exists(Path), New FileInfo(Path).Length, 0)
+    End Function
 End Class

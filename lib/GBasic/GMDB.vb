@@ -57,4 +57,16 @@ Public Class GMDB
         If m_Database IsNot Nothing Then m_Database.Dispose()
         m_Database = Nothing
     End Sub
+
+    ''' <summary>The engine the database runs on, which decides how values are written in SQL.</summary>
+    Public ReadOnly Property BaseType As EDBDriverType = EDBDriverType.GDBDRIVER_Access
+
+    Public Function BeginTransaction() As Boolean
+        Return ExecuteQuery("BEGIN TRANSACTION")
+    End Function
+
+    ''' <summary>Keeps the transaction's changes when Result is True, undoes them otherwise.</summary>
+    Public Function EndTransaction(ByRef Result As Boolean) As Boolean
+        Return ExecuteQuery(If(Result, "COMMIT TRANSACTION", "ROLLBACK TRANSACTION"))
+    End Function
 End Class

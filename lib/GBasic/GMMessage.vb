@@ -30,4 +30,21 @@ Public Class GMMessage
         If m_Messages.TryGetValue(Domain & "/" & Number, text) Then Return text
         Return Domain & "/" & Number
     End Function
+
+    Private m_Next As IEnumerator(Of GMessage)
+
+    ''' <summary>The first message of a domain, in number order; False when it has none.</summary>
+    Public Function FindFirstMessage(ByVal Domain As Integer, ByRef Message As GMessage) As Boolean
+        m_Next = m_Messages.Where(Function(m) m.Key.StartsWith(Domain & "/")).
+            Select(Function(m) New GMessage With {.Domain = Domain, .Number = CInt(Val(m.Key.Substring(m.Key.IndexOf("/") + 1))), .Message = m.Value}).
+            OrderBy(Function(m) m.Number).ToList().GetEnumerator()
+        Return FindNextMessage(Message)
+    End Function
+
+    ''' <summary>The next message of the domain that FindFirstMessage began; False after the last.</summary>
+    Public Function FindNextMessage(ByRef Message As GMessage) As Boolean
+        If m_Next Is Nothing OrElse Not m_Next.MoveNext() Then Return False
+        Message = m_Next.Current
+        Return True
+    End Function
 End Class
