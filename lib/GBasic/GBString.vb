@@ -44,9 +44,30 @@ Public Class GBString
             After = Mid(Value, position + Len(Separator))
         End If
     End Sub
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal Value As String)
+        Me.Value = Value
+    End Sub
+
+    ''' <summary>Replaces, in the value, each occurrence of a text by another.</summary>
+    Public Sub Replace(ByVal Find As String, ByVal Replacement As String)
+        Value = Value.Replace(Find, Replacement)
+    End Sub
+
+    ''' <summary>The value for a report formula between single quotes: its quotes are doubled.</summary>
+    Public Function VBtoCR() As String
+        Return Value.Replace("'", "''")
+    End Function
+
+    ''' <summary>The position (from 1) of the last occurrence of a text in the value; 0 when none.</summary>
+    Public Function LastPosition(ByVal Find As String, Optional ByVal Compare As CompareMethod = CompareMethod.Binary) As Integer
+        Return InStrRev(Value, Find, -1, Compare)
+    End Function
 End Class
 
-''' <summary>A ticket code with its usage and company: "ABC2" is ticket ABC, usage 2.</summary>
 Public Class GTicketCodeUsage
     Public ReadOnly Property CompanyCode As String
     Public ReadOnly Property Code As String
@@ -59,7 +80,7 @@ Public Class GTicketCodeUsage
     End Sub
 
     ''' <summary>A full ticket code: the digits that end it are the usage.</summary>
-    Public Sub New(ByVal CompanyCode As String, ByVal FullCode As String)
+    Public Sub New(Optional ByVal CompanyCode As String = "", Optional ByVal FullCode As String = "")
         Dim digits As Integer = FullCode.Length - FullCode.TrimEnd("0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c).Length
         Me.CompanyCode = CompanyCode
         Code = FullCode.Substring(0, FullCode.Length - digits)

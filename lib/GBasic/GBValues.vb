@@ -143,6 +143,10 @@ Public Class GBDate
         Return "#" & Value.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#"
     End Function
 
+    Public Function DateVBtoSQL(ByVal BaseType As EDBDriverType) As String
+        Return DateVBtoSQL(Value, BaseType)
+    End Function
+
     ''' <summary>The date and time as an SQL literal.</summary>
     Public Shared Function DateTimeVBtoSQL(ByVal Value As Date, ByVal BaseType As EDBDriverType) As String
         If BaseType = EDBDriverType.GDBDRIVER_SQLServer Then Return "'" & Value.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "'"

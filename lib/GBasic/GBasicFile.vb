@@ -14,10 +14,10 @@ Public Class GBasicFile
         End Try
     End Function
 
-    Public Function Copy(ByVal Destination As String) As Boolean
+    Public Function Copy(ByVal Destination As String, Optional ByVal Overwrite As Boolean = True) As Boolean
         Try
             Directory.CreateDirectory(System.IO.Path.GetDirectoryName(Destination))
-            File.Copy(Path, Destination, True)
+            File.Copy(Path, Destination, Overwrite)
             Return True
         Catch ex As Exception
             Return False

@@ -20,8 +20,8 @@ Public Class GError
     Public Property HelpFile As String = ""
 
     ''' <summary>An error whose text is message Number of Domain in a message file.</summary>
-    Public Sub Init(ByVal MMessage As GMMessage, ByVal Domain As Integer, ByVal Number As Integer, ByVal Level As EErrorLevel, ByVal [Class] As String, ByVal Method As String, Optional ByVal Info As String = "")
-        InitWithString(MMessage.FindMessage(Domain, Number), Level, [Class], Method, Info, "", 0, "")
+    Public Sub Init(ByVal MMessage As GMMessage, ByVal Domain As Integer, ByVal Number As Integer, ByVal Level As EErrorLevel, ByVal [Class] As String, ByVal Method As String, Optional ByVal Info As String = "", Optional ByVal Source As String = "", Optional ByVal ErrNumber As Integer = 0, Optional ByVal HelpFile As String = "")
+        InitWithString(MMessage.FindMessage(Domain, Number), Level, [Class], Method, Info, Source, ErrNumber, HelpFile)
         message.Domain = Domain
         message.Number = Number
     End Sub
