@@ -87,3 +87,14 @@ Public Class GTicketCodeUsage
         Usage = If(digits = 0, 0, CInt(FullCode.Substring(FullCode.Length - digits)))
     End Sub
 End Class
+
+''' <summary>The code and company that name a record of a company.</summary>
+Public Class GCodeAndCompany
+    Public ReadOnly Property Code As String
+    Public ReadOnly Property CompanyCode As String
+
+    Public Sub New(ByVal Code As String, ByVal CompanyCode As String)
+        Me.Code = Code
+        Me.CompanyCode = CompanyCode
+    End Sub
+End Class

@@ -13,6 +13,18 @@ Public Module GDeclaration
         EWrongTicketReading = 9
         EWrongTicketWriting = 10
         EDuplicate = 11
+        ERSPaused = 12
+        ERSPrepareToCancel = 13
+        ERSTimoutExceed = 14
+        ERSCardLost = 15
+        ERSCardRetained = 16
+        RSFalseCancel = 17
+        ERSWaiting = 18
+        ' The names the sale till gives the same states.
+        ERSToPrint = EAttente
+        ERSTreating = EInProcess
+        ERSSuccess = ESuccess
+        ERSCancelled = ECanceled
     End Enum
 
     ''' <summary>What the print task is asked to do with a request.</summary>
@@ -25,6 +37,13 @@ Public Module GDeclaration
         EReadRental = 5
         EReadSerialNumber = 6
         EMonetic = 7
+        ' The names the sale till gives the same requests: a cancellation or a sticker is printed
+        ' as a document.
+        ERTTicket = ERTicket
+        ERTCancellation = EPrint
+        eRequestSticker = EPrint
+        ERERecycle = ERecycle
+        ERTReadSerialNumber = EReadSerialNumber
     End Enum
 
     Public Enum EPrinterType

@@ -8,6 +8,13 @@ Public Class GPrinterType
         If Not [Enum].IsDefined(GetType(EPrinterType), Code) Then Return Nothing
         Return New GPrinterType With {.Code = Code, .Label = Code.ToString()}
     End Function
+
+    ''' <summary>True for printers whose reader reads the permissions on a ticket (ticket printers).</summary>
+    Public ReadOnly Property CanReadPermission As Boolean
+        Get
+            Return Code = EPrinterType.ePrinterTicket
+        End Get
+    End Property
 End Class
 
 ''' <summary>A printer declared in the GDevice database (table Printer).</summary>
@@ -26,6 +33,11 @@ Public Class GPrinter
             Return PrinterType.Code
         End Get
     End Property
+
+    ''' <summary>The printer of a local code; Nothing when none is declared.</summary>
+    Public Shared Function GetPrinter(ByVal LocalPrinterCode As Short) As GPrinter
+        Return GetAllPrinters().FirstOrDefault(Function(p) p.LocalPrinterCode = LocalPrinterCode)
+    End Function
 
     Public Shared Function GetAllPrinters() As GPrinter()
         Dim rows As DataTable = Nothing
@@ -54,7 +66,7 @@ Public MustInherit Class GPrinterDriver
     Public MustOverride Function GetStatus() As ERequestStatus
     ''' <summary>Prints one ticket of the request; Data gets what was sent to the printer.</summary>
     Public MustOverride Function Edit(ByVal Request As GRequest, ByRef Data As String) As ERequestStatus
-    ''' <summary>Prints one copy of a request that is not a ticket, such as a document.</summary>
+    ''' <summary>Prints one copy of a request that is not a ticket: a cancellation or a document.</summary>
     Public MustOverride Function Cancel(ByVal Request As GRequest) As ERequestStatus
     ''' <summary>Shows the printer's settings and prints a test; Silent shows nothing.</summary>
     Public MustOverride Sub ConfigureAndTest(ByVal Silent As Boolean)

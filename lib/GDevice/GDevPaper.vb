@@ -1,0 +1,20 @@
+Imports GBasic
+
+''' <summary>A kind of paper or card stock that the printers take, of a company.</summary>
+Public Class GDevPaper
+    Public ReadOnly CompanyCode As New GBString()
+    Public ReadOnly PaperCode As New GBString()
+End Class
+
+''' <summary>Papers, by key.</summary>
+Public Class GCollectionGDevPaper
+    Inherits GGenericCollection(Of GDevPaper)
+End Class
+
+''' <summary>The personalisation of a card: whose it is and until when.</summary>
+Public Class GPersoClient
+    Public ReadOnly ClientCode As New GBString()
+    Public ReadOnly ContractCode As New GBString()
+    Public ReadOnly EndValidityDate As New GBDate()
+    Public CardType As Integer
+End Class
