@@ -172,7 +172,9 @@ Public Class GTSKPrintingTests
         StartTask()
         PutCard("SN7")
         Drop("C1", ERequestType.ERecycle, 1)
-        Assert.Equal(ERequestStatus.ESuccess, Treat().Status)
+        Dim state As GRequest = Treat()
+        Assert.Equal(ERequestStatus.ESuccess, state.Status)
+        Assert.Equal({"SN7"}, state.RRecycledKeycards.ToArray())
         Assert.True(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "RECYCLED", "SN7.TXT")))
         Assert.False(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
     End Sub

@@ -65,6 +65,7 @@ Public Class TicketPrinterDevice
         If done Then
             Directory.CreateDirectory(Path.Combine(Folder, "RECYCLED"))
             File.Move(CardFile, Path.Combine(Folder, "RECYCLED", Request.SerialNumber.Value & ".TXT"))
+            Request.RRecycledKeycards.Add(Request.SerialNumber.Value)
             Request.NumberOfPrinted = Request.Quantity
         End If
         Request.UpdateInProcess()
