@@ -85,6 +85,40 @@ Public Class GGDevice
     Public Function SaveLastTicketNumber(ByVal CompanyCode As GBString, ByVal CashDeskCode As GBString, ByVal TicketNumber As Integer) As Boolean
         Return DB.ExecuteQuery("INSERT OR REPLACE INTO LastTicketNumber (CompanyCode, CashDeskCode, TicketNumber) VALUES (@p0, @p1, @p2)", CompanyCode.Value, CashDeskCode.Value, TicketNumber)
     End Function
+
+    ''' <summary>The last error of the engine.</summary>
+    Public ReadOnly Property [Error] As New GError()
+
+    ''' <summary>Fills the customer display of this computer; False when there is none.</summary>
+    Public Function FindDisplay(ByRef Display As GDisplay) As Boolean
+        Return Display.Find("DISPLAY")
+    End Function
+
+    ''' <summary>Fills the camera of this computer; False when there is none.</summary>
+    Public Function FindCamera(ByRef Camera As GCamera) As Boolean
+        Return Camera.Find("CAMERA")
+    End Function
+
+    ''' <summary>The name of the document printer that invoices go to; "" when none is declared.</summary>
+    Public Function FindIWinPrinter() As String
+        Dim printer As GPrinter = GPrinter.GetAllPrinters().FirstOrDefault(Function(p) p.IsLocal AndAlso p.PrinterTypeCode = EPrinterType.ePrinterDocument)
+        Return If(printer Is Nothing, "", printer.PrinterName)
+    End Function
+
+    ''' <summary>Deletes the photos copied for printing (GLocalPath\PRINT\PHOTO) that match the filter.</summary>
+    Public Sub DeletePhoto(ByVal Filter As String)
+        Dim folder As String = PrintFolder("PHOTO")
+        If Not Directory.Exists(folder) Then Return
+        For Each fileName As String In Directory.GetFiles(folder, If(Filter = "*.*", "*", Filter))
+            File.Delete(fileName)
+        Next
+    End Sub
+
+    ''' <summary>Ends the pause of the print task (the pause file), so that it serves the printer again.</summary>
+    Public Sub StopPausePrint(ByVal LocalPrinterCode As Short)
+        File.Delete(PrintFolder("PAUSE"))
+        TracePrintEngine.Print(GBasicCS.TraceLevel.INFORMATION, "StopPausePrint {0}", LocalPrinterCode)
+    End Sub
 End Class
 
 ''' <summary>The last ticket number printed for a company and cash desk.</summary>

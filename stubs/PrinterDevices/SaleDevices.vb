@@ -1,0 +1,64 @@
+' Stand-ins for the customer display and the payment terminal of the sale screen: no such device
+' is here. Each works on its folder, named by the device's Param as a printer's is
+' (GLocalPath\DEVICE\<name>): the display writes the two lines it shows to DISPLAY.TXT; the
+' terminal accepts a positive amount and writes each debit to OUT\.
+
+''' <summary>The folder of a sale-screen device.</summary>
+Friend Module DeviceFolder
+    Friend Function FolderOf(ByVal Param As String) As String
+        Dim gb As GBasic.GGBasic = New GBasic.GBGlobal().GB
+        Dim name As String = If(Param.Contains(","), Param.Substring(Param.IndexOf(",") + 1), Param)
+        Return Path.Combine(gb.ConcatDirectoryFile(gb.GLocalPath, "DEVICE"), name.Trim())
+    End Function
+End Module
+
+''' <summary>A customer display of two lines.</summary>
+Public Class DisplayDevice
+    Inherits GDisplayDriver
+
+    Private ReadOnly Property ScreenFile As String
+        Get
+            Return Path.Combine(DeviceFolder.FolderOf(Device.Param), "DISPLAY.TXT")
+        End Get
+    End Property
+
+    Public Overrides Function Init() As Boolean
+        Try
+            Directory.CreateDirectory(DeviceFolder.FolderOf(Device.Param))
+            Return True
+        Catch ex As Exception
+            Call New GBasic.GBGlobal().GB.Error.InitWithString(ex.Message, GBasic.EErrorLevel.EError, "DisplayDevice", "Init", Device.Name, "", 0, "")
+            Return False
+        End Try
+    End Function
+
+    Public Overrides Sub Display(ByVal Label As String, ByVal Amount As String)
+        File.WriteAllLines(ScreenFile, {Label, Amount})
+    End Sub
+
+    Public Overrides Sub Clear()
+        File.WriteAllText(ScreenFile, "")
+    End Sub
+End Class
+
+''' <summary>A payment terminal that accepts a positive amount.</summary>
+Public Class PaymentTerminal
+    Inherits GPTDriver
+
+    Public Overrides Function Init() As Boolean
+        Try
+            Directory.CreateDirectory(Path.Combine(DeviceFolder.FolderOf(Terminal.Param), "OUT"))
+            Return True
+        Catch ex As Exception
+            Call New GBasic.GBGlobal().GB.Error.InitWithString(ex.Message, GBasic.EErrorLevel.EError, "PaymentTerminal", "Init", Terminal.Name, "", 0, "")
+            Return False
+        End Try
+    End Function
+
+    Public Overrides Function Debit(ByVal Amount As Double, ByVal CurrencyCode As String, ByVal CashDeskCode As String, ByVal PaymentTypeCode As String) As Boolean
+        Dim accepted As Boolean = Amount > 0
+        File.WriteAllText(Path.Combine(DeviceFolder.FolderOf(Terminal.Param), "OUT", CashDeskCode & "_" & DateTime.Now.ToString("yyyyMMddHHmmssfff") & ".txt"),
+            "Debit " & Amount.ToString("0.00") & " " & CurrencyCode & " " & PaymentTypeCode & " " & If(accepted, "Accepted", "Refused") & vbCrLf)
+        Return accepted
+    End Function
+End Class
