@@ -1,0 +1,54 @@
+Imports GBasic
+
+''' <summary>
+''' The bed-day contracts (table ContractBedDay of the data database), reached through the data
+''' engine as GD.GDCBedDay.
+''' </summary>
+Public Class GGDCBedDay
+    Private m_DB As GMDB
+
+    ''' <summary>Opens the database of the contracts, named by its DSN; the data engine calls it at its Init.</summary>
+    Public Function Init(ByVal Dsn As String) As Boolean
+        If m_DB IsNot Nothing Then m_DB.Dispose()
+        m_DB = New GMDB()
+        Return m_DB.Init(Dsn)
+    End Function
+
+    ''' <summary>
+    ''' Reads a contract into Contract, which is made when it is Nothing (so the caller always has
+    ''' one) and otherwise filled in place; False, with Contract left as it was, when the contract
+    ''' is not found.
+    ''' </summary>
+    Public Function FindContract(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Contract As GContract) As Boolean
+        If Contract Is Nothing Then Contract = New GContract()
+        Dim rows As DataTable = Nothing
+        If m_DB Is Nothing OrElse Not m_DB.ExecuteQueryWithResultNoNbr("SELECT * FROM ContractBedDay WHERE CompanyCode = @p0 AND Code = @p1", rows, If(CompanyCode Is Nothing, "", CompanyCode.Value), If(Code Is Nothing, "", Code.Value)) Then Return False
+        If rows.Rows.Count = 0 Then Return False
+        Contract.Load(rows.Rows(0))
+        Return True
+    End Function
+End Class
+
+''' <summary>
+''' A bed-day contract: its customer's guests use Ticket each day, and only the use above
+''' NumberOfDay a day is billed; with SixDays, Saturdays are billed in full.
+''' </summary>
+Public Class GContract
+    Public ReadOnly CompanyCode As New GBString()
+    ''' <summary>The price group that the contract's sales use.</summary>
+    Public ReadOnly PriceGroup_Code As New GBString()
+    Public ReadOnly Ticket_Code As New GBString()
+    Public ReadOnly Ticket_minunit As New GBInteger()
+    ''' <summary>The number of tickets a day that the contract covers.</summary>
+    Public NumberOfDay As Integer
+    Public ReadOnly SixDays As New GBBoolean()
+
+    Friend Sub Load(ByVal Row As DataRow)
+        CompanyCode.SQLToVB(Row("CompanyCode"))
+        PriceGroup_Code.SQLToVB(Row("PriceGroup_Code"))
+        Ticket_Code.SQLToVB(Row("Ticket_Code"))
+        Ticket_minunit.Value = CInt(If(GBConvert.FieldValue(Row("Ticket_MinUnit")), 0))
+        NumberOfDay = CInt(If(GBConvert.FieldValue(Row("NumberOfDay")), 0))
+        SixDays.SQLToVB(Row("SixDays"))
+    End Sub
+End Class
