@@ -30,6 +30,11 @@ Public Class GBString
         Return VBtoSQLEgal(Value)
     End Function
 
+    ''' <summary>"&lt;&gt;" followed by the literal.</summary>
+    Public Function VBtoSQLDiff() As String
+        Return "<>" & VBtoSQL(Value)
+    End Function
+
     ''' <summary>
     ''' Splits Value at the first Separator: Before gets the text before it, After the text after
     ''' it. Without a Separator, Before gets the whole value and After is empty.
@@ -69,9 +74,9 @@ Public Class GBString
 End Class
 
 Public Class GTicketCodeUsage
-    Public ReadOnly Property CompanyCode As String
-    Public ReadOnly Property Code As String
-    Public ReadOnly Property Usage As Integer
+    Public Property CompanyCode As String
+    Public Property Code As String
+    Public Property Usage As Integer
 
     Public Sub New(ByVal CompanyCode As String, ByVal Code As String, ByVal Usage As Integer)
         Me.CompanyCode = CompanyCode

@@ -18,11 +18,30 @@ End Class
 
 ''' <summary>A number, and its form in SQL.</summary>
 Public Class GBDouble
+    Private m_Value As Double
+    Private m_IsNull As Boolean
+
     Public Property Value As Double
+        Get
+            Return m_Value
+        End Get
+        Set(ByVal value As Double)
+            m_Value = value
+            m_IsNull = False
+        End Set
+    End Property
+
+    ''' <summary>True when the value was read as Null from the database.</summary>
+    Public ReadOnly Property DoubleIsNull As Boolean
+        Get
+            Return m_IsNull
+        End Get
+    End Property
 
     Public Sub SQLToVB(ByVal Field As Object)
         Dim v As Object = GBConvert.FieldValue(Field)
         Value = If(v Is Nothing, 0, CDbl(v))
+        m_IsNull = v Is Nothing
     End Sub
 
     ''' <summary>The number as an SQL literal, with a decimal point.</summary>
@@ -99,6 +118,11 @@ Public Class GBDate
     End Property
 
     Public Sub SetDateNull()
+        Value = Date.MinValue
+    End Sub
+
+    ''' <summary>Clears both the day and the time.</summary>
+    Public Sub SetDateTimeNull()
         Value = Date.MinValue
     End Sub
 

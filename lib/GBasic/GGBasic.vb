@@ -82,6 +82,13 @@ Partial Public Class GGBasic
     Public Property ActiveSeasonCode As String = ""
     Public Property ActiveSeasonLabel As String = ""
 
+    ''' <summary>The root of the databases shared by the cash desks.</summary>
+    Public ReadOnly Property GSharedPath() As String
+        Get
+            Return m_G7Path
+        End Get
+    End Property
+
     ''' <summary>The data root of the current season.</summary>
     Public ReadOnly Property GCurrentPath() As String
         Get

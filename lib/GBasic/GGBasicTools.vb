@@ -64,6 +64,12 @@ Partial Public Class GGBasic
     End Function
 
     ''' <summary>The number of the last ticket this station printed.</summary>
+    Public Function LockKey(ByRef Key As GBString) As Boolean
+        Dim text As String = ""
+        LockKey = LockKey(text)
+        Key.Value = text
+    End Function
+
     Public Function LastTicketProducedRead(ByRef TicketNumber As Integer) As Boolean
         Return StationConfig.ReadLong("Sale", "LastTicketProduced", 0, TicketNumber)
     End Function

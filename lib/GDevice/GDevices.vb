@@ -67,3 +67,21 @@ Public MustInherit Class GPTDriver
     ''' <summary>Asks the terminal to debit an amount; True when the payment is accepted.</summary>
     Public MustOverride Function Debit(ByVal Amount As Double, ByVal CurrencyCode As String, ByVal CashDeskCode As String, ByVal PaymentTypeCode As String) As Boolean
 End Class
+
+''' <summary>A kind of reader.</summary>
+Public Class GReaderType
+    Public Property Code As EReaderType
+End Class
+
+''' <summary>
+''' A card or ticket reader: the reader of a printer or one of its own. Its driver, when it reads
+''' permissions, is the access control's reader driver.
+''' </summary>
+Public Class GReader
+    Public Property ReaderCode As String = ""
+    Public Property ReaderName As String = ""
+    Public Property ReaderType As New GReaderType()
+    ''' <summary>The printer the reader belongs to, if any.</summary>
+    Public Property Printer As GPrinter
+    Public Property ReaderDriver As Object
+End Class

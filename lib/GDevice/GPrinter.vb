@@ -9,6 +9,13 @@ Public Class GPrinterType
         Return New GPrinterType With {.Code = Code, .Label = Code.ToString()}
     End Function
 
+    ''' <summary>True for printers that encode keycards (ticket printers and encoders).</summary>
+    Public ReadOnly Property CanCodeKeycard As Boolean
+        Get
+            Return Code = EPrinterType.ePrinterTicket
+        End Get
+    End Property
+
     ''' <summary>True for printers whose reader reads the permissions on a ticket (ticket printers).</summary>
     Public ReadOnly Property CanReadPermission As Boolean
         Get
