@@ -465,7 +465,8 @@ CREATE TABLE ViewSupport (
     LockKey TEXT,
     Support_CompanyCode TEXT,
     Support_Code TEXT,
-    ReaderSource INTEGER
+    ReaderSource INTEGER,
+    ReaderCode TEXT
 );
 
 CREATE TABLE PrintingFormat (

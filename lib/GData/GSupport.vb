@@ -146,11 +146,20 @@ Public Class GViewSupport
 
     Public ReadOnly Property Support As GSupport
     Public ReadOnly Property ReaderSource As GPaperSource
+    Private ReadOnly m_ReaderCode As String
 
-    Public Sub New(ByVal Support As GSupport, ByVal ReaderSource As GPaperSource)
+    Public Sub New(ByVal Support As GSupport, ByVal ReaderSource As GPaperSource, Optional ByVal ReaderCode As String = "")
         Me.Support = Support
         Me.ReaderSource = ReaderSource
+        m_ReaderCode = ReaderCode
     End Sub
+
+    ''' <summary>The reader of this computer that reads the support; Nothing when it is not started.</summary>
+    Public ReadOnly Property Reader As GDevice.GReader
+        Get
+            Return New GDevice.GDevGlobal().GDev.Readers.FirstOrDefault(Function(r) r.ReaderCode = m_ReaderCode)
+        End Get
+    End Property
 
     ''' <summary>How a list shows it: the support's label.</summary>
     Public Overrides Function ToString() As String
@@ -168,7 +177,7 @@ Public Class GViewSupport
                 For Each row As DataRow In rows.Rows
                     Dim support As New GSupport()
                     If Not gd.FindSupport(New GBString(GBString.ConvertFromSQL(row("Support_CompanyCode"))), New GBString(GBString.ConvertFromSQL(row("Support_Code"))), support) Then Continue For
-                    supports.Add(New GViewSupport(support, New GPaperSource(CType(CInt(GBConvert.FieldValue(row("ReaderSource"))), EPaperSource))))
+                    supports.Add(New GViewSupport(support, New GPaperSource(CType(CInt(GBConvert.FieldValue(row("ReaderSource"))), EPaperSource)), GBString.ConvertFromSQL(row("ReaderCode"))))
                 Next
                 m_ViewPermissionSupports = supports.ToArray()
             End If

@@ -86,6 +86,9 @@ Public Class GGDevice
         Return DB.ExecuteQuery("INSERT OR REPLACE INTO LastTicketNumber (CompanyCode, CashDeskCode, TicketNumber) VALUES (@p0, @p1, @p2)", CompanyCode.Value, CashDeskCode.Value, TicketNumber)
     End Function
 
+    ''' <summary>The card readers of this computer, started by the reader factory.</summary>
+    Public ReadOnly Property Readers As New List(Of GReader)
+
     ''' <summary>The last error of the engine.</summary>
     Public ReadOnly Property [Error] As New GError()
 

@@ -4,7 +4,11 @@
 ''' reader.
 ''' </summary>
 Public Class GReaderFactory
-    Private Shared ReadOnly m_Readers As New List(Of GReader)
+    Private Shared ReadOnly Property Readers As List(Of GReader)
+        Get
+            Return New GDevGlobal().GDev.Readers
+        End Get
+    End Property
 
     ''' <summary>
     ''' Makes the readers again; False, with GDev.Error set, when a reader can't be started.
@@ -23,17 +27,17 @@ Public Class GReaderFactory
                 Return False
             End If
             reader.ReaderDriver = driver
-            m_Readers.Add(reader)
+            Readers.Add(reader)
         Next
         Return True
     End Function
 
     ''' <summary>Releases the readers' drivers.</summary>
     Public Shared Sub DisposeReaders()
-        For Each reader As GReader In m_Readers
+        For Each reader As GReader In Readers
             If TypeOf reader.ReaderDriver Is IDisposable Then DirectCast(reader.ReaderDriver, IDisposable).Dispose()
             reader.ReaderDriver = Nothing
         Next
-        m_Readers.Clear()
+        Readers.Clear()
     End Sub
 End Class
