@@ -41,11 +41,11 @@ Partial Public Class GGBasic
         End Get
     End Property
 
-    ''' <summary>A new reference, unique on this computer, for a record or a folder.</summary>
+    ''' <summary>A new reference for a record or a folder: 15 digits (time and a counter), so a Double holds it exactly.</summary>
     Public ReadOnly Property InternalRef As String
         Get
             m_InternalRefCount = (m_InternalRefCount + 1) Mod 1000
-            Return DateTime.Now.ToString("yyyyMMddHHmmssfff") & Format(m_InternalRefCount, "000")
+            Return DateTime.Now.ToString("yyMMddHHmmss") & Format(m_InternalRefCount, "000")
         End Get
     End Property
 
