@@ -1,5 +1,5 @@
 ''' <summary>
-''' A connection to one database, named by its DSN. A DSN names the file GPath\DB\&lt;DSN&gt;.MDB.
+''' A connection to one database, named by its DSN (see GDsn).
 ''' </summary>
 Public Class GMDB
     Implements IDisposable
@@ -7,9 +7,8 @@ Public Class GMDB
     Private m_Database As SqlEngine.SqlDatabase
 
     Public Function Init(ByVal Dsn As String) As Boolean
-        Dim gb As GGBasic = New GBGlobal().GB
         Try
-            m_Database = New SqlEngine.SqlDatabase(gb.ConcatDirectoryFile(gb.GPath, "DB\" & Dsn & ".MDB"))
+            m_Database = New SqlEngine.SqlDatabase(GDsn.FileOf(Dsn))
             Return True
         Catch ex As Exception
             Return False
