@@ -3,6 +3,15 @@
 ''' the card engine (GCard) reads as its Card.
 ''' </summary>
 Public Class GType
-    ''' <summary>The discount granted so far with the card; a credit card may not take it below zero.</summary>
-    Public Property TotDiscountAmount As Double
+    Inherits GBCard.GCardCard
+
+    ''' <summary>
+    ''' The discount granted so far with the card (the total of the amounts its sales put on it); a
+    ''' credit card may not take it below zero.
+    ''' </summary>
+    Public ReadOnly Property TotDiscountAmount As Double
+        Get
+            Return NumberValue("Amount")
+        End Get
+    End Property
 End Class

@@ -68,7 +68,7 @@ Public Class GCardCard
     End Function
 
     ''' <summary>The number on the line of a key; 0 when there is none or it is not a number.</summary>
-    Private Function NumberValue(ByVal Key As String) As Double
+    Protected Function NumberValue(ByVal Key As String) As Double
         Dim index As Integer = IndexOfKey(Key)
         Dim value As Double
         If index < 0 OrElse Not Double.TryParse(m_Lines(index).Substring(m_Lines(index).IndexOf("=") + 1).Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, value) Then Return 0
