@@ -64,9 +64,22 @@ Public Class SqlDatabase
     ''' <summary>Runs a query and returns its rows.</summary>
     Public Function Query(ByVal Sql As String, ByVal ParamArray Values() As Object) As DataTable
         Return Run(Sql, Values, Function(command)
+                                    ' The rows are copied one by one: DataTable.Load would take a key from
+                                    ' the provider and merge the rows of a GROUP BY that share it.
                                     Dim table As New DataTable()
                                     Using reader As SqliteDataReader = command.ExecuteReader()
-                                        table.Load(reader)
+                                        For i As Integer = 0 To reader.FieldCount - 1
+                                            Dim name As String = reader.GetName(i)
+                                            Do While table.Columns.Contains(name)
+                                                name &= "1"
+                                            Loop
+                                            table.Columns.Add(name, reader.GetFieldType(i))
+                                        Next
+                                        Do While reader.Read()
+                                            Dim row(reader.FieldCount - 1) As Object
+                                            reader.GetValues(row)
+                                            table.Rows.Add(row)
+                                        Loop
                                     End Using
                                     Return table
                                 End Function)
