@@ -3,6 +3,14 @@ Public Module GDeclaration
     Public Enum EDBDriverType
         GDBDRIVER_Access = 0
         GDBDRIVER_SQLServer = 1
+        ' The other names the code gives the two engines.
+        EDBAccess = GDBDRIVER_Access
+        EDBD_MSACCESS = GDBDRIVER_Access
+        EDRVAccess = GDBDRIVER_Access
+        DRIVER_MS_ACCESS = GDBDRIVER_Access
+        EDBSQLServer = GDBDRIVER_SQLServer
+        SQLServerDriver = GDBDRIVER_SQLServer
+        DRIVER_SQL_SERVER = GDBDRIVER_SQLServer
     End Enum
 
     ''' <summary>How serious an error is, from none to fatal.</summary>
