@@ -23,7 +23,8 @@ CREATE TABLE Device (
     Name TEXT NOT NULL,
     Param TEXT NOT NULL DEFAULT '',
     IsLocal INTEGER NOT NULL DEFAULT 1,
+    Automatic INTEGER NOT NULL DEFAULT 1,
     PRIMARY KEY (DeviceType, Code)
 );
-INSERT INTO Device VALUES ('DISPLAY', '1', 'Customer display', 'DISC,DISPLAY', 1);
-INSERT INTO Device VALUES ('PT', '1', 'Payment terminal', 'DISC,PT', 1);
+INSERT INTO Device VALUES ('DISPLAY', '1', 'Customer display', 'DISC,DISPLAY', 1, 1);
+INSERT INTO Device VALUES ('PT', '1', 'Payment terminal', 'DISC,PT', 1, 1);

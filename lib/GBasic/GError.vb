@@ -18,6 +18,8 @@ Public Class GError
     Public Property Source As String = ""
     Public Property ErrNumber As Integer
     Public Property HelpFile As String = ""
+    ''' <summary>The system's own text of the error, when the error comes from the system.</summary>
+    Public Property System As String = ""
 
     ''' <summary>An error whose text is message Number of Domain in a message file.</summary>
     Public Sub Init(ByVal MMessage As GMMessage, ByVal Domain As Integer, ByVal Number As Integer, ByVal Level As EErrorLevel, ByVal [Class] As String, ByVal Method As String, Optional ByVal Info As String = "", Optional ByVal Source As String = "", Optional ByVal ErrNumber As Integer = 0, Optional ByVal HelpFile As String = "")

@@ -179,6 +179,10 @@ Partial Public Class GGBasic
         Return Math.Abs(Value1 - Value2) < DoublePrecision
     End Function
 
+    Public Function IsDoubleNE(ByVal Value1 As Double, ByVal Value2 As Double) As Boolean
+        Return Not IsDoubleEQ(Value1, Value2)
+    End Function
+
     Public Function IsDoubleGE(ByVal Value1 As Double, ByVal Value2 As Double) As Boolean
         Return Value1 > Value2 - DoublePrecision
     End Function

@@ -53,6 +53,16 @@ Public Module GDeclaration
         ePaymentTerminal = 4
     End Enum
 
+    ''' <summary>The kind of chip of a data carrier.</summary>
+    Public Enum EChipType
+        Binary = 1
+    End Enum
+
+    ''' <summary>The kind of support a card system is chosen for; none means any.</summary>
+    Public Enum ECardSupportType
+        ECSTNone = 0
+    End Enum
+
     ''' <summary>Where a printer takes the paper or card from.</summary>
     Public Enum EPaperSource
         EPaperSourceDefault = 0

@@ -7,16 +7,19 @@ Public MustInherit Class GSaleDevice
     Public Property Code As String = ""
     Public Property Name As String = ""
     Public Property Param As String = ""
+    ''' <summary>True when the till drives the device itself (a payment terminal debits on its own).</summary>
+    Public Property Automatic As Boolean
 
     ''' <summary>Fills the device from the first local one of its type; False when there is none.</summary>
     Friend Function Find(ByVal DeviceType As String) As Boolean
         Dim rows As DataTable = Nothing
-        If Not New GDevGlobal().GDev.DB.ExecuteQueryWithResultNoNbr("SELECT Code, Name, Param FROM Device WHERE DeviceType = @p0 AND IsLocal <> 0 ORDER BY Code", rows, DeviceType) OrElse rows.Rows.Count = 0 Then
+        If Not New GDevGlobal().GDev.DB.ExecuteQueryWithResultNoNbr("SELECT Code, Name, Param, Automatic FROM Device WHERE DeviceType = @p0 AND IsLocal <> 0 ORDER BY Code", rows, DeviceType) OrElse rows.Rows.Count = 0 Then
             Return False
         End If
         Code = CStr(rows.Rows(0)("Code"))
         Name = CStr(rows.Rows(0)("Name"))
         Param = CStr(rows.Rows(0)("Param"))
+        Automatic = CInt(rows.Rows(0)("Automatic")) <> 0
         Return True
     End Function
 End Class
