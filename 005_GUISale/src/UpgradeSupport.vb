@@ -52,4 +52,35 @@ Module UpgradeSupport
         GWGClientGWGCGlobal_definst = New GWGClient.GWGCGlobal
         GGPLApplication_definst = New GPLApplication.GGPLApplication
     End Sub
+
+    ''' <summary>The engines under the short names that several files use.</summary>
+    Friend ReadOnly Property GB As GBasic.GGBasic
+        Get
+            Return GBasicGBGlobal_definst.GB
+        End Get
+    End Property
+
+    Friend ReadOnly Property GD As GData.GGData
+        Get
+            Return GDataGDGlobal_definst.GD
+        End Get
+    End Property
+
+    Friend ReadOnly Property GSL As GSale.GGSale
+        Get
+            Return GSaleGSLGlobal_definst.GSL
+        End Get
+    End Property
+
+    Friend ReadOnly Property GGC As GGCLient.GGGCLient
+        Get
+            Return GGCLientGGCGlobal_definst.GGC
+        End Get
+    End Property
+
+    Friend ReadOnly Property GWGC As GWGClient.GGWGClient
+        Get
+            Return GWGClientGWGCGlobal_definst.GWGC
+        End Get
+    End Property
 End Module
