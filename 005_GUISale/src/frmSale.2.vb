@@ -37,12 +37,12 @@ Partial Friend Class frmSale
     Private Calculate As New GUI.GCalculate
     Private SError As New GSale.GSError
     Private bComboTicketHandleChange As Boolean = True
-    Private MoreInfo As New GData.GMoreInfo
-    Private Obligatory As New GBasic.GBBoolean
+    Friend MoreInfo As New GData.GMoreInfo
+    Friend Obligatory As New GBasic.GBBoolean
     Private P As New GBasic.GBDouble
     Private PLT As New GBasic.GBDouble
-    Private MyTicket As New GData.GTicket
-    Private MyPriceGroup As New GData.GPriceGroup
+    Friend MyTicket As New GData.GTicket
+    Friend MyPriceGroup As New GData.GPriceGroup
     Private MyContractCustomer As New GData.GContractCustomer
     Private MyPaymentCurrency As New GData.GCurrency
     Private MyPaymentType As New GData.GPaymentType
