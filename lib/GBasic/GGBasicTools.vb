@@ -213,6 +213,33 @@ Partial Public Class GGBasic
         Return Math.Sign(Value) * units * Precision
     End Function
 
+    ''' <summary>
+    ''' The value rounded to a multiple of Precision (0 keeps it), the same way whatever its sign:
+    ''' to the nearest (halves upwards), up or down.
+    ''' </summary>
+    Public Function RoundDoubleWithPrecisionAsym(ByVal Value As Double, ByVal Precision As Double, Optional ByVal Mode As ERoundDoubleMode = ERoundDoubleMode.Nearest) As Double
+        If Precision = 0 Then Return Value
+        Dim units As Double = Value / Precision
+        Select Case Mode
+            Case ERoundDoubleMode.Up
+                units = Math.Ceiling(units - DoublePrecision)
+            Case ERoundDoubleMode.Down
+                units = Math.Floor(units + DoublePrecision)
+            Case Else
+                units = Math.Floor(units + 0.5 + DoublePrecision)
+        End Select
+        Return units * Precision
+    End Function
+
+    ''' <summary>The Access workgroup file of the databases (GBasic.ini [Database] SystemDB).</summary>
+    Public ReadOnly Property SystemDB As String
+        Get
+            Dim value As String = ""
+            Config.ReadString("Database", "SystemDB", "", value, False)
+            Return value
+        End Get
+    End Property
+
     ''' <summary>SQL functions written for the engine a database runs on.</summary>
     Public ReadOnly Property SQLConverter As New GSQLConverter()
 

@@ -1,0 +1,38 @@
+''' <summary>A folder, named by Root.</summary>
+Public Class GDirectory
+    Public Property Root As String = ""
+
+    ''' <summary>True when the folder exists; ShowError shows when it does not.</summary>
+    Public Function IsAccessible(Optional ByVal ShowError As Boolean = False) As Boolean
+        If Directory.Exists(Root) Then Return True
+        If ShowError Then MsgBox("Folder not found: " & Root, MsgBoxStyle.Exclamation)
+        Return False
+    End Function
+
+    ''' <summary>Makes the folder and its parents.</summary>
+    Public Function Create() As Boolean
+        Return New GBGlobal().GB.MakeDirectory(Root)
+    End Function
+End Class
+
+''' <summary>A log file in GLocalPath\LOG, written one message a line.</summary>
+Public Class GLogFile
+    Implements IDisposable
+
+    Private m_FileName As String
+
+    Public Sub Init(ByVal FileName As String)
+        Dim gb As GGBasic = New GBGlobal().GB
+        m_FileName = gb.ConcatDirectoryFile(gb.ConcatDirectoryFile(gb.GLocalPath, "LOG"), FileName)
+    End Sub
+
+    ''' <summary>Writes a message, after the time when WithDate, and ends the line when NewLine.</summary>
+    Public Sub Log(ByVal Message As String, Optional ByVal WithDate As Boolean = True, Optional ByVal NewLine As Boolean = True)
+        Directory.CreateDirectory(Path.GetDirectoryName(m_FileName))
+        File.AppendAllText(m_FileName, If(WithDate, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & " ", "") & Message & If(NewLine, Environment.NewLine, ""))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_FileName = Nothing
+    End Sub
+End Class
