@@ -80,12 +80,12 @@ Partial Friend Class frmSale
 					OK = GSaleGSLGlobal_definst.GSL.FindLastOperation(SOperationTmp)
 
 					Select Case OperationType
-						Case GDeclaration.EOperation.Sale, GDeclaration.EOperation.DepositSale
+						Case GSale.GDeclaration.EOperation.Sale, GSale.GDeclaration.EOperation.DepositSale
 							' A sale line may be cancelled after a Cash, sale or voucher
 							' operation. A voucher line (next case) may be cancelled only
 							' after Cash or another voucher.
 							InsertOKInDB = (SOperationTmp.OperationType = GSale.GDeclaration.EOperation.Cash Or GSaleGSLGlobal_definst.GSL.IsSaleOperation(SOperationTmp.OperationType) Or GSaleGSLGlobal_definst.GSL.IsVoucherOperation(SOperationTmp.OperationType))
-						Case GDeclaration.EOperation.SaleVoucher, GDeclaration.EOperation.DepositVoucher
+						Case GSale.GDeclaration.EOperation.SaleVoucher, GSale.GDeclaration.EOperation.DepositVoucher
 							InsertOKInDB = (SOperationTmp.OperationType = GSale.GDeclaration.EOperation.Cash Or GSaleGSLGlobal_definst.GSL.IsVoucherOperation(SOperationTmp.OperationType))
 					End Select
 
@@ -114,9 +114,9 @@ Partial Friend Class frmSale
 							End If
 
 							Select Case OperationType
-								Case GDeclaration.EOperation.Sale, GDeclaration.EOperation.DepositSale
+								Case GSale.GDeclaration.EOperation.Sale, GSale.GDeclaration.EOperation.DepositSale
 									InsertOKInDB = GSaleGSLGlobal_definst.GSL.IsSaleOperation(GGlobal.SOperation.OperationType)
-								Case GDeclaration.EOperation.SaleVoucher, GDeclaration.EOperation.DepositVoucher
+								Case GSale.GDeclaration.EOperation.SaleVoucher, GSale.GDeclaration.EOperation.DepositVoucher
 									InsertOKInDB = GSaleGSLGlobal_definst.GSL.IsVoucherOperation(GGlobal.SOperation.OperationType)
 							End Select
 
@@ -141,7 +141,7 @@ Partial Friend Class frmSale
 					bModif = False
 					' The printed check applies only to Sale or DepositSale lines with a
 					' positive quantity whose NumberOfPrinted is not -2.
-					If (SOperationCancel.OperationType = GDeclaration.EOperation.Sale Or SOperationCancel.OperationType = GDeclaration.EOperation.DepositSale) And SOperationCancel.Quantity > 0 And Not SOperationCancel.NumberOfPrinted = -2 Then
+					If (SOperationCancel.OperationType = GSale.GDeclaration.EOperation.Sale Or SOperationCancel.OperationType = GSale.GDeclaration.EOperation.DepositSale) And SOperationCancel.Quantity > 0 And Not SOperationCancel.NumberOfPrinted = -2 Then
 						If MGUISale.CheckNotPrinted(SOperationCancel) Then
 							Dim MsgStyle As MsgBoxStyle = MsgBoxStyle.YesNo Or MsgBoxStyle.Question
 							' When the cashier may cancel anyway, No is the default button.

@@ -13,7 +13,7 @@ Partial Friend Class frmSale
 		Dim SMessage As New GBasic.GBString
 		Dim FirstSOperation As Boolean
 		Dim TransactionCode As Integer
-		Dim SOperationType As GDeclaration.EOperation
+		Dim SOperationType As GSale.GDeclaration.EOperation
 		Dim KeyEchap As Boolean
 		Dim CurPos As Integer
 		Dim LastSOperation As New GSale.GSOperation
@@ -32,7 +32,7 @@ Partial Friend Class frmSale
 				SOperationType = CInt(TDBGridSale.Columns.Item(2).CellValue(Index))
 				' Details open only for headers, main or link lines, payments and repayments;
 				' other rows are ignored.
-				If (SOperationType = GDeclaration.EOperation.VenteInit Or UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsMainOperation(SOperationType) Or UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsLinkOperation(SOperationType) Or SOperationType = GDeclaration.EOperation.Payment Or SOperationType = GDeclaration.EOperation.Repayment) Then
+				If (SOperationType = GSale.GDeclaration.EOperation.VenteInit Or UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsMainOperation(SOperationType) Or UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsLinkOperation(SOperationType) Or SOperationType = GSale.GDeclaration.EOperation.Payment Or SOperationType = GSale.GDeclaration.EOperation.Repayment) Then
 					ColorGrid = False
 					Dim DetailForm As New frmDetail
 					DetailForm.InternalRef = TDBGridSale.Columns.Item(0).CellText(Index)
@@ -45,7 +45,7 @@ Partial Friend Class frmSale
 				' progress.
 				If GGlobal.UI.CurrentMode = GUIEnumWork.EuUIMode.uiMDI Then
 					Index = TDBGridSale.Bookmark
-					If TDBGridSale.Columns.Item(2).CellValue(Index) = GDeclaration.EOperation.VenteInit Then
+					If TDBGridSale.Columns.Item(2).CellValue(Index) = GSale.GDeclaration.EOperation.VenteInit Then
 						TransactionCode = CInt(TDBGridSale.Columns.Item(1).CellText(Index))
 						If TransactionCode = GGlobal.SOperation.TransactionCode Then
 							GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(1, 62), GGlobal.MMessage.FindMessage(1, 61))
@@ -65,7 +65,7 @@ Partial Friend Class frmSale
 				End If
 			Case "Invoicing"
 				Index = TDBGridSale.Bookmark
-				If TDBGridSale.Columns.Item(2).CellValue(Index) = GDeclaration.EOperation.VenteInit Then
+				If TDBGridSale.Columns.Item(2).CellValue(Index) = GSale.GDeclaration.EOperation.VenteInit Then
 					TransactionCode = CInt(TDBGridSale.Columns(1).CellText(Index))
 					If TransactionCode = GGlobal.SOperation.TransactionCode Then
 						GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(1, 93), GGlobal.MMessage.FindMessage(1, 94))
@@ -84,15 +84,15 @@ Partial Friend Class frmSale
 				' card credit back to sale, otherwise the mode stays as it is.
 				If IsOrderEntry Then
 					OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindLastOperation(SOperation)
-					If SOperation.OperationType = GDeclaration.EOperation.VenteInit Then
-						SOperationType = GDeclaration.EOperation.Credit_Magcard
+					If SOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then
+						SOperationType = GSale.GDeclaration.EOperation.Credit_Magcard
 						UpdateOperationType(SOperationType, True)
-					ElseIf SOperation.OperationType = GDeclaration.EOperation.Credit_Magcard Then
-						SOperationType = GDeclaration.EOperation.Vente
+					ElseIf SOperation.OperationType = GSale.GDeclaration.EOperation.Credit_Magcard Then
+						SOperationType = GSale.GDeclaration.EOperation.Vente
 						UpdateOperationType(SOperationType, True)
 					End If
 				Else
-					SOperationType = GDeclaration.EOperation.Vente
+					SOperationType = GSale.GDeclaration.EOperation.Vente
 					UpdateOperationType(SOperationType, True)
 				End If
 			Case "CancelTransaction"
@@ -103,7 +103,7 @@ Partial Friend Class frmSale
 					' Cancelling needs three things: the selected row is a transaction header, it
 					' is not the transaction in progress, and the last line on the tape is itself
 					' a header.
-					If SOperationType = GDeclaration.EOperation.VenteInit And Not GGlobal.SOperation.TransactionCode = CDbl(TDBGridSale.Columns.Item(1).CellText(CurPos)) And LastSOperation.OperationType = GDeclaration.EOperation.VenteInit Then
+					If SOperationType = GSale.GDeclaration.EOperation.VenteInit And Not GGlobal.SOperation.TransactionCode = CDbl(TDBGridSale.Columns.Item(1).CellText(CurPos)) And LastSOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then
 						If GGlobal.UI.CurrentMode = GUIEnumWork.EuUIMode.uiMDI Then
 							' The False argument and the SOperation buffer are reused by
 							' FindNextSOperationFromTransaction below.
@@ -132,12 +132,12 @@ Partial Friend Class frmSale
 				TapeProcessCancel()
 			Case "Payment"
 				If AllowPaymentOperation Then
-					UpdateOperationType(GDeclaration.EOperation.Payment, True)
+					UpdateOperationType(GSale.GDeclaration.EOperation.Payment, True)
 				End If
 			Case "ESC"
 				KeyEchap = False
 				Select Case GGlobal.SOperation.OperationType
-					Case GDeclaration.EOperation.Vente, GDeclaration.EOperation.Order
+					Case GSale.GDeclaration.EOperation.Vente, GSale.GDeclaration.EOperation.Order
 						OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindLastOperation(SOperation)
 						If OperationOK Then
 							' TapeEchap on the card module runs only when the last line is a card
@@ -149,7 +149,7 @@ Partial Friend Class frmSale
 								If cmdAdd.Enabled = True Then
 									UpdateOperationType(GGlobal.SOperation.OperationType, True)
 								Else
-									If SOperation.OperationType = GDeclaration.EOperation.VenteInit Then
+									If SOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then
 										' Or does not short-circuit, so the rental and client
 										' escape handlers both run on every pass, whatever the
 										' first one returns.
@@ -178,7 +178,7 @@ Partial Friend Class frmSale
 										OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindLastOperation(SOperation)
 										' Once deletion brings the tape back to the header, the
 										' contract customer is cleared as well.
-										If OperationOK And SOperation.OperationType = GDeclaration.EOperation.VenteInit Then
+										If OperationOK And SOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then
 											ContractCustomerCodes = Nothing
 											UpdateContractCustomerCode("", True)
 										End If
@@ -192,15 +192,15 @@ Partial Friend Class frmSale
 								Exit Sub
 							End If
 						End If
-					Case GDeclaration.EOperation.Credit_Magcard, GDeclaration.EOperation.Credit_Ticket
+					Case GSale.GDeclaration.EOperation.Credit_Magcard, GSale.GDeclaration.EOperation.Credit_Ticket
 						OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindLastOperation(SOperation)
 						If OperationOK Then
 							If Not GGlobal.SMMagCard.IsCardNoSale(SOperation.InternalRef) OrElse Not GGlobal.SMMagCard.TapeEchap Then
 								If cmdAdd.Enabled = True Then
 									UpdateOperationType(GGlobal.SOperation.OperationType, True)
-								ElseIf SOperation.OperationType = GDeclaration.EOperation.VenteInit Then 
+								ElseIf SOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then 
 									UpdateContractCustomerCode("", True)
-								ElseIf Not OKAuFilDeLeau Or SOperation.OperationType = GDeclaration.EOperation.Credit_Ticket Then 
+								ElseIf Not OKAuFilDeLeau Or SOperation.OperationType = GSale.GDeclaration.EOperation.Credit_Ticket Then 
 									OperationOK = DeleteSale(SOperation, False)
 									EscapeKey = True
 									UpdateOperationType(SOperation.OperationType, True)
@@ -209,7 +209,7 @@ Partial Friend Class frmSale
 								Exit Sub
 							End If
 						End If
-					Case GDeclaration.EOperation.Payment
+					Case GSale.GDeclaration.EOperation.Payment
 						' Esc in payment first resets the typed amount to the outstanding total
 						' and undoes nothing; only a second Esc, with the amount equal to the
 						' total, removes a line. Example: total 45.5, typed 20, the field becomes
@@ -222,18 +222,18 @@ Partial Friend Class frmSale
 								' Temposki debit lines are not undone here, and the tape is not
 								' refreshed.
 								If Not GGlobal.SMTemposki.IsDebitTemposki(SOperation) Then
-									If SOperation.OperationType = GDeclaration.EOperation.Vente Or SOperation.OperationType = GDeclaration.EOperation.Order Then
+									If SOperation.OperationType = GSale.GDeclaration.EOperation.Vente Or SOperation.OperationType = GSale.GDeclaration.EOperation.Order Then
 										If MaxQuantity Then
 											UpdateOperationType(SOperation.OperationType, True)
 										End If
-									ElseIf SOperation.OperationType = GDeclaration.EOperation.VenteInit Then 
-										UpdateOperationType(GDeclaration.EOperation.Vente, True)
+									ElseIf SOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then 
+										UpdateOperationType(GSale.GDeclaration.EOperation.Vente, True)
 									Else
 										' Any other last line, such as an earlier payment, is
 										' deleted and the screen stays in payment mode.
 										OperationOK = DeleteSale(SOperation, False)
 										If OperationOK Then
-											UpdateOperationType(GDeclaration.EOperation.Payment, True)
+											UpdateOperationType(GSale.GDeclaration.EOperation.Payment, True)
 										End If
 									End If
 								Else
@@ -241,7 +241,7 @@ Partial Friend Class frmSale
 								End If
 							End If
 						End If
-					Case GDeclaration.EOperation.Repayment
+					Case GSale.GDeclaration.EOperation.Repayment
 						' The repayment total is negative and is shown positive: a total of -30
 						' puts "30" in the field.
 						If UpgradeSupport.GBasicGBGlobal_definst.GB.IsDoubleNE(UpgradeSupport.GBasicGBGlobal_definst.GB.StringToDouble(mskAmountRePay.Text), CurrencyTotalAmount * -1) Then
@@ -253,31 +253,31 @@ Partial Friend Class frmSale
 								' re-applied.
 								If UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsCancelOperation(SOperation.OperationType) Then
 									UpdateOperationType(SOperation.OperationType, True)
-								ElseIf SOperation.OperationType = GDeclaration.EOperation.Vente Or SOperation.OperationType = GDeclaration.EOperation.Order Then 
+								ElseIf SOperation.OperationType = GSale.GDeclaration.EOperation.Vente Or SOperation.OperationType = GSale.GDeclaration.EOperation.Order Then 
 									If MaxQuantity Then
 										UpdateOperationType(SOperation.OperationType, True)
 									End If
-								ElseIf SOperation.OperationType = GDeclaration.EOperation.VenteInit Then 
-									UpdateOperationType(GDeclaration.EOperation.Vente, True)
+								ElseIf SOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then 
+									UpdateOperationType(GSale.GDeclaration.EOperation.Vente, True)
 								Else
 									OperationOK = DeleteSale(SOperation, False)
 									If OperationOK Then
 										' After a deletion, the mode follows the type of the
 										' deleted line; other types leave the mode unchanged.
-										If SOperation.OperationType = GDeclaration.EOperation.Payment Then
-											UpdateOperationType(GDeclaration.EOperation.Payment, True)
-										ElseIf SOperation.OperationType = GDeclaration.EOperation.Repayment Then 
-											UpdateOperationType(GDeclaration.EOperation.Repayment, True)
+										If SOperation.OperationType = GSale.GDeclaration.EOperation.Payment Then
+											UpdateOperationType(GSale.GDeclaration.EOperation.Payment, True)
+										ElseIf SOperation.OperationType = GSale.GDeclaration.EOperation.Repayment Then 
+											UpdateOperationType(GSale.GDeclaration.EOperation.Repayment, True)
 										End If
 									End If
 								End If
 							End If
 						End If
 					' These modes have no Esc action and only refresh the tape.
-					Case GDeclaration.EOperation.Deposit
-					Case GDeclaration.EOperation.Reservation
-					Case GDeclaration.EOperation.VenteInit
-					Case GDeclaration.EOperation.RepayVoucher
+					Case GSale.GDeclaration.EOperation.Deposit
+					Case GSale.GDeclaration.EOperation.Reservation
+					Case GSale.GDeclaration.EOperation.VenteInit
+					Case GSale.GDeclaration.EOperation.RepayVoucher
 				End Select
 				' The form closes only when Esc found nothing left to undo; every other Esc path
 				' refreshes the tape.
@@ -332,7 +332,7 @@ Partial Friend Class frmSale
 				UpgradeSupport.GUIGUIGlobal_definst.GU.SetFocus(TDBGridSale)
 			Case "ContractCustomer"
 				Index = TDBGridSale.Bookmark
-				If TDBGridSale.Columns.Item(2).CellValue(Index) = GDeclaration.EOperation.VenteInit Then
+				If TDBGridSale.Columns.Item(2).CellValue(Index) = GSale.GDeclaration.EOperation.VenteInit Then
 					TransactionCode = CInt(TDBGridSale.Columns.Item(1).CellText(Index))
 					If TransactionCode = GGlobal.SOperation.TransactionCode Then
 						GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(1, 90), GGlobal.MMessage.FindMessage(1, 91))
@@ -346,7 +346,7 @@ Partial Friend Class frmSale
 							ChangeForm.OKUpdatePriceGroup = True
 						End If
 						While OperationOK
-							If Not CStr(SOperation.ContractCustomerCode.Value) = "" AndAlso ((SOperation.OperationType = GDeclaration.EOperation.Payment Or SOperation.OperationType = GDeclaration.EOperation.Repayment) And Not CStr(SOperation.PaymentTypeCode.Value) = UpgradeSupport.GDataGDGlobal_definst.GD.GDConfig.TermPayment_Code.Value) Then
+							If Not CStr(SOperation.ContractCustomerCode.Value) = "" AndAlso ((SOperation.OperationType = GSale.GDeclaration.EOperation.Payment Or SOperation.OperationType = GSale.GDeclaration.EOperation.Repayment) And Not CStr(SOperation.PaymentTypeCode.Value) = UpgradeSupport.GDataGDGlobal_definst.GD.GDConfig.TermPayment_Code.Value) Then
 								ChangeForm.OKUpdatePriceGroup = False
 							End If
 							OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.FindNextSOperationFromTransaction(SOperation)
@@ -373,7 +373,7 @@ Partial Friend Class frmSale
 			Case "MoreInfo"
 				CurPos = TDBGridSale.Bookmark
 				SOperationType = UpgradeSupport.GBasicGBGlobal_definst.GB.StringToInteger(TDBGridSale.Columns.Item(2).CellValue(CurPos))
-				If SOperationType = GDeclaration.EOperation.Payment Or SOperationType = GDeclaration.EOperation.Repayment Then
+				If SOperationType = GSale.GDeclaration.EOperation.Payment Or SOperationType = GSale.GDeclaration.EOperation.Repayment Then
 					' A row whose operation cannot be found ends the command with no message.
 					ClientCode = UpgradeSupport.GBasicGBGlobal_definst.GB.StringToDouble(TDBGridSale.Columns.Item(0).CellValue(CurPos))
 					OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindSOperation(ClientCode, SOperation)
@@ -417,7 +417,7 @@ Partial Friend Class frmSale
 						OperationOK = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindSOperation(ClientCode, IOperation)
 						SOperationType = IOperation.OperationType
 						Select Case SOperationType
-							Case GDeclaration.EOperation.Vente, GDeclaration.EOperation.Order
+							Case GSale.GDeclaration.EOperation.Vente, GSale.GDeclaration.EOperation.Order
 								' Duplicates exist only for lines printed at least once; sales,
 								' orders and vouchers are handled the same way.
 								If IOperation.NumberOfPrinted > 0 Then
@@ -428,7 +428,7 @@ Partial Friend Class frmSale
 										GGlobal.MGUISale.EditDuplicate(IOperation, FrmNewPrint, NumberNewPrint)
 									End If
 								End If
-							Case GDeclaration.EOperation.RepayVoucher, GDeclaration.EOperation.SaleVoucher
+							Case GSale.GDeclaration.EOperation.RepayVoucher, GSale.GDeclaration.EOperation.SaleVoucher
 								If IOperation.NumberOfPrinted > 0 Then
 									Dim FrmNewPrint As Integer
 									Dim NumberNewPrint As Integer
