@@ -561,7 +561,7 @@ Friend Class GSConfig
         ' stay in the file.
         For Each oTape In GGlobal.MTape.Tapes
 
-            If oTape.Typ = GTape.ETape.ETLTape Then
+            If oTape.Typ = GTape.ETape.ETTape Then
                 GGlobal.Config.WriteString("Tape", oTape.Allocation, "(" & oTape.Mask & "," & oTape.Code & ")")
             End If
         Next

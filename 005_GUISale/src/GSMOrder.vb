@@ -66,7 +66,7 @@ Friend Class GSMOrder
         LocalfrmMainOrder = New frmMainOrder
         LocalfrmMainOrder.ShowDialog()
         LocalActionOrder = LocalfrmMainOrder.Action
-        If LocalfrmMainOrder.Action<>frmMainOrder.MainOrderAction.None Then
+        If LocalfrmMainOrder.Action<>frmMainOrder.MainOrderAction.Cancel Then
             frm.Cursor=System.Windows.Forms.Cursors.WaitCursor
             frm.Refresh
             Select Case LocalActionOrder

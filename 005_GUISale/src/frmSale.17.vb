@@ -497,7 +497,7 @@ Partial Friend Class frmSale
         Static LastText As String = Nothing
 
         ' Outside normal mode the panel is left as last set, not cleared.
-        If UI.CurrentMode <> EUISaleMode.EUISMNormal Then
+        If UI.CurrentMode <> EUISaleMode.EUISMSale Then
             Return
         End If
         Dim offlinelist As String = ""

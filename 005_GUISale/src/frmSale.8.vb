@@ -147,9 +147,9 @@ OkEnd:
 
         tmrSale.Enabled = False
 
-        ' Printing, display and readers are released only in accountancy mode. The printing task
+        ' Printing, display and readers are released only in sale mode, where they are started. The printing task
         ' is stopped only when NoCare is False.
-        If UI.CurrentMode = GDeclaration.EUISaleMode.EUISMaccountancy Then
+        If UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
             If UI.NoCare = False Then GDevice.GTskPrinting.StopTskPrinting(False)
             SMDisplay.Dispose()
             GDriverFactory.GReaderFactory.DisposeReaders()

@@ -534,7 +534,7 @@ Friend Class frmStock
         ' Confirmation is asked only of cashiers with the SGDStockUpd right. Answering No keeps
         ' the form open and clears cal.
         If cal And UI.Cashier.Allow("SGDStockUpd") Then
-            If GMessageBox.Display(GDeclaration.ETypeMessageBox.EYesNo) = MsgBoxResult.No Then
+            If GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EYesNo) = MsgBoxResult.No Then
                 e.Cancel = True
                 cal = False
             End If
