@@ -6,6 +6,8 @@ Imports GBasic
 ''' is MasterAccounting_Code.
 ''' </summary>
 Public Class GCashDesk
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -22,7 +24,7 @@ Public Class GCashDesk
     Private m_Authorization As Integer
     Private m_MasterAccountingCode As String = ""
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))
@@ -122,6 +124,8 @@ End Class
 
 ''' <summary>A cash desk model (table CashDeskModel): a point of sale, with its password.</summary>
 Public Class GCashDeskModel
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -131,7 +135,7 @@ Public Class GCashDeskModel
     Public ReadOnly LockContractCustomer As New GBBoolean()
     Private m_Password As String = ""
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))
@@ -150,6 +154,8 @@ End Class
 
 ''' <summary>A cashier (table Cashier) and his rights (table CashierRight); an admin has them all.</summary>
 Public Class GCashier
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Name As New GBString()
@@ -157,7 +163,7 @@ Public Class GCashier
     Private m_Password As String = ""
     Private m_IsAdmin As Boolean
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Name.SQLToVB(Row("Name"))

@@ -6,6 +6,8 @@ Imports GBasic
 ''' sell.
 ''' </summary>
 Public Class GCompany
+    Implements IDataRowEntity
+
     Public ReadOnly Code As New GBString()
     Public ReadOnly Name As New GBString()
     Public ReadOnly Address1 As New GBString()
@@ -39,7 +41,7 @@ Public Class GCompany
     ''' <summary>The codes of the companies that share its configuration, itself included.</summary>
     Public ReadOnly ConfigCompanys As New GCollectionCompanyCode()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         Code.SQLToVB(Row("Code"))
         Name.SQLToVB(Row("Name"))
         Address1.SQLToVB(Row("Address1"))

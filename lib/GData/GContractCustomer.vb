@@ -5,6 +5,8 @@ Imports GBasic
 ''' whose kind is ContractType, within its sale calendar (periods of Calendar_Type ECTSale).
 ''' </summary>
 Public Class GContractCustomer
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Name As New GBString()
@@ -32,7 +34,7 @@ Public Class GContractCustomer
     Public ReadOnly Contract_Code As New GBString()
     Private m_SaleCalendarCode As String = ""
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Name.SQLToVB(Row("Name"))
@@ -73,12 +75,14 @@ End Class
 
 ''' <summary>A card contract (table Contract): the price groups of its customers are in table ContractPriceGroup.</summary>
 Public Class GContract
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     ''' <summary>The price group chosen first for its customers.</summary>
     Public ReadOnly PrivilegedPriceGroup As New GBString()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         PrivilegedPriceGroup.SQLToVB(Row("PrivilegedPriceGroup"))

@@ -5,6 +5,8 @@ Imports GBasic
 ''' (table ExchangeRate: one TCurrency_Code1 is worth Rate TCurrency_Code2).
 ''' </summary>
 Public Class GCurrency
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -24,7 +26,7 @@ Public Class GCurrency
     ''' <summary>A blank stands between the amount and the symbol.</summary>
     Public ReadOnly WithBlank As New GBBoolean()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))

@@ -173,6 +173,18 @@ Partial Public Class GGData
     ''' <summary>
     ''' The first row of a query; Nothing when there is none, with Error telling that What (for
     ''' example "Ticket ABC") was not found.
+    ''' <summary>
+    ''' Fills Entity (made when Nothing) from the first row of a query; False, with Error set, when
+    ''' there is none.
+    ''' </summary>
+    Friend Function FindInto(Of T As {Class, IDataRowEntity, New})(ByRef Entity As T, ByVal Method As String, ByVal What As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As Boolean
+        Dim row As DataRow = FindRow("GGData", Method, What, Sql, Values)
+        If row Is Nothing Then Return False
+        If Entity Is Nothing Then Entity = New T()
+        Entity.Load(row)
+        Return True
+    End Function
+
     ''' </summary>
     Friend Function FindRow(ByVal [Class] As String, ByVal Method As String, ByVal What As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As DataRow
         Dim rows As DataTable = Query([Class], Method, Sql, Values)
@@ -208,3 +220,8 @@ Partial Public Class GGData
         Return key
     End Function
 End Class
+
+''' <summary>An entity that the engine's lookups fill from a row of its table.</summary>
+Friend Interface IDataRowEntity
+    Sub Load(ByVal Row As DataRow)
+End Interface

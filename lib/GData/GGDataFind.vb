@@ -6,28 +6,16 @@ Imports GBasic
 ''' </summary>
 Partial Public Class GGData
     Public Function FindCompany(ByVal Code As GBString, ByRef Company As GCompany) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCompany", "Company " & Text(Code), "SELECT * FROM Company WHERE Code = @p0", Text(Code))
-        If row Is Nothing Then Return False
-        If Company Is Nothing Then Company = New GCompany()
-        Company.Load(row)
-        Return True
+        Return FindInto(Company, "FindCompany", "Company " & Text(Code), "SELECT * FROM Company WHERE Code = @p0", Text(Code))
     End Function
 
     Public Function FindCashDesk(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef CashDesk As GCashDesk) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCashDesk", "Cash desk " & Text(Code), "SELECT * FROM CashDesk WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If CashDesk Is Nothing Then CashDesk = New GCashDesk()
-        CashDesk.Load(row)
-        Return True
+        Return FindInto(CashDesk, "FindCashDesk", "Cash desk " & Text(Code), "SELECT * FROM CashDesk WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>The cash desk of a company that a computer's lock key names.</summary>
     Public Function FindCashDeskWithLockKey(ByVal CompanyCode As GBString, ByVal LockKey As GBString, ByRef CashDesk As GCashDesk) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCashDeskWithLockKey", "Cash desk of lock key " & Text(LockKey), "SELECT * FROM CashDesk WHERE CompanyCode = @p0 AND LockKey = @p1 AND LockKey <> ''", Text(CompanyCode), Text(LockKey))
-        If row Is Nothing Then Return False
-        If CashDesk Is Nothing Then CashDesk = New GCashDesk()
-        CashDesk.Load(row)
-        Return True
+        Return FindInto(CashDesk, "FindCashDeskWithLockKey", "Cash desk of lock key " & Text(LockKey), "SELECT * FROM CashDesk WHERE CompanyCode = @p0 AND LockKey = @p1 AND LockKey <> ''", Text(CompanyCode), Text(LockKey))
     End Function
 
     ''' <summary>The cash desk of a company on this computer (its lock key).</summary>
@@ -36,19 +24,11 @@ Partial Public Class GGData
     End Function
 
     Public Function FindCashDeskModel(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef CashDeskModel As GCashDeskModel) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCashDeskModel", "Point of sale " & Text(Code), "SELECT * FROM CashDeskModel WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If CashDeskModel Is Nothing Then CashDeskModel = New GCashDeskModel()
-        CashDeskModel.Load(row)
-        Return True
+        Return FindInto(CashDeskModel, "FindCashDeskModel", "Point of sale " & Text(Code), "SELECT * FROM CashDeskModel WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     Public Function FindCashier(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Cashier As GCashier) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCashier", "User " & Text(Code), "SELECT * FROM Cashier WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Cashier Is Nothing Then Cashier = New GCashier()
-        Cashier.Load(row)
-        Return True
+        Return FindInto(Cashier, "FindCashier", "User " & Text(Code), "SELECT * FROM Cashier WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>Finds a cashier and checks his password.</summary>
@@ -68,53 +48,29 @@ Partial Public Class GGData
 
     ''' <summary>The contract customer, filled in place (the invoicing plug-in keeps the object).</summary>
     Public Function FindContractCustomer(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef ContractCustomer As GContractCustomer) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindContractCustomer", "Contract customer " & Text(Code), "SELECT * FROM ContractCustomer WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If ContractCustomer Is Nothing Then ContractCustomer = New GContractCustomer()
-        ContractCustomer.Load(row)
-        Return True
+        Return FindInto(ContractCustomer, "FindContractCustomer", "Contract customer " & Text(Code), "SELECT * FROM ContractCustomer WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>A card contract.</summary>
     Public Function FindContract(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Contract As GContract) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindContract", "Contract " & Text(Code), "SELECT * FROM Contract WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Contract Is Nothing Then Contract = New GContract()
-        Contract.Load(row)
-        Return True
+        Return FindInto(Contract, "FindContract", "Contract " & Text(Code), "SELECT * FROM Contract WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>A currency by its code alone (the first company's when several have it).</summary>
     Public Function FindCurrency(ByVal Code As GBString, ByRef Currency As GCurrency) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCurrency", "Currency " & Text(Code), "SELECT * FROM TCurrency WHERE Code = @p0 ORDER BY CompanyCode", Text(Code))
-        If row Is Nothing Then Return False
-        If Currency Is Nothing Then Currency = New GCurrency()
-        Currency.Load(row)
-        Return True
+        Return FindInto(Currency, "FindCurrency", "Currency " & Text(Code), "SELECT * FROM TCurrency WHERE Code = @p0 ORDER BY CompanyCode", Text(Code))
     End Function
 
     Public Function FindCurrency(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Currency As GCurrency) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCurrency", "Currency " & Text(Code), "SELECT * FROM TCurrency WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Currency Is Nothing Then Currency = New GCurrency()
-        Currency.Load(row)
-        Return True
+        Return FindInto(Currency, "FindCurrency", "Currency " & Text(Code), "SELECT * FROM TCurrency WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     Public Function FindCustomerType(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef CustomerType As GCustomerType) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCustomerType", "Customer type " & Text(Code), "SELECT * FROM CustomerType WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If CustomerType Is Nothing Then CustomerType = New GCustomerType()
-        CustomerType.Load(row)
-        Return True
+        Return FindInto(CustomerType, "FindCustomerType", "Customer type " & Text(Code), "SELECT * FROM CustomerType WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     Public Function FindPriceGroup(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef PriceGroup As GPriceGroup) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindPriceGroup", "Price group " & Text(Code), "SELECT * FROM PriceGroup WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If PriceGroup Is Nothing Then PriceGroup = New GPriceGroup()
-        PriceGroup.Load(row)
-        Return True
+        Return FindInto(PriceGroup, "FindPriceGroup", "Price group " & Text(Code), "SELECT * FROM PriceGroup WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>The price group of a company (GCompany.PriceGroup_Code).</summary>
@@ -124,36 +80,20 @@ Partial Public Class GGData
     End Function
 
     Public Function FindMoreInfo(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef MoreInfo As GMoreInfo) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindMoreInfo", "More info " & Text(Code), "SELECT * FROM MoreInfo WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If MoreInfo Is Nothing Then MoreInfo = New GMoreInfo()
-        MoreInfo.Load(row)
-        Return True
+        Return FindInto(MoreInfo, "FindMoreInfo", "More info " & Text(Code), "SELECT * FROM MoreInfo WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     Public Function FindPaper(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Paper As GPaper) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindPaper", "Paper " & Text(Code), "SELECT * FROM Paper WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Paper Is Nothing Then Paper = New GPaper()
-        Paper.Load(row)
-        Return True
+        Return FindInto(Paper, "FindPaper", "Paper " & Text(Code), "SELECT * FROM Paper WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>A payment type by its code alone (the first company's when several have it).</summary>
     Public Function FindPaymentType(ByVal Code As GBString, ByRef PaymentType As GPaymentType) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindPaymentType", "Payment type " & Text(Code), "SELECT * FROM PaymentType WHERE Code = @p0 ORDER BY CompanyCode", Text(Code))
-        If row Is Nothing Then Return False
-        If PaymentType Is Nothing Then PaymentType = New GPaymentType()
-        PaymentType.Load(row)
-        Return True
+        Return FindInto(PaymentType, "FindPaymentType", "Payment type " & Text(Code), "SELECT * FROM PaymentType WHERE Code = @p0 ORDER BY CompanyCode", Text(Code))
     End Function
 
     Public Function FindPaymentType(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef PaymentType As GPaymentType) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindPaymentType", "Payment type " & Text(Code), "SELECT * FROM PaymentType WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If PaymentType Is Nothing Then PaymentType = New GPaymentType()
-        PaymentType.Load(row)
-        Return True
+        Return FindInto(PaymentType, "FindPaymentType", "Payment type " & Text(Code), "SELECT * FROM PaymentType WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>
@@ -193,35 +133,19 @@ Partial Public Class GGData
 
     ''' <summary>The calendar of a kind with a code.</summary>
     Public Function FindCalendar(ByVal CompanyCode As GBString, ByVal Code As GBString, ByVal CalendarType As ECalendarType, ByRef Calendar As GCalendar) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindCalendar", "Calendar " & Text(Code), "SELECT * FROM Calendar WHERE CompanyCode = @p0 AND Code = @p1 AND CType = @p2", Text(CompanyCode), Text(Code), CInt(CalendarType))
-        If row Is Nothing Then Return False
-        If Calendar Is Nothing Then Calendar = New GCalendar()
-        Calendar.Load(row)
-        Return True
+        Return FindInto(Calendar, "FindCalendar", "Calendar " & Text(Code), "SELECT * FROM Calendar WHERE CompanyCode = @p0 AND Code = @p1 AND CType = @p2", Text(CompanyCode), Text(Code), CInt(CalendarType))
     End Function
 
     Public Function FindPrintingFormat(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef PrintingFormat As GPrintingFormat) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindPrintingFormat", "Printing format " & Text(Code), "SELECT * FROM PrintingFormat WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If PrintingFormat Is Nothing Then PrintingFormat = New GPrintingFormat()
-        PrintingFormat.Load(row)
-        Return True
+        Return FindInto(PrintingFormat, "FindPrintingFormat", "Printing format " & Text(Code), "SELECT * FROM PrintingFormat WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     Public Function FindSupport(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Support As GSupport) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindSupport", "Support " & Text(Code), "SELECT * FROM Support WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Support Is Nothing Then Support = New GSupport()
-        Support.Load(row)
-        Return True
+        Return FindInto(Support, "FindSupport", "Support " & Text(Code), "SELECT * FROM Support WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     Public Function FindAccount(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Account As GAccount) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindAccount", "Account " & Text(Code), "SELECT * FROM Account WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Account Is Nothing Then Account = New GAccount()
-        Account.Load(row)
-        Return True
+        Return FindInto(Account, "FindAccount", "Account " & Text(Code), "SELECT * FROM Account WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>The rate (a percentage) of a tax code in force on a date: the one of the latest start on or before it.</summary>
@@ -240,20 +164,12 @@ Partial Public Class GGData
 
     ''' <summary>A ticket by its key: company, code and MinUnit.</summary>
     Public Function FindTicket(ByVal CompanyCode As GBString, ByVal Code As GBString, ByVal MinUnit As Short, ByRef Ticket As GTicket) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindTicket", "Ticket " & Text(Code) & MinUnit, "SELECT * FROM Ticket WHERE CompanyCode = @p0 AND Code = @p1 AND MinUnit = @p2", Text(CompanyCode), Text(Code), MinUnit)
-        If row Is Nothing Then Return False
-        If Ticket Is Nothing Then Ticket = New GTicket()
-        Ticket.Load(row)
-        Return True
+        Return FindInto(Ticket, "FindTicket", "Ticket " & Text(Code) & MinUnit, "SELECT * FROM Ticket WHERE CompanyCode = @p0 AND Code = @p1 AND MinUnit = @p2", Text(CompanyCode), Text(Code), MinUnit)
     End Function
 
     ''' <summary>A ticket by its code and a usage: the one whose MinUnit..MaxUnit holds the usage.</summary>
     Public Function FindTicketWithoutKey(ByVal CompanyCode As GBString, ByVal Code As GBString, ByVal Usage As Short, ByRef Ticket As GTicket) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindTicketWithoutKey", "Ticket " & Text(Code) & Usage, "SELECT * FROM Ticket WHERE CompanyCode = @p0 AND Code = @p1 AND MinUnit <= @p2 AND MaxUnit >= @p2 ORDER BY MinUnit DESC", Text(CompanyCode), Text(Code), Usage)
-        If row Is Nothing Then Return False
-        If Ticket Is Nothing Then Ticket = New GTicket()
-        Ticket.Load(row)
-        Return True
+        Return FindInto(Ticket, "FindTicketWithoutKey", "Ticket " & Text(Code) & Usage, "SELECT * FROM Ticket WHERE CompanyCode = @p0 AND Code = @p1 AND MinUnit <= @p2 AND MaxUnit >= @p2 ORDER BY MinUnit DESC", Text(CompanyCode), Text(Code), Usage)
     End Function
 
     ''' <summary>A ticket by its key, sold by a price group of the ticket's company.</summary>
@@ -278,11 +194,7 @@ Partial Public Class GGData
     End Function
 
     Public Function FindUnit(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Unit As GUnit) As Boolean
-        Dim row As DataRow = FindRow("GGData", "FindUnit", "Unit " & Text(Code), "SELECT * FROM Unit WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
-        If row Is Nothing Then Return False
-        If Unit Is Nothing Then Unit = New GUnit()
-        Unit.Load(row)
-        Return True
+        Return FindInto(Unit, "FindUnit", "Unit " & Text(Code), "SELECT * FROM Unit WHERE CompanyCode = @p0 AND Code = @p1", Text(CompanyCode), Text(Code))
     End Function
 
     ''' <summary>The interval of Visual Basic's DateAdd that a unit counts in: n, h, d or m.</summary>

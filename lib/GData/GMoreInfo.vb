@@ -5,6 +5,8 @@ Imports GBasic
 ''' chosen from an info list (table InfoListItem) or a calendar's periods.
 ''' </summary>
 Public Class GMoreInfo
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -24,7 +26,7 @@ Public Class GMoreInfo
     Public ReadOnly MultiLine As New GBBoolean()
     Public ProcessType As EMoreInfoProcess
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))
@@ -51,6 +53,8 @@ End Class
 ''' PaymentTypeMoreInfo).
 ''' </summary>
 Public Class GPaymentType
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -67,7 +71,7 @@ Public Class GPaymentType
     Private m_MoreInfos As DataTable
     Private m_MoreInfoPosition As Integer
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))
@@ -104,10 +108,12 @@ End Class
 
 ''' <summary>A bank account of a company (table Account), printed on its invoices.</summary>
 Public Class GAccount
+    Implements IDataRowEntity
+
     Public ReadOnly Label As New GBString()
     Public ReadOnly Num As New GBString()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         Label.SQLToVB(Row("Label"))
         Num.SQLToVB(Row("Num"))
     End Sub

@@ -6,6 +6,8 @@ Imports GBasic
 ''' its price calendar (tables PeriodType and Period, Calendar_Type ECTPrice).
 ''' </summary>
 Public Class GPriceGroup
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -16,7 +18,7 @@ Public Class GPriceGroup
     Public ReadOnly Calendar_CompanyCode As New GBString()
     Public ReadOnly Calendar_Code As New GBString()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))
@@ -178,11 +180,13 @@ End Class
 
 ''' <summary>A calendar (table Calendar) and the period type whose prices apply when it is in force.</summary>
 Public Class GCalendar
+    Implements IDataRowEntity
+
     Public ReadOnly Code As New GBString()
     Public [CType] As ECalendarType
     Public ReadOnly PeriodType_Code As New GBString()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         Code.SQLToVB(Row("Code"))
         [CType] = CType(CInt(GBConvert.FieldValue(Row("CType"))), ECalendarType)
         PeriodType_Code.SQLToVB(Row("PeriodType_Code"))
@@ -191,9 +195,11 @@ End Class
 
 ''' <summary>A type of customer (table CustomerType); the second letter of a ticket code tells it.</summary>
 Public Class GCustomerType
+    Implements IDataRowEntity
+
     Public ReadOnly Label As New GBString()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         Label.SQLToVB(Row("Label"))
     End Sub
 End Class

@@ -8,10 +8,12 @@ Imports GDevice
 ''' {StartValidityDate}, {NumControlTicket}... (GGData.EditValue lists them).
 ''' </summary>
 Public Class GPrintingFormat
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
     End Sub

@@ -6,6 +6,8 @@ Imports GDevice
 ''' Its Ticket is the deposit ticket sold with it, when it has one.
 ''' </summary>
 Public Class GSupport
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -15,7 +17,7 @@ Public Class GSupport
     Public ReadOnly Ticket_Code As New GBString()
     Public ReadOnly Ticket_MinUnit As New GBInteger()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))
@@ -193,6 +195,8 @@ End Class
 
 ''' <summary>A paper (table Paper): stock counted at the cash desk, numbered in sequence or not.</summary>
 Public Class GPaper
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public ReadOnly Label As New GBString()
@@ -201,7 +205,7 @@ Public Class GPaper
     ''' <summary>Its sheets are numbered in sequence.</summary>
     Public ReadOnly SequentialPaper As New GBBoolean()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Label.SQLToVB(Row("Label"))

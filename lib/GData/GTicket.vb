@@ -8,6 +8,8 @@ Imports GBasic
 ''' for a price group, or for all of them with an empty PriceGroup_Code.
 ''' </summary>
 Public Class GTicket
+    Implements IDataRowEntity
+
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly Code As New GBString()
     Public MinUnit As Short
@@ -49,7 +51,7 @@ Public Class GTicket
     Private m_MoreInfos As DataTable
     Private m_MoreInfoPosition As Integer
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         MinUnit = CShort(GBConvert.FieldValue(Row("MinUnit")))
@@ -240,10 +242,12 @@ End Class
 
 ''' <summary>A unit (table Unit): what one unit of a ticket's usage is worth in minutes, hours, days or months.</summary>
 Public Class GUnit
+    Implements IDataRowEntity
+
     Public RefUnit As TRef
     Public ReadOnly NumberOfRefUnit As New GBDouble()
 
-    Friend Sub Load(ByVal Row As DataRow)
+    Friend Sub Load(ByVal Row As DataRow) Implements IDataRowEntity.Load
         RefUnit = CType(CInt(GBConvert.FieldValue(Row("RefUnit"))), TRef)
         NumberOfRefUnit.SQLToVB(Row("NumberOfRefUnit"))
     End Sub
