@@ -2,39 +2,49 @@ Imports GBasic
 Imports GSale
 
 ''' <summary>
-''' The sale book of the cash session: the ticket lines sold (sales and vouchers, with their link
-''' lines) and their total. Make tells whether there is none; Edit writes the report out.
+''' A report of lines of the cash session that ends with their total amount: Make tells whether
+''' there is none; Edit writes the report out.
 ''' </summary>
-Public Class GReportSSaleBook
-    Private ReadOnly m_Lines As New GSessionLines("SSaleBook", "SOperation", EOperation.EOPSale, EOperation.EOPSaleNotCounted, EOperation.EOPAutomaticReturn, EOperation.EOPAutomaticReturnNotCounted)
+Public MustInherit Class GSessionTotalReport
+    Friend ReadOnly m_Lines As GSessionLines
 
-    ''' <summary>True when the session has no line sold.</summary>
-    Public Function Make() As Boolean
-        Return m_Lines.Make("GReportSSaleBook")
+    Friend Sub New(ByVal Lines As GSessionLines)
+        m_Lines = Lines
+    End Sub
+
+    ''' <summary>True when the session has no line of the report.</summary>
+    Public Overridable Function Make() As Boolean
+        Return m_Lines.Make(Me.GetType().Name)
     End Function
 
     Public Sub Edit(ByVal Destination As GUI.GReportViewer.DestinationEnum, ByVal Title As String)
         Dim index As Integer
         Dim report As GUI.GReportDoc = m_Lines.StartReport(Destination, Title, index)
+        AddDetails(report, index)
         report.FFormulas(index + 1) = GSessionLines.Formula("FRFTotal", "Total: " & GSessionLines.Amount(m_Lines.Total))
         report.Action = 1
+    End Sub
+
+    ''' <summary>Adds formulas before the total, after Index, which moves to the last one.</summary>
+    Protected Overridable Sub AddDetails(ByVal Report As GUI.GReportDoc, ByRef Index As Integer)
+    End Sub
+End Class
+
+''' <summary>The sale book of the cash session: the ticket lines sold (sales and vouchers, with their link lines) and their total.</summary>
+Public Class GReportSSaleBook
+    Inherits GSessionTotalReport
+
+    Public Sub New()
+        MyBase.New(New GSessionLines("SSaleBook", "SOperation", EOperation.EOPSale, EOperation.EOPSaleNotCounted, EOperation.EOPAutomaticReturn, EOperation.EOPAutomaticReturnNotCounted))
     End Sub
 End Class
 
 ''' <summary>The cancel book of the cash session: the ticket lines cancelled (with their link lines) and their total.</summary>
 Public Class GReportSCancelBook
-    Private ReadOnly m_Lines As New GSessionLines("SCancelBook", "SOperation", EOperation.EOPCancellation, EOperation.EOPCancellationNotCounted, EOperation.EOPAutomaticReturnCancellation, EOperation.EOPAutomaticReturnCancellationNotCounted)
+    Inherits GSessionTotalReport
 
-    ''' <summary>True when the session has no line cancelled.</summary>
-    Public Function Make() As Boolean
-        Return m_Lines.Make("GReportSCancelBook")
-    End Function
-
-    Public Sub Edit(ByVal Destination As GUI.GReportViewer.DestinationEnum, ByVal Title As String)
-        Dim index As Integer
-        Dim report As GUI.GReportDoc = m_Lines.StartReport(Destination, Title, index)
-        report.FFormulas(index + 1) = GSessionLines.Formula("FRFTotal", "Total: " & GSessionLines.Amount(m_Lines.Total))
-        report.Action = 1
+    Public Sub New()
+        MyBase.New(New GSessionLines("SCancelBook", "SOperation", EOperation.EOPCancellation, EOperation.EOPCancellationNotCounted, EOperation.EOPAutomaticReturnCancellation, EOperation.EOPAutomaticReturnCancellationNotCounted))
     End Sub
 End Class
 
@@ -43,40 +53,24 @@ End Class
 ''' of each payment type in the main currency and the total of all.
 ''' </summary>
 Public Class GReportSListPayment
-    Private ReadOnly m_Lines As New GSessionLines("SListPayment", "SOperation", EOperation.EOPPayment, EOperation.EOPChange)
+    Inherits GSessionTotalReport
 
-    ''' <summary>True when the session has no payment.</summary>
-    Public Function Make() As Boolean
-        Return m_Lines.Make("GReportSListPayment")
-    End Function
+    Public Sub New()
+        MyBase.New(New GSessionLines("SListPayment", "SOperation", EOperation.EOPPayment, EOperation.EOPChange))
+    End Sub
 
-    Public Sub Edit(ByVal Destination As GUI.GReportViewer.DestinationEnum, ByVal Title As String)
-        Dim index As Integer
-        Dim report As GUI.GReportDoc = m_Lines.StartReport(Destination, Title, index)
-        GReportCashState.AddPaymentTotals(report, index, "GReportSListPayment")
-        report.FFormulas(index + 1) = GSessionLines.Formula("FRFTotal", "Total: " & GSessionLines.Amount(m_Lines.Total))
-        report.Action = 1
+    Protected Overrides Sub AddDetails(ByVal Report As GUI.GReportDoc, ByRef Index As Integer)
+        GReportCashState.AddPaymentTotals(Report, Index, "GReportSListPayment")
     End Sub
 End Class
 
 ''' <summary>The payments of the cash session made with the term payment type (GDConfig.TermPayment_Code), and their total.</summary>
 Public Class GReportSListTerm
-    Private ReadOnly m_Lines As New GSessionLines("SListTerm", "SOperation", EOperation.EOPPayment, EOperation.EOPChange)
+    Inherits GSessionTotalReport
 
     Public Sub New()
+        MyBase.New(New GSessionLines("SListTerm", "SOperation", EOperation.EOPPayment, EOperation.EOPChange))
         m_Lines.AddFilter("PaymentTypeCode", New GData.GDGlobal().GD.GDConfig.TermPayment_Code.Value)
-    End Sub
-
-    ''' <summary>True when the session has no payment on term.</summary>
-    Public Function Make() As Boolean
-        Return m_Lines.Make("GReportSListTerm")
-    End Function
-
-    Public Sub Edit(ByVal Destination As GUI.GReportViewer.DestinationEnum, ByVal Title As String)
-        Dim index As Integer
-        Dim report As GUI.GReportDoc = m_Lines.StartReport(Destination, Title, index)
-        report.FFormulas(index + 1) = GSessionLines.Formula("FRFTotal", "Total: " & GSessionLines.Amount(m_Lines.Total))
-        report.Action = 1
     End Sub
 End Class
 
@@ -85,24 +79,21 @@ End Class
 ''' full, with the term payment type, and their total.
 ''' </summary>
 Public Class GReportSTermBook
-    Private ReadOnly m_Lines As New GSessionLines("STermBook", "SOperation", EOperation.EOPSale, EOperation.EOPSaleNotCounted, EOperation.EOPAutomaticReturn, EOperation.EOPAutomaticReturnNotCounted,
-                                                  EOperation.EOPCancellation, EOperation.EOPCancellationNotCounted, EOperation.EOPAutomaticReturnCancellation, EOperation.EOPAutomaticReturnCancellationNotCounted)
+    Inherits GSessionTotalReport
+
+    Public Sub New()
+        MyBase.New(New GSessionLines("STermBook", "SOperation", EOperation.EOPSale, EOperation.EOPSaleNotCounted, EOperation.EOPAutomaticReturn, EOperation.EOPAutomaticReturnNotCounted,
+                                     EOperation.EOPCancellation, EOperation.EOPCancellationNotCounted, EOperation.EOPAutomaticReturnCancellation, EOperation.EOPAutomaticReturnCancellationNotCounted))
+    End Sub
 
     ''' <summary>Finds the transactions paid on term; True when there is no line of them.</summary>
-    Public Function Make() As Boolean
+    Public Overrides Function Make() As Boolean
         Dim rows As DataTable = GSessionLines.Query("GReportSTermBook", "SELECT DISTINCT TransactionCode FROM SOperation WHERE OperationType IN (@p0, @p1) AND PaymentTypeCode = @p2",
                                                     CInt(EOperation.EOPPayment), CInt(EOperation.EOPChange), New GData.GDGlobal().GD.GDConfig.TermPayment_Code.Value)
         m_Lines.Filters.Clear()
         m_Lines.AddFilter("TransactionCode", If(rows Is Nothing, New Object() {}, rows.Rows.Cast(Of DataRow)().Select(Function(r) CObj(CInt(r("TransactionCode")))).ToArray()))
-        Return m_Lines.Make("GReportSTermBook")
+        Return MyBase.Make()
     End Function
-
-    Public Sub Edit(ByVal Destination As GUI.GReportViewer.DestinationEnum, ByVal Title As String)
-        Dim index As Integer
-        Dim report As GUI.GReportDoc = m_Lines.StartReport(Destination, Title, index)
-        report.FFormulas(index + 1) = GSessionLines.Formula("FRFTotal", "Total: " & GSessionLines.Amount(m_Lines.Total))
-        report.Action = 1
-    End Sub
 End Class
 
 ''' <summary>
