@@ -9,6 +9,12 @@ Public Class GBConvert
         If TypeOf Field Is String OrElse TypeOf Field Is Date OrElse TypeOf Field Is Decimal OrElse Field.GetType().IsPrimitive Then Return Field
         Return FieldValue(Field.Value)
     End Function
+
+    ''' <summary>The number behind a database field or column; 0 for Null.</summary>
+    Public Shared Function FieldNumber(ByVal Field As Object) As Double
+        Dim value As Object = FieldValue(Field)
+        Return If(value Is Nothing, 0, CDbl(value))
+    End Function
 End Class
 
 ''' <summary>An integer value.</summary>

@@ -37,7 +37,7 @@ Public Class GCConfig
         NVCClientSelection.SQLToVB(If(row Is Nothing, Nothing, row("NVCClientSelection")))
         CautionTicketCode.SQLToVB(If(row Is Nothing, Nothing, row("CautionTicketCode")))
         OrderPrintingSupport.SQLToVB(If(row Is Nothing, Nothing, row("OrderPrintingSupport")))
-        OrderInvoice = CType(CInt(GGGCLient.Number(If(row Is Nothing, Nothing, row("OrderInvoice")))), EOrderInvoice)
+        OrderInvoice = CType(CInt(GBConvert.FieldNumber(If(row Is Nothing, Nothing, row("OrderInvoice")))), EOrderInvoice)
         OrderEndPaymentType.SQLToVB(If(row Is Nothing, Nothing, row("OrderEndPaymentType")))
         OCreditPayment_CompanyCode.SQLToVB(If(row Is Nothing, Nothing, row("OCreditPayment_CompanyCode")))
         OrderCreditPaymentType.SQLToVB(If(row Is Nothing, Nothing, row("OrderCreditPaymentType")))

@@ -155,8 +155,8 @@ Public Class GBadgeHisto
         CompanyCode.SQLToVB(Row("CompanyCode"))
         NumBadge.SQLToVB(Row("NumBadge"))
         Client_Code.SQLToVB(Row("Client_Code"))
-        CardSystemCode = CInt(GGGCLient.Number(Row("CardSystemCode")))
-        CardType = CType(CInt(GGGCLient.Number(Row("CardType"))), GData.GDeclaration.ECardType)
+        CardSystemCode = CInt(GBConvert.FieldNumber(Row("CardSystemCode")))
+        CardType = CType(CInt(GBConvert.FieldNumber(Row("CardType"))), GData.GDeclaration.ECardType)
         ContractCode.SQLToVB(Row("ContractCode"))
         CreationDate.SQLToVB(Row("CreationDate"))
         DeliveryDate.SQLToVB(Row("DeliveryDate"))
@@ -233,6 +233,6 @@ Public Class GMoreInfoAutorised
     Friend Sub Load(ByVal Row As DataRow)
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("MoreInfo_Code"))
-        InfoClient = CType(CInt(GGGCLient.Number(Row("InfoClient"))), EInfoClient)
+        InfoClient = CType(CInt(GBConvert.FieldNumber(Row("InfoClient"))), EInfoClient)
     End Sub
 End Class

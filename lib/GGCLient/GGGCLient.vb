@@ -325,9 +325,4 @@ Partial Public Class GGGCLient
         Return If(Value Is Nothing, "", If(Value.Value, ""))
     End Function
 
-    ''' <summary>A number column of a row; 0 for Null.</summary>
-    Friend Shared Function Number(ByVal Field As Object) As Double
-        Dim value As Object = GBConvert.FieldValue(Field)
-        Return If(value Is Nothing, 0, CDbl(value))
-    End Function
 End Class

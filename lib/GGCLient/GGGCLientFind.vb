@@ -114,7 +114,7 @@ Partial Public Class GGGCLient
     Public Function FindInfoClientCorrespondToMI(ByVal CompanyCode As GBString, ByVal MoreInfoCode As GBString, ByRef InfoClient As EInfoClient) As Boolean
         Dim row As DataRow = FindRow("GGGCLient", "FindInfoClientCorrespondToMI", "Client field of more info " & Text(MoreInfoCode), "SELECT InfoClient FROM MoreInfoAutorised WHERE CompanyCode = @p0 AND MoreInfo_Code = @p1", Text(CompanyCode), Text(MoreInfoCode))
         If row Is Nothing Then Return False
-        InfoClient = CType(CInt(Number(row("InfoClient"))), EInfoClient)
+        InfoClient = CType(CInt(GBConvert.FieldNumber(row("InfoClient"))), EInfoClient)
         Return True
     End Function
 
@@ -172,7 +172,7 @@ Partial Public Class GGGCLient
                                    Dim moreInfoCode As String = GBString.ConvertFromSQL(field("MoreInfo_Code"))
                                    For Each item As DataRow In items.Rows.Cast(Of DataRow)().Where(Function(row) GBString.ConvertFromSQL(row("MoreInfo_Code")) = moreInfoCode)
                                        If Not Execute("GGGCLient", "CopyInfolist", "INSERT INTO InfoListItem (CompanyCode, InfoClient, Code, Label) VALUES (@p0, @p1, @p2, @p3)",
-                                           Text(CompanyCode), CInt(Number(field("InfoClient"))), GBString.ConvertFromSQL(item("Code")), GBString.ConvertFromSQL(item("Label"))) Then Return False
+                                           Text(CompanyCode), CInt(GBConvert.FieldNumber(field("InfoClient"))), GBString.ConvertFromSQL(item("Code")), GBString.ConvertFromSQL(item("Label"))) Then Return False
                                    Next
                                Next
                                Return True
@@ -260,7 +260,7 @@ Partial Public Class GGGCLient
         Get
             Dim rows As DataTable = Query("GGGCLient", "LastClientCode", "SELECT LastClientCode FROM ClientCounter WHERE CompanyCode = @p0 AND CashDeskCode = @p1", CompanyCode.Value, CashDeskCode.Value)
             If rows Is Nothing OrElse rows.Rows.Count = 0 Then Return 0
-            Return CInt(Number(rows.Rows(0)("LastClientCode")))
+            Return CInt(GBConvert.FieldNumber(rows.Rows(0)("LastClientCode")))
         End Get
         Set(ByVal Value As Integer)
             Write(True, Function() Execute("GGGCLient", "LastClientCode", "DELETE FROM ClientCounter WHERE CompanyCode = @p0 AND CashDeskCode = @p1", CompanyCode.Value, CashDeskCode.Value) AndAlso

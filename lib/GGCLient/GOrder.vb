@@ -22,7 +22,7 @@ Public Class GOrder
     Private m_Lines As Queue(Of DataRow)
 
     Friend Sub Load(ByVal Row As DataRow)
-        WorkTable = CType(CInt(GGGCLient.Number(Row("WorkTable"))), EOrderWorkTable)
+        WorkTable = CType(CInt(GBConvert.FieldNumber(Row("WorkTable"))), EOrderWorkTable)
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Client_Code.SQLToVB(Row("Client_Code"))
@@ -126,22 +126,22 @@ Public Class GSOOrder
     Private Const Columns As String = "WorkTable, CompanyCode, OrderCompanyCode, Order_Code, InternalRef, MainInternalRef, InsertNum, SCashState_InternalRef, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketLabel, Quantity, LinkQuantity, NumberOfUnit, MainCurrencyCode, TicketPrice, Amount, TaxRate, PriceGroupCode, ClientCompanyCode, Client_Code, StartValidityDate, EndValidityDate, NumFirstTicket, NumControlTicket, RealNumberOfPrinted, Deposit"
 
     Friend Sub Load(ByVal Row As DataRow)
-        WorkTable = CType(CInt(GGGCLient.Number(Row("WorkTable"))), EOrderWorkTable)
+        WorkTable = CType(CInt(GBConvert.FieldNumber(Row("WorkTable"))), EOrderWorkTable)
         CompanyCode.SQLToVB(Row("CompanyCode"))
         OrderCompanyCode.SQLToVB(Row("OrderCompanyCode"))
         Order_Code.SQLToVB(Row("Order_Code"))
-        InternalRef = GGGCLient.Number(Row("InternalRef"))
-        MainInternalRef = GGGCLient.Number(Row("MainInternalRef"))
-        InsertNum = CShort(GGGCLient.Number(Row("InsertNum")))
+        InternalRef = GBConvert.FieldNumber(Row("InternalRef"))
+        MainInternalRef = GBConvert.FieldNumber(Row("MainInternalRef"))
+        InsertNum = CShort(GBConvert.FieldNumber(Row("InsertNum")))
         SCashState_InternalRef.SQLToVB(Row("SCashState_InternalRef"))
         TicketCompanyCode.SQLToVB(Row("TicketCompanyCode"))
         TicketCode.SQLToVB(Row("TicketCode"))
-        TicketMinUnit = CShort(GGGCLient.Number(Row("TicketMinUnit")))
-        TicketUsage = CShort(GGGCLient.Number(Row("TicketUsage")))
+        TicketMinUnit = CShort(GBConvert.FieldNumber(Row("TicketMinUnit")))
+        TicketUsage = CShort(GBConvert.FieldNumber(Row("TicketUsage")))
         TicketLabel.SQLToVB(Row("TicketLabel"))
-        Quantity = CShort(GGGCLient.Number(Row("Quantity")))
-        LinkQuantity = CShort(GGGCLient.Number(Row("LinkQuantity")))
-        NumberOfUnit = CShort(GGGCLient.Number(Row("NumberOfUnit")))
+        Quantity = CShort(GBConvert.FieldNumber(Row("Quantity")))
+        LinkQuantity = CShort(GBConvert.FieldNumber(Row("LinkQuantity")))
+        NumberOfUnit = CShort(GBConvert.FieldNumber(Row("NumberOfUnit")))
         MainCurrencyCode.SQLToVB(Row("MainCurrencyCode"))
         TicketPrice.SQLToVB(Row("TicketPrice"))
         Amount.SQLToVB(Row("Amount"))
@@ -151,9 +151,9 @@ Public Class GSOOrder
         Client_Code.SQLToVB(Row("Client_Code"))
         StartValidityDate.SQLToVB(Row("StartValidityDate"))
         EndValidityDate.SQLToVB(Row("EndValidityDate"))
-        NumFirstTicket = CInt(GGGCLient.Number(Row("NumFirstTicket")))
-        NumControlTicket = CInt(GGGCLient.Number(Row("NumControlTicket")))
-        RealNumberOfPrinted = CShort(GGGCLient.Number(Row("RealNumberOfPrinted")))
+        NumFirstTicket = CInt(GBConvert.FieldNumber(Row("NumFirstTicket")))
+        NumControlTicket = CInt(GBConvert.FieldNumber(Row("NumControlTicket")))
+        RealNumberOfPrinted = CShort(GBConvert.FieldNumber(Row("RealNumberOfPrinted")))
         Deposit.SQLToVB(Row("Deposit"))
     End Sub
 
@@ -209,15 +209,15 @@ Public Class GSMIOrder
     Public NumOrder As Short
 
     Friend Sub Load(ByVal Row As DataRow)
-        WorkTable = CType(CInt(GGGCLient.Number(Row("WorkTable"))), EOrderWorkTable)
+        WorkTable = CType(CInt(GBConvert.FieldNumber(Row("WorkTable"))), EOrderWorkTable)
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Order_Code.SQLToVB(Row("Order_Code"))
-        SOOrder_InternalRef = GGGCLient.Number(Row("SOOrder_InternalRef"))
-        InternalRef = GGGCLient.Number(Row("InternalRef"))
+        SOOrder_InternalRef = GBConvert.FieldNumber(Row("SOOrder_InternalRef"))
+        InternalRef = GBConvert.FieldNumber(Row("InternalRef"))
         MoreInfoCompanyCode.SQLToVB(Row("MoreInfoCompanyCode"))
         MoreInfoCode.SQLToVB(Row("MoreInfoCode"))
         Info.SQLToVB(Row("Info"))
-        NumOrder = CShort(GGGCLient.Number(Row("NumOrder")))
+        NumOrder = CShort(GBConvert.FieldNumber(Row("NumOrder")))
     End Sub
 
     ''' <summary>Records the information of its line, inside a transaction of its own when GCommit is True.</summary>
@@ -251,7 +251,7 @@ Public Class GPaymentOrder
     Public ReadOnly PaymentDate As New GBDate()
 
     Friend Sub Load(ByVal Row As DataRow)
-        WorkTable = CType(CInt(GGGCLient.Number(Row("WorkTable"))), EPaymentOrderWorkTable)
+        WorkTable = CType(CInt(GBConvert.FieldNumber(Row("WorkTable"))), EPaymentOrderWorkTable)
         CompanyCode.SQLToVB(Row("CompanyCode"))
         Code.SQLToVB(Row("Code"))
         Client_Code.SQLToVB(Row("Client_Code"))

@@ -247,7 +247,7 @@ Partial Public Class GGSale
     End Function
 
     Private Shared Function RowType(ByVal Row As DataRow) As EOperation
-        Return CType(CInt(GSOperation.Number(Row("OperationType"))), EOperation)
+        Return CType(CInt(GBConvert.FieldNumber(Row("OperationType"))), EOperation)
     End Function
 
     ''' <summary>
@@ -264,9 +264,9 @@ Partial Public Class GGSale
         For Each row As DataRow In rows.Rows
             Dim type As EOperation = RowType(row)
             If IsPaymentOperation(type) Then
-                If Not OnlySale Then Amount -= GSOperation.Number(row("Amount")) + GSOperation.Number(row("Difference"))
+                If Not OnlySale Then Amount -= GBConvert.FieldNumber(row("Amount")) + GBConvert.FieldNumber(row("Difference"))
             Else
-                Amount += SaleAmount(type, GSOperation.Number(row("Amount")))
+                Amount += SaleAmount(type, GBConvert.FieldNumber(row("Amount")))
             End If
         Next
         Amount = MainCurrency.RoundCurrencyPrecision(Amount)
@@ -284,10 +284,10 @@ Partial Public Class GGSale
         For Each row As DataRow In rows.Rows
             Dim type As EOperation = RowType(row)
             If IsPaymentOperation(type) Then
-                Payment += GSOperation.Number(row("Amount"))
-                Differences += GSOperation.Number(row("Difference"))
+                Payment += GBConvert.FieldNumber(row("Amount"))
+                Differences += GBConvert.FieldNumber(row("Difference"))
             Else
-                Sale += SaleAmount(type, GSOperation.Number(row("Amount")))
+                Sale += SaleAmount(type, GBConvert.FieldNumber(row("Amount")))
             End If
         Next
         Return True
@@ -309,7 +309,7 @@ Partial Public Class GGSale
         Dim total As Double = 0
         If rows Is Nothing Then Return 0
         For Each row As DataRow In rows.Rows
-            total += SaleAmount(RowType(row), GSOperation.Number(row("Amount")))
+            total += SaleAmount(RowType(row), GBConvert.FieldNumber(row("Amount")))
         Next
         Return total
     End Function
@@ -318,7 +318,7 @@ Partial Public Class GGSale
     Private Shared Function IsInGroup(ByVal TicketGroup As Dictionary(Of GTicketCodeUsage, GData.GTicket), ByVal Row As DataRow) As Boolean
         Dim company As String = GBString.ConvertFromSQL(Row("TicketCompanyCode"))
         Dim code As String = GBString.ConvertFromSQL(Row("TicketCode"))
-        Dim usage As Integer = CInt(GSOperation.Number(Row("Usage")))
+        Dim usage As Integer = CInt(GBConvert.FieldNumber(Row("Usage")))
         Return TicketGroup.Keys.Any(Function(k) k.Code = code AndAlso k.Usage = usage AndAlso (k.CompanyCode = "" OrElse k.CompanyCode = company))
     End Function
 
@@ -337,9 +337,9 @@ Partial Public Class GGSale
         For Each row As DataRow In rows.Rows
             Dim type As EOperation = RowType(row)
             If IsPaymentOperation(type) Then
-                If PaymentTypeCode = "" OrElse GBString.ConvertFromSQL(row("PaymentTypeCode")) = PaymentTypeCode Then paidMain += GSOperation.Number(row("Amount")) + GSOperation.Number(row("Difference"))
+                If PaymentTypeCode = "" OrElse GBString.ConvertFromSQL(row("PaymentTypeCode")) = PaymentTypeCode Then paidMain += GBConvert.FieldNumber(row("Amount")) + GBConvert.FieldNumber(row("Difference"))
             ElseIf Include(row) Then
-                dueMain += SaleAmount(type, GSOperation.Number(row("Amount")))
+                dueMain += SaleAmount(type, GBConvert.FieldNumber(row("Amount")))
             End If
         Next
         Dim releasedMain As Double = dueMain - paidMain
@@ -684,7 +684,7 @@ Partial Public Class GGSale
         Dim rows As DataTable = QueryShared("GGSale", "DoIsInUseChecking", "SELECT SCashState_InternalRef, SOperation_InternalRef, NumOrder, Quantity FROM SSaleMoreInfo WHERE CompanyCode = @p0 AND Code = @p1 AND Info = @p2", MoreInfo.CompanyCode.Value, MoreInfo.Code.Value, Info.Value)
         If rows Is Nothing Then Return False
         For Each row As DataRow In rows.Rows
-            Dim sameTicket As Boolean = GBString.ConvertFromSQL(row("SCashState_InternalRef")) = m_SCashState.InternalRef.Value AndAlso GSOperation.Number(row("SOperation_InternalRef")) = SOperation.InternalRef AndAlso GSOperation.Number(row("NumOrder")) <= NumOrder AndAlso GSOperation.Number(row("NumOrder")) + Math.Max(GSOperation.Number(row("Quantity")), 1) > NumOrder
+            Dim sameTicket As Boolean = GBString.ConvertFromSQL(row("SCashState_InternalRef")) = m_SCashState.InternalRef.Value AndAlso GBConvert.FieldNumber(row("SOperation_InternalRef")) = SOperation.InternalRef AndAlso GBConvert.FieldNumber(row("NumOrder")) <= NumOrder AndAlso GBConvert.FieldNumber(row("NumOrder")) + Math.Max(GBConvert.FieldNumber(row("Quantity")), 1) > NumOrder
             If Not sameTicket Then
                 InUse = True
                 Exit For

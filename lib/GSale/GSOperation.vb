@@ -105,32 +105,32 @@ Public Class GSOperation
     Friend Sub Read(ByVal Row As DataRow)
         CompanyCode.SQLToVB(Row("CompanyCode"))
         SCashState_InternalRef.SQLToVB(Row("SCashState_InternalRef"))
-        InternalRef = Number(Row("InternalRef"))
-        TransactionCode = CInt(Number(Row("TransactionCode")))
-        OperationType = CType(CInt(Number(Row("OperationType"))), EOperation)
+        InternalRef = GBConvert.FieldNumber(Row("InternalRef"))
+        TransactionCode = CInt(GBConvert.FieldNumber(Row("TransactionCode")))
+        OperationType = CType(CInt(GBConvert.FieldNumber(Row("OperationType"))), EOperation)
         OperationDate.SQLToVB(Row("OperationDate"))
         CashDeskCode.SQLToVB(Row("CashDeskCode"))
         CashDeskModelCode.SQLToVB(Row("CashDeskModelCode"))
         UserCode.SQLToVB(Row("UserCode"))
         TicketCompanyCode.SQLToVB(Row("TicketCompanyCode"))
         TicketCode.SQLToVB(Row("TicketCode"))
-        TicketMinUnit = CShort(Number(Row("TicketMinUnit")))
-        Usage = CShort(Number(Row("Usage")))
+        TicketMinUnit = CShort(GBConvert.FieldNumber(Row("TicketMinUnit")))
+        Usage = CShort(GBConvert.FieldNumber(Row("Usage")))
         TicketLabel.SQLToVB(Row("TicketLabel"))
         ContractCustomerCode.SQLToVB(Row("ContractCustomerCode"))
         Voucher.SQLToVB(Row("Voucher"))
         PriceGroupCode.SQLToVB(Row("PriceGroupCode"))
-        Quantity = CShort(Number(Row("Quantity")))
-        LinkQuantity = CShort(Number(Row("LinkQuantity")))
-        NumberOfUnit = CShort(Number(Row("NumberOfUnit")))
-        MainInternalRef = Number(Row("MainInternalRef"))
-        CautionInternalRef = Number(Row("CautionInternalRef"))
-        NumFirstTicket = CInt(Number(Row("NumFirstTicket")))
-        NumControlTicket = CInt(Number(Row("NumControlTicket")))
-        NumberOfPrinted = CShort(Number(Row("NumberOfPrinted")))
-        NumberOfDuplicate = CShort(Number(Row("NumberOfDuplicate")))
-        RealNumberOfPrinted = CShort(Number(Row("RealNumberOfPrinted")))
-        RealNumberOfDuplicate = CShort(Number(Row("RealNumberOfDuplicate")))
+        Quantity = CShort(GBConvert.FieldNumber(Row("Quantity")))
+        LinkQuantity = CShort(GBConvert.FieldNumber(Row("LinkQuantity")))
+        NumberOfUnit = CShort(GBConvert.FieldNumber(Row("NumberOfUnit")))
+        MainInternalRef = GBConvert.FieldNumber(Row("MainInternalRef"))
+        CautionInternalRef = GBConvert.FieldNumber(Row("CautionInternalRef"))
+        NumFirstTicket = CInt(GBConvert.FieldNumber(Row("NumFirstTicket")))
+        NumControlTicket = CInt(GBConvert.FieldNumber(Row("NumControlTicket")))
+        NumberOfPrinted = CShort(GBConvert.FieldNumber(Row("NumberOfPrinted")))
+        NumberOfDuplicate = CShort(GBConvert.FieldNumber(Row("NumberOfDuplicate")))
+        RealNumberOfPrinted = CShort(GBConvert.FieldNumber(Row("RealNumberOfPrinted")))
+        RealNumberOfDuplicate = CShort(GBConvert.FieldNumber(Row("RealNumberOfDuplicate")))
         Label.SQLToVB(Row("Label"))
         Amountlabel.SQLToVB(Row("AmountLabel"))
         StartValidityDate.SQLToVB(Row("StartValidityDate"))
@@ -154,11 +154,6 @@ Public Class GSOperation
         IsAlreadyStored.SQLToVB(Row("IsAlreadyStored"))
     End Sub
 
-    ''' <summary>A number of a row; 0 for Null.</summary>
-    Friend Shared Function Number(ByVal Field As Object) As Double
-        Dim value As Object = GBConvert.FieldValue(Field)
-        Return If(value Is Nothing, 0, CDbl(value))
-    End Function
 
     Private Shared ReadOnly Property InsertSql As String
         Get
@@ -218,11 +213,11 @@ Public Class GSOperation
         Dim supports As Short = 0
         Dim ok As Boolean = Engine.Write(GCommit, Function()
                                                       For Each row As DataRow In refs.Rows
-                                                          Dim key() As Object = {SCashState_InternalRef.Value, Number(row(0))}
-                                                          Dim operationKey() As Object = {CompanyCode.Value, SCashState_InternalRef.Value, Number(row(0))}
+                                                          Dim key() As Object = {SCashState_InternalRef.Value, GBConvert.FieldNumber(row(0))}
+                                                          Dim operationKey() As Object = {CompanyCode.Value, SCashState_InternalRef.Value, GBConvert.FieldNumber(row(0))}
                                                           Dim found As DataTable = Engine.Query("GSOperation", "Delete", "SELECT COUNT(*) FROM SSaleSupport" & OwnedKeySql, key)
                                                           If found Is Nothing Then Return False
-                                                          supports += CShort(Number(found.Rows(0)(0)))
+                                                          supports += CShort(GBConvert.FieldNumber(found.Rows(0)(0)))
                                                           For Each table As String In OwnedTables
                                                               If Not Engine.Execute("GSOperation", "Delete", "DELETE FROM " & table & OwnedKeySql, key) Then Return False
                                                           Next
@@ -343,7 +338,7 @@ Public Class GSOperation
         Else
             Dim last As DataTable = Engine.Query("GSOperation", "AddNewSSaleMoreInfo", "SELECT MAX(InternalRef) FROM SSaleMoreInfo" & OwnedKeySql, Key())
             If last Is Nothing Then Return False
-            SSaleMoreInfo.InternalRef = Number(last.Rows(0)(0)) + 1
+            SSaleMoreInfo.InternalRef = GBConvert.FieldNumber(last.Rows(0)(0)) + 1
         End If
         Return Engine.Write(GCommit, Function()
                                          If Not Engine.Execute("GSOperation", "AddNewSSaleMoreInfo", GSSaleMoreInfo.InsertSql, SSaleMoreInfo.Values()) Then Return False
@@ -464,7 +459,7 @@ Public Class GSOperation
         If SPaymentMoreInfo.CompanyCode.Value = "" Then SPaymentMoreInfo.CompanyCode.Value = If(TicketCompanyCode.Value = "", CompanyCode.Value, TicketCompanyCode.Value)
         Dim last As DataTable = Engine.Query("GSOperation", "AddNewSPaymentMoreInfo", "SELECT MAX(InternalRef) FROM SPaymentMoreInfo" & OwnedKeySql, Key())
         If last Is Nothing Then Return False
-        SPaymentMoreInfo.InternalRef = Number(last.Rows(0)(0)) + 1
+        SPaymentMoreInfo.InternalRef = GBConvert.FieldNumber(last.Rows(0)(0)) + 1
         Return Engine.Write(GCommit, Function() Engine.Execute("GSOperation", "AddNewSPaymentMoreInfo", GSPaymentMoreInfo.InsertSql, SPaymentMoreInfo.Values()))
     End Function
 

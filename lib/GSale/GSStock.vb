@@ -19,7 +19,7 @@ Public Class GSStock
         Dim engine As GGSale = GGSale.Engine
         Dim last As DataTable = engine.Query("GSStock", "AddNew", "SELECT MAX(InternalRef) FROM SStock")
         If last Is Nothing Then Return False
-        InternalRef = CInt(GSOperation.Number(last.Rows(0)(0))) + 1
+        InternalRef = CInt(GBConvert.FieldNumber(last.Rows(0)(0))) + 1
         Return engine.Write(GCommit, Function() engine.Execute("GSStock", "AddNew", "INSERT INTO SStock (InternalRef, PaperCompanyCode, PaperCode, StartNum, EndNum, Quantity, NoPrintedPaperQty, NPPQRemark) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)", InternalRef, PaperCompanyCode.Value, PaperCode.Value, StartNum, EndNum, Quantity, NoPrintedPaperQty, NPPQRemark.Value))
     End Function
 End Class
@@ -41,7 +41,7 @@ Public Class GSPaperManagement
         Dim engine As GGSale = GGSale.Engine
         Dim last As DataTable = engine.Query("GSPaperManagement", "AddNew", "SELECT MAX(InternalRef) FROM SPaperManagement")
         If last Is Nothing Then Return False
-        InternalRef = CInt(GSOperation.Number(last.Rows(0)(0))) + 1
+        InternalRef = CInt(GBConvert.FieldNumber(last.Rows(0)(0))) + 1
         Return engine.Write(GCommit, Function() engine.Execute("GSPaperManagement", "AddNew", "INSERT INTO SPaperManagement (InternalRef, PaperCompanyCode, PaperCode, StartNum, EndNum, Quantity) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", InternalRef, PaperCompanyCode.Value, PaperCode.Value, StartNum, EndNum, Quantity))
     End Function
 End Class
