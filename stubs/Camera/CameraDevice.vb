@@ -12,9 +12,7 @@ Public Class CameraDevice
     Private ReadOnly m_Folder As String
 
     Public Sub New(ByVal Camera As GDevice.GCamera)
-        Dim gb As GBasic.GGBasic = New GBasic.GBGlobal().GB
-        Dim name As String = If(Camera.Param.Contains(","), Camera.Param.Substring(Camera.Param.IndexOf(",") + 1), Camera.Param)
-        m_Folder = Path.Combine(gb.ConcatDirectoryFile(gb.GLocalPath, "DEVICE"), name.Trim())
+        m_Folder = PrinterDevices.DeviceFolder.FolderOf(Camera.Param)
     End Sub
 
     ''' <summary>The folder the user drops the photo to take into.</summary>

@@ -17,10 +17,7 @@ Public Class PermissionReader
 
     Private ReadOnly Property Folder As String
         Get
-            Dim gb As GBasic.GGBasic = New GBasic.GBGlobal().GB
-            Dim param As String = Reader.Printer.Param
-            Dim name As String = If(param.Contains(","), param.Substring(param.IndexOf(",") + 1), param)
-            Return Path.Combine(gb.ConcatDirectoryFile(gb.GLocalPath, "DEVICE"), name.Trim())
+            Return PrinterDevices.DeviceFolder.FolderOf(Reader.Printer.Param)
         End Get
     End Property
 

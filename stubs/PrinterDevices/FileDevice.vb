@@ -7,15 +7,22 @@
 '   STATUS     when present, the status number the device reports (for example 7, printer off);
 '   FIRMWARE.VER and UPDATES\<version>.fw its firmware version and the firmwares it can take.
 
+''' <summary>The folder of a device, named by the part of its Param after the comma: GLocalPath\DEVICE\&lt;name&gt;.</summary>
+Public Module DeviceFolder
+    Public Function FolderOf(ByVal Param As String) As String
+        Dim gb As GBasic.GGBasic = New GBasic.GBGlobal().GB
+        Dim name As String = If(Param.Contains(","), Param.Substring(Param.IndexOf(",") + 1), Param)
+        Return Path.Combine(gb.ConcatDirectoryFile(gb.GLocalPath, "DEVICE"), name.Trim())
+    End Function
+End Module
+
 ''' <summary>A device working on its folder.</summary>
 Public MustInherit Class FileDevice
     Inherits GPrinterDriver
 
     Protected ReadOnly Property Folder As String
         Get
-            Dim gb As GBasic.GGBasic = New GBasic.GBGlobal().GB
-            Dim name As String = If(Printer.Param.Contains(","), Printer.Param.Substring(Printer.Param.IndexOf(",") + 1), Printer.Param)
-            Return Path.Combine(gb.ConcatDirectoryFile(gb.GLocalPath, "DEVICE"), name.Trim())
+            Return DeviceFolder.FolderOf(Printer.Param)
         End Get
     End Property
 

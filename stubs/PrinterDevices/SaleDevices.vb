@@ -3,15 +3,6 @@
 ' (GLocalPath\DEVICE\<name>): the display writes the two lines it shows to DISPLAY.TXT; the
 ' terminal accepts a positive amount and writes each debit to OUT\.
 
-''' <summary>The folder of a sale-screen device.</summary>
-Friend Module DeviceFolder
-    Friend Function FolderOf(ByVal Param As String) As String
-        Dim gb As GBasic.GGBasic = New GBasic.GBGlobal().GB
-        Dim name As String = If(Param.Contains(","), Param.Substring(Param.IndexOf(",") + 1), Param)
-        Return Path.Combine(gb.ConcatDirectoryFile(gb.GLocalPath, "DEVICE"), name.Trim())
-    End Function
-End Module
-
 ''' <summary>A customer display of two lines.</summary>
 Public Class DisplayDevice
     Inherits GDisplayDriver
