@@ -164,6 +164,7 @@ Module GDeclaration
         ''' </summary>
         EAPTUnknown = 0
         EAPTStd = 1
+        EAutoPrintTicket
     End Enum
 
     Public Enum ETapeOther

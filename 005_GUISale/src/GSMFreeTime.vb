@@ -24,7 +24,7 @@ Friend Class GSMFreeTime
 
     Public Sub AllowFreeTime()
         mvarIsFreeTimeAllowed = False
-        If GGlobal.UI.CurrentMode = GBasic.GDeclaration.ECurrentMode.EnterpriseMode Then
+        If GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
             If GGlobal.UI.Cashier.Allow("SSFreeTimeSpecialOp") Then
                 If GGlobal.SMClient.IsClientAllowed Then
                     mvarIsFreeTimeAllowed = True

@@ -73,7 +73,7 @@ Friend Class GSMMagCard
         AllowMagCard = False
         ' Card use is offered only in tempo sale mode, and also needs the SSMoneticCard right and
         ' a connected client service.
-        If UI.CurrentMode = GDeclaration.EMode.EModeTempoSale Then
+        If UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
             If InitMagCard() Then
                 If UI.Cashier.Allow("SSMoneticCard") Then
                     GGCLientGGCGlobal_definst.GGC.Init(False, "GUISale")
@@ -182,7 +182,7 @@ Friend Class GSMMagCard
     End Function
 
     ''' <summary>
-    ''' Values are message numbers looked up under ESaleMessage.EMonetique, starting at 1. Inserting
+    ''' Values are message numbers looked up under EUISaleDomain.EUISDMagCard, starting at 1. Inserting
     ''' or reordering members changes which message is shown.
     ''' </summary>
     Private Enum Label
@@ -230,7 +230,7 @@ Friend Class GSMMagCard
                     CheckDiscountAmount(CreditAmount)
                     GCardGCGlobal_definst.GC.MPrivateCard.Card.Update(newduration, quantity, CreditAmount, SOperation.StartValidityDate.Value)
                 End If
-                frmSale.DefInstance.SetStatusBarText(MMessage.FindMessage(ESaleMessage.EMonetique, Label.EWritingCard))
+                frmSale.DefInstance.SetStatusBarText(MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EWritingCard))
                 ' WriteCardWithRetry returns only after a successful write, so the sale screen
                 ' waits here until the card is written.
                 WriteCardWithRetry()
@@ -256,7 +256,7 @@ Friend Class GSMMagCard
             Success = GCardGCGlobal_definst.GC.MPrivateCard.WriteCard((CType(GCardGCGlobal_definst.GC.MPrivateCard.Card, GCardCard).CardNumber))
             frmSale.DefInstance.Cursor = System.Windows.Forms.Cursors.Default
             If Not Success Then
-                MsgBox(GCardGCGlobal_definst.GC.Error.message.Message, MsgBoxStyle.Exclamation, MMessage.FindMessage(ESaleMessage.EMonetique, Label.EWriteErrorTitle) & "  " & CType(GCardGCGlobal_definst.GC.MPrivateCard.Card, GCardCard).CardNumber)
+                MsgBox(GCardGCGlobal_definst.GC.Error.message.Message, MsgBoxStyle.Exclamation, MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EWriteErrorTitle) & "  " & CType(GCardGCGlobal_definst.GC.MPrivateCard.Card, GCardCard).CardNumber)
             End If
         Loop While Not Success
     End Sub
@@ -379,7 +379,7 @@ Friend Class GSMMagCard
                 ' reset, before asking for the next card.
                 WriteCard(SOperation, SOperation.TransactionCode, True)
                 ' Cancelling returns the screen to a normal sale without reading a new card.
-                If MsgBox(MMessage.FindMessage(ESaleMessage.EMonetique, Label.ETakeOldCardAndPutNewCard), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, MMessage.FindMessage(ESaleMessage.EMonetique, Label.EMonétique)) <> MsgBoxResult.Ok Then
+                If MsgBox(MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.ETakeOldCardAndPutNewCard), MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EMonétique)) <> MsgBoxResult.Ok Then
                     frmSale.DefInstance.UpdateSOperationTransaction(True)
                     frmSale.DefInstance.UpdateOperationType(GSale.GDeclaration.EOperation.EOperationNormalSale)
                     frmSale.DefInstance.SetFocusOperationType()
@@ -410,7 +410,7 @@ Friend Class GSMMagCard
             ' Sale operation authorized in case of debit card not to disturbed ticket not present and debit .
             bClientRequired = GSaleGSLGlobal_definst.GSL.FindLastOperation(LastOperation) AndAlso LastOperation.OperationType = GSale.GDeclaration.EOperation.EOperationPayOnAccount
 
-            frmSale.DefInstance.SetStatusBarText(MMessage.FindMessage(ESaleMessage.EMonetique, Label.EWaitCard))
+            frmSale.DefInstance.SetStatusBarText(MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EWaitCard))
             ReturnOK = GCardGCGlobal_definst.GC.MPrivateCard.ShowMonetiqueCard(CardSystem, ValiditySchedule, UI.CashDesk.Code, UI.CashDeskModel.Code, frmSale.DefInstance, CreditTicketCode.Value, CreditAmount.Value, False, bClientRequired, GGlobal.SConfig.Change, SOperation.ContractCustomerCode.Value, "", True, GDevice.GDeclaration.EPaperSource.EPaperSourceAuto)
             frmSale.DefInstance.Refresh()
             frmSale.DefInstance.SetStatusBarText("")
@@ -421,7 +421,7 @@ Friend Class GSMMagCard
                 enough = AddCreditOperation(SOperation, CreditTicketCode, CreditAmount)
                 ' Reloads repeat until the user answers No. Each pass clears the amount and code
                 ' before reading again.
-                Do Until GMessageBox.Question(MMessage.FindMessage(ESaleMessage.EMonetique, Label.EContinueReload), MMessage.FindMessage(ESaleMessage.EMonetique, Label.EContinueReloadTitle)) = MsgBoxResult.No
+                Do Until GMessageBox.Question(MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EContinueReload), MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EContinueReloadTitle)) = MsgBoxResult.No
                     CreditAmount.Value = 0
                     CreditTicketCode.Value = ""
                     ReturnOK = GCardGCGlobal_definst.GC.MPrivateCard.showMonetiqueCard(CardSystem, ValiditySchedule, UI.CashDesk.Code, UI.CashDeskModel.Code, frmSale.DefInstance, CreditTicketCode.Value, CreditAmount.Value, True, bClientRequired, GGlobal.SConfig.Change, SOperation.ContractCustomerCode.Value, "", True, GDevice.GDeclaration.EPaperSource.EPaperSourceAuto)
@@ -460,7 +460,7 @@ Friend Class GSMMagCard
                     If Not GCardGCGlobal_definst.GC.Error.Info = "" Then
                         strError = strError & " : " & GCardGCGlobal_definst.GC.Error.Info
                     End If
-                    GUI.GMessageBox.Exclamation(strError, GGlobal.MMessage.FindMessage(ESaleMessage.EMonetique, Label.EReadErrorTitle))
+                    GUI.GMessageBox.Exclamation(strError, GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EReadErrorTitle))
                 End If
                 EjectCard(False)
             End If
@@ -629,7 +629,7 @@ PASDUREE:
                             SOperation.DiscountRate.Value = MagCardDiscountRate
                         Else
                             If bInit Then
-                                GMessageBox.Exclamation(MMessage.FindMessage(ESaleMessage.EMonetique, Label.EMaxDiscount), MMessage.FindMessage(ESaleMessage.EMonetique, Label.EMonétique))
+                                GMessageBox.Exclamation(MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EMaxDiscount), MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.EMonétique))
                             End If
                             ' On a cancel line Quantity is negative and NewAmount falls below
                             ' MagCardAmount. The sign flip keeps the per-unit discount positive.
@@ -844,8 +844,8 @@ PASDUREE:
             GSaleGSLGlobal_definst.GSL.CalculateAmount(SOperation.TransactionCode, GDataGDGlobal_definst.GD.MainCurrency, GDataGDGlobal_definst.GD.SecondCurrency, PreviousAmount, PreviousCurrencyAmount)
             If PreviousAmount + SOperation.Amount.Value > MaxDebitAmount Then
                 Dim Title, MsgError As String
-                Title = MMessage.FindMessage(ESaleMessage.EMonetique, Label.ENotEnoughMoneyTitle)
-                MsgError = MMessage.FindMessage(ESaleMessage.EMonetique, Label.ENotEnoughMoney)
+                Title = MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.ENotEnoughMoneyTitle)
+                MsgError = MMessage.FindMessage(EUISaleDomain.EUISDMagCard, Label.ENotEnoughMoney)
                 GUI.GMessageBox.Exclamation(MsgError, Title)
                 OKDebitMagCard = False
             End If

@@ -593,7 +593,7 @@ Friend Class GSMOrder
                     LocalSOperation.MainInternalRef = IIf(LocalSOOrder.MainInternalRef = 0, 0, InternalRefMain)
                     LocalSOperation.OperationType = IIf(LocalSOOrder.MainInternalRef = 0, EOperation.EOTTicketSale, EOperation.EOTDistributeDeposit)
                     If LocalSOperation.MainInternalRef = 0 Then InternalRefMain = LocalSOperation.InternalRef
-                    LocalResult=MGUISale.AddNewUpdateSOperation(LocalSOperation, EAddNewUpdateSOperation.EAddNewMode)
+                    LocalResult=MGUISale.AddNewUpdateSOperation(LocalSOperation, EAddNewUpdateSOperation.EAddNewMode, False)
                 End If
                 If LocalResult =True Then LocalResult =CopyMoreInfoOrderToSale(LocalSOOrder, LocalSOperation)
                 ContinueSOOrder = GGC.Order.FindNextSOOrder(LocalSOOrder)

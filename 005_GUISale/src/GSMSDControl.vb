@@ -120,7 +120,7 @@ Friend Class GSMSDControl
         Else
             SupportMedias = GData.GPrintSupport.GetSupports(GDevice.GDeclaration.SupportTypeEnum.EKeycard)
             SourceCard = frmSupport.SelectSupport(MMessage.FindMessage(45, EGSMSDControl.MediumForRecycling), _
-                                               SupportMedias, MGUISale.DefaultExternalContactlessSupport())
+                                               SupportMedias, MGUISale.DefaultExternalContactlessSupport)
             If SourceCard Is Nothing Then
                 Exit Sub
             End If

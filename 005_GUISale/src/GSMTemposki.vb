@@ -47,7 +47,7 @@ Friend Class GSMTemposki
         ' fetches the ticket again.
         DebitTicketCode.Value = ""
         DebitTicketUsage = 0
-        If GGlobal.UI.CurrentMode <> GDeclaration.EUIMode.EUIModeATS Then
+        If GGlobal.UI.CurrentMode <> GDeclaration.EUISaleMode.EUISMSale Then
             Return False
         End If
         If GGlobal.SMMagCard.InitMagCard() Then

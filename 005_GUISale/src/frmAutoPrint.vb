@@ -42,14 +42,14 @@ Friend Class frmAutoPrint
     Dim OperationTypeList As GCollectionInteger
 	
 	Private Sub LoadMessage()
-        formCaption = VB.IIf(WindowTitle = "", GGlobal.MMessage.FindMessage(EGGAMFormMessage.EGGAMAutoPrintForm, EfrmAutoPrint.ETitle), WindowTitle)
+        formCaption = VB.IIf(WindowTitle = "", GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmAutoPrint, EfrmAutoPrint.ETitle), WindowTitle)
         Me.Text = formCaption
-        Me.cmdStop.Text = GGlobal.MMessage.FindMessage(EGGAMFormMessage.EGGAMAutoPrintForm, EfrmAutoPrint.EcmdStop)
+        Me.cmdStop.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmAutoPrint, EfrmAutoPrint.EcmdStop)
 
-        msgStopping = GGlobal.MMessage.FindMessage(EGGAMFormMessage.EGGAMAutoPrintForm, EfrmAutoPrint.EmsgStopping)
-        msgWaitPlease = GGlobal.MMessage.FindMessage(EGGAMFormMessage.EGGAMAutoPrintForm, EfrmAutoPrint.EmsgWaitPlease)
-        msgWorking = GGlobal.MMessage.FindMessage(EGGAMFormMessage.EGGAMAutoPrintForm, EfrmAutoPrint.EmsgWorking)
-        msgWaiting = GGlobal.MMessage.FindMessage(EGGAMFormMessage.EGGAMAutoPrintForm, EfrmAutoPrint.EmsgWaiting)
+        msgStopping = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmAutoPrint, EfrmAutoPrint.EmsgStopping)
+        msgWaitPlease = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmAutoPrint, EfrmAutoPrint.EmsgWaitPlease)
+        msgWorking = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmAutoPrint, EfrmAutoPrint.EmsgWorking)
+        msgWaiting = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmAutoPrint, EfrmAutoPrint.EmsgWaiting)
     End Sub
 
 
@@ -282,7 +282,7 @@ Friend Class frmAutoPrint
                 End If
 
                 'Check if print ticket is possible
-	            If LocalSOperation.NumberOfPrinted <> EPrintTicketDone.EPrTDFailed Then
+	            If LocalSOperation.NumberOfPrinted <> -2 Then
 
                     If frmSale.DefInstance.ChooseSupport(LocalSOperation, SupportCode, False, False, False, Nothing, Nothing, True) Then
                         GGlobal.MGUISale.EditTicket(LocalSOperation, "", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)

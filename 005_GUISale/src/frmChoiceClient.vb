@@ -145,9 +145,9 @@ Partial Friend Class frmChoiceClient
 
 #Region "Load message"
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(frmXLabel.DCommande_Renamed, ELabel.ETitle) & " ..."
-        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(frmXLabel.DCommande_Renamed, ELabel.ELcmdOK)
-        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(frmXLabel.DCommande_Renamed, ELabel.ELcmdCancel)
+        Me.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmChoiceClient, ELabel.ETitle) & " ..."
+        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmChoiceClient, ELabel.ELcmdOK)
+        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmChoiceClient, ELabel.ELcmdCancel)
     End Sub
 #End Region
 

@@ -334,7 +334,7 @@ Partial Friend Class frmConfig
                 If mOneTapeFound Then
                     mOneTapeFound = False
                     mStartConfigNumTape = NbFF
-                    NumEnr = GGlobal.MMessage.FindFirstMessage(ETypeMessage.TYPE_MESSAGE_TAPE, MMessage)
+                    NumEnr = GGlobal.MMessage.FindFirstMessage(EUISaleDomain.EUISDListTapeOther, MMessage)
                 Else
                     NumEnr = GGlobal.MMessage.FindNextMessage(MMessage)
                 End If
@@ -466,82 +466,82 @@ Partial Friend Class frmConfig
         ' A cash desk model takes precedence over a cash desk for the title. Deleting is offered
         ' only for those two; the user-level configuration cannot be deleted.
         If GGlobal.SConfig.CashDeskModel Then
-            Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EmnuTitle3) & " - " & GGlobal.UI.CashDeskModel.Code.Value
+            Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EmnuTitle3) & " - " & GGlobal.UI.CashDeskModel.Code.Value
             cmdDelete.Enabled = True
         ElseIf GGlobal.SConfig.CashDesk Then
-            Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EmnuTitle1) & " - " & GGlobal.UI.Cashier.Code.Value
+            Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EmnuTitle1) & " - " & GGlobal.UI.Cashier.Code.Value
             cmdDelete.Enabled = True
         Else
-            Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EmnuTitle2)
+            Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EmnuTitle2)
             cmdDelete.Enabled = False
         End If
         'Load SSTabConfig
-        SSTabConfig.TabPages(0).Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ETab0)
-        SSTabConfig.TabPages(1).Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ETab1)
-        SSTabConfig.TabPages(2).Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ETab2)
-        SSTabConfig.TabPages(3).Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ETab3)
+        SSTabConfig.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ETab0)
+        SSTabConfig.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ETab1)
+        SSTabConfig.TabPages(2).Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ETab2)
+        SSTabConfig.TabPages(3).Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ETab3)
 
         ' Affectation des libéllés ÉTAPE 1
-        fraPrint.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EPrint)
-        fraDisplay.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EDisplay)
-        fraDefault.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EDefault)
-        fraValidity.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EValidity)
-        fraRepayment.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ERepayment)
-        chkValidity.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EValid)
-        chkAuFilDeLEau.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EAuFilDeLEau)
-        chkAuto.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EAUTO)
-        ChkInvoicing.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkInvoicing)
-        lblPos.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EPos)
-        optHigh.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EHigh)
-        optLow.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ELow)
-        lblNbTrans.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ENbTrans)
-        chkCA.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ECA)
-        chkLinkTicket.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ELinkTicket)
-        chkFolder.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkFolder)
-        lblTicketQuantity.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ETicketQuantity)
-        lblUnit.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EUnit)
-        lblPriceGroup.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EPriceGroup)
-        lblListTape.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EListTape)
-        lblNewTape.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ENewTape)
+        fraPrint.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EPrint)
+        fraDisplay.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EDisplay)
+        fraDefault.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EDefault)
+        fraValidity.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EValidity)
+        fraRepayment.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ERepayment)
+        chkValidity.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EValid)
+        chkAuFilDeLEau.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EAuFilDeLEau)
+        chkAuto.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EAUTO)
+        ChkInvoicing.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkInvoicing)
+        lblPos.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EPos)
+        optHigh.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EHigh)
+        optLow.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ELow)
+        lblNbTrans.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ENbTrans)
+        chkCA.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ECA)
+        chkLinkTicket.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ELinkTicket)
+        chkFolder.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkFolder)
+        lblTicketQuantity.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ETicketQuantity)
+        lblUnit.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EUnit)
+        lblPriceGroup.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EPriceGroup)
+        lblListTape.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EListTape)
+        lblNewTape.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ENewTape)
 
         ' Affectation des libéllés étape 2 (Clavier)
-        cmdSave.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EmnuSave)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EmnuCancel)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EmnuDelete)
-        lblCompany.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ECompany)
-        lblContractCustomer.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ElblContractCustomer)
+        cmdSave.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EmnuSave)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EmnuCancel)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EmnuDelete)
+        lblCompany.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ECompany)
+        lblContractCustomer.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ElblContractCustomer)
 
         ' Affectation des libéllés d'une caisse
-        fraTomorrow.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EfraTomorrow)
-        lblFrom.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ElblFrom)
-        lblHour.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ElblHour)
-        ChkReturn.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkReturn)
+        fraTomorrow.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EfraTomorrow)
+        lblFrom.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ElblFrom)
+        lblHour.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ElblHour)
+        ChkReturn.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkReturn)
 
         'Invoicing - chkInvoicingPrintDirect & LblInvoicingCopies
-        fraInvoicing.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EfraInvoicing)
-        lblInvoicingQuality.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ElblInvoicingSizeQuality)
-        chkInvoicingPrintDirect.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkInvoicingPrintDirect)
-        lblInvoicingCopies.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ElblInvoicingCopies)
-        chkInvoicingWithKCNum.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkInvoicingWithKCNum)
+        fraInvoicing.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EfraInvoicing)
+        lblInvoicingQuality.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ElblInvoicingSizeQuality)
+        chkInvoicingPrintDirect.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkInvoicingPrintDirect)
+        lblInvoicingCopies.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ElblInvoicingCopies)
+        chkInvoicingWithKCNum.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkInvoicingWithKCNum)
 
-        cboIQuality.Items.Add(GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EA4NormalQuality))
-        cboIQuality.Items.Add(GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ESmallSize))
+        cboIQuality.Items.Add(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EA4NormalQuality))
+        cboIQuality.Items.Add(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ESmallSize))
 
-        fraCancel.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EfraCancel)
-        lblTime.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ElblTime)
-        fraCutKeyDisplay.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ECutKeyDisplay)
-        optCode.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EoptCode)
-        optLabel.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EoptLabel)
-        fraTransChange.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EfraTransChange)
-        chkChange.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkChange)
-        chkAllowUpdateClient.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkAllowUpdateClient)
-        chkAllowCreateClient.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkAllowCreateClient)
-        optOneOperation.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EOneOperation)
-        optSeveralOperation.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.ESeveralOperation)
-        chkDeposit.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkDeposit)
-        chkChoiceSupport.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkChoiceSupport)
-        chkDuplicataAfterTickets.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkDuplicataAfterTickets)
-        chkCancelLinkTicketWithMainTicket.Text = GGlobal.MMessage.FindMessage(ETypeMessage.TYPE_MESSAGE_LABEL, ELabel.EchkCancelLinkTicketWithMainTicket)
+        fraCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EfraCancel)
+        lblTime.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ElblTime)
+        fraCutKeyDisplay.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ECutKeyDisplay)
+        optCode.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EoptCode)
+        optLabel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EoptLabel)
+        fraTransChange.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EfraTransChange)
+        chkChange.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkChange)
+        chkAllowUpdateClient.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkAllowUpdateClient)
+        chkAllowCreateClient.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkAllowCreateClient)
+        optOneOperation.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EOneOperation)
+        optSeveralOperation.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.ESeveralOperation)
+        chkDeposit.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkDeposit)
+        chkChoiceSupport.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkChoiceSupport)
+        chkDuplicataAfterTickets.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkDuplicataAfterTickets)
+        chkCancelLinkTicketWithMainTicket.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDConfig, ELabel.EchkCancelLinkTicketWithMainTicket)
 
     End Sub
 

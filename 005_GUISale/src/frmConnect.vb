@@ -176,14 +176,14 @@ DoOKCreateCashStateError:
                             End If
                         Else
                             If Not GGlobal.UI.CashDesk.Sale.Value Then
-                                UpgradeSupport.GDataGDGlobal_definst.GD.Error.message.Message = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ENoSaleCashDesk)
+                                UpgradeSupport.GDataGDGlobal_definst.GD.Error.message.Message = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ENoSaleCashDesk)
                                 UpgradeSupport.GDataGDGlobal_definst.GD.Error.Info = UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.CashDeskCode.Value
                                 GoTo LocalErr
                             End If
                         End If
                         ' The SSale right is required for every cashier, admins included.
                         If Not GGlobal.UI.Cashier.Allow("SSale") Then
-                            UpgradeSupport.GDataGDGlobal_definst.GD.Error.message.Message = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ENoSalePrivilege)
+                            UpgradeSupport.GDataGDGlobal_definst.GD.Error.message.Message = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ENoSalePrivilege)
                             UpgradeSupport.GDataGDGlobal_definst.GD.Error.Info = UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.UserCode.Value
                             GoTo LocalErr
                         End If
@@ -227,8 +227,8 @@ DoOKCreateCashStateError:
                         ' The comparison ignores case and surrounding blanks.
                         If VB.UCase(VB.Trim(UpgradeSupport.GBasicGBGlobal_definst.GB.GPath)) = VB.UCase(VB.Trim(UpgradeSupport.GBasicGBGlobal_definst.GB.GCurrentPath)) Then
                             If Not GGlobal.SCashDesk.CheckAgainstPiracy Then
-                                Dim sMsg As String = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECheckAgainstPiracy)
-                                Dim sTitle As String = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECheckAgainstPiracyTitle)
+                                Dim sMsg As String = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECheckAgainstPiracy)
+                                Dim sTitle As String = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECheckAgainstPiracyTitle)
                                 Call GUI.GMessageBox.Exclamation(sMsg, sTitle)
                                 End
                             End If
@@ -290,7 +290,7 @@ LocalErr:
         Me.Text = UpgradeSupport.GGPLApplication_definst.GetApplicationTitle(GPLApplication.ApplicationEnum.ApplicationWKstationConnect)
         If m_mode = EShowConnect.EConnectCreateCashState Then
             dt = New GBasic.GBDate(m_dtCreate)
-            Me.Text = Me.Text & " : " & GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECreateEmptyCashState) & " : " & dt.DateFormatString()
+            Me.Text = Me.Text & " : " & GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECreateEmptyCashState) & " : " & dt.DateFormatString()
         End If
         Me.Icon = UpgradeSupport.GGPLApplication_definst.GetApplicationIcon(GPLApplication.ApplicationEnum.ApplicationWKstationConnect)
         GGlobal.OpenAdj = False
@@ -320,15 +320,15 @@ LocalErr:
     ''' Captions come from the message table, so the texts set in the designer are replaced at load.
     ''' </summary>
     Private Sub LoadMessage()
-        lblCompany.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECompany)
-        fraCashdeskModel.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.EfraCashdeskModel)
-        lblCashDeskModelCode.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECashDeskModelCode)
-        lblPassSalePoint.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECashdeskModelPassword)
-        fraUser.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.EfraUser)
-        lblUserCode.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.EUserCode)
-        lblPassword.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.EUserPassword)
-        cmdOK.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.EOK)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(CType(EMessage.MEConnect, Integer), ELabel.ECancel)
+        lblCompany.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECompany)
+        fraCashdeskModel.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.EfraCashdeskModel)
+        lblCashDeskModelCode.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECashDeskModelCode)
+        lblPassSalePoint.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECashdeskModelPassword)
+        fraUser.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.EfraUser)
+        lblUserCode.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.EUserCode)
+        lblPassword.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.EUserPassword)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.EOK)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(CType(MyDomain, Integer), ELabel.ECancel)
     End Sub
 
     ''' <summary>

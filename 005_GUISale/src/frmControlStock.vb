@@ -58,9 +58,9 @@ Friend Class frmControlStock
     Public bShowfrmStock As Boolean
 
     Private Sub loadMessage()
-        Text = GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.ETitle)
-        cmdIgnore.Text = GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EcmdIgnore)
-        cmdModify.Text = GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EcmdModif)
+        Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.ETitle)
+        cmdIgnore.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EcmdIgnore)
+        cmdModify.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EcmdModif)
     End Sub
 
     Private Sub cmdIgnore_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdIgnore.Click
@@ -82,12 +82,12 @@ Friend Class frmControlStock
         Dim i As Short
         Dim str As String
 
-        str = FormatString(GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EPaperCode), TAB_CODE, True, NBSPC)
-        str = str & FormatString(GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EPaperLabel), TAB_LABEl, True, NBSPC)
-        str = str & FormatString(GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EQtyStock), TAB_QTY_STOCK, False, NBSPC)
-        str = str & FormatString(GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EQtyPrint), TAB_QTY_PRINT, False, NBSPC)
-        str = str & FormatString(GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EQtyNPrint), TAB_QTY_NPRINT, False, NBSPC)
-        str = str & FormatString(GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoControlStock, ELabel.EQtyLost), TAB_QTY_LOST, False)
+        str = FormatString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EPaperCode), TAB_CODE, True, NBSPC)
+        str = str & FormatString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EPaperLabel), TAB_LABEl, True, NBSPC)
+        str = str & FormatString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EQtyStock), TAB_QTY_STOCK, False, NBSPC)
+        str = str & FormatString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EQtyPrint), TAB_QTY_PRINT, False, NBSPC)
+        str = str & FormatString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EQtyNPrint), TAB_QTY_NPRINT, False, NBSPC)
+        str = str & FormatString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDControlStock, ELabel.EQtyLost), TAB_QTY_LOST, False)
         ' 103 matches the total row width computed from the column constants.
         str = str & vbCrLf & New String("-"c, 103) & vbCrLf
 
@@ -198,7 +198,7 @@ Friend Class frmControlStock
             " FROM SSaleSupport as SS, SOperation as SO" & _
             " WHERE SO.CompanyCode" & GGlobal.UI.CompanyCode.VBtoSQLEgal & _
             " AND SO.SCashState_InternalRef" & UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.InternalRef.VBtoSQLEgal & _
-            " AND SO.OperationType" & " IN (" & GDeclaration.EOperationType.EOTImpression & "," & GDeclaration.EOperationType.EOTBrand & ")" & _
+            " AND SO.OperationType" & " IN (" & GSale.GDeclaration.EOperation.EOPSale & "," & GSale.GDeclaration.EOperation.EOPSaleNotCounted & ")" & _
             " AND SS.CompanyCode=SO.CompanyCode" & _
             " AND SS.SCashState_InternalRef=SO.SCashState_InternalRef" & _
             " AND SS.SOperation_InternalRef=SO.InternalRef" & _

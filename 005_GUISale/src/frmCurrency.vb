@@ -16,7 +16,7 @@ Friend Class frmCurrency
 	' Load a message for this Form
 	'=============================================================
 	Private Sub loadMessage()
-		Text = GGlobal.MMessage.FindMessage(GDeclaration.ERecordMenu.ECdecoCurrency, EELabel.EfrmCurrency)
+		Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDCurrency, EELabel.EfrmCurrency)
         With UpgradeSupport.GUIGUIGlobal_definst.GU.Translator
             Me.cmdOK.Text = .GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGOk)
             Me.cmdCancel.Text = .GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGCancel)

@@ -95,7 +95,7 @@ Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs 
             ' Retry reconnects first if the connection dropped, then runs the check again. Cancel
             ' closes the form and jumps to Fin, which skips the in-use message but still restores
             ' the cursor.
-            If MsgBox(UpgradeSupport.GSaleGSLGlobal_definst.GSL.Error.message.Message, MsgBoxStyle.RetryCancel, GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EControlTitle) & " " & frmSale.DefInstance.MoreInfo.Label.Value) = MsgBoxResult.Retry Then
+            If MsgBox(UpgradeSupport.GSaleGSLGlobal_definst.GSL.Error.message.Message, MsgBoxStyle.RetryCancel, GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EControlTitle) & " " & frmSale.DefInstance.MoreInfo.Label.Value) = MsgBoxResult.Retry Then
                 If Not UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsConnected Then
                     UpgradeSupport.GSaleGSLGlobal_definst.GSL.Reconnect()
                 End If
@@ -110,7 +110,7 @@ Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs 
         ' The value is taken by something else, so the dialog stays open and the cashier can
         ' choose another one.
         If bInUse Then
-            GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EControlNotOK), GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EControlTitle) & " " & frmSale.DefInstance.MoreInfo.Label.Value)
+            GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EControlNotOK), GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EControlTitle) & " " & frmSale.DefInstance.MoreInfo.Label.Value)
         Else
             frmSale.DefInstance.AllMoreInfo = False
 
@@ -252,7 +252,7 @@ Fin:
                     Req = " SELECT LTRIM(rtrim(PT.Code)) AS tCode, PT.Code+' '+PT.Label AS CodeLabel"
                     Req = Req & " FROM PeriodType AS PT, Period AS P"
                     Req = Req & " WHERE PT.CompanyCode" & frmSale.DefInstance.MoreInfo.CompanyCode.VBtoSQLEgal
-                    Req = Req & " AND PT.Calendar_Type=" & EPeriodCalendarType.CalendarVersion2
+                    Req = Req & " AND PT.Calendar_Type=" & GData.GDeclaration.ECalendarType.Session
                     Req = Req & " AND PT.Calendar_Code" & frmSale.DefInstance.MoreInfo.InfoListCode.VBtoSQLEgal
                     Req = Req & " AND P.CompanyCode = PT.CompanyCode"
                     Req = Req & " AND P.Calendar_Type = PT.Calendar_Type"
@@ -266,7 +266,7 @@ Fin:
                     ReqOnePeriod = " SELECT LTRIM(rtrim(PT.Code)) AS tCode, P.StartDate AS StartDate"
                     ReqOnePeriod = ReqOnePeriod & " FROM PeriodType AS PT, Period AS P"
                     ReqOnePeriod = ReqOnePeriod & " WHERE PT.CompanyCode" & frmSale.DefInstance.MoreInfo.CompanyCode.VBtoSQLEgal
-                    ReqOnePeriod = ReqOnePeriod & " AND PT.Calendar_Type=" & EPeriodCalendarType.CalendarVersion2
+                    ReqOnePeriod = ReqOnePeriod & " AND PT.Calendar_Type=" & GData.GDeclaration.ECalendarType.Session
                     ReqOnePeriod = ReqOnePeriod & " AND PT.Calendar_Code" & frmSale.DefInstance.MoreInfo.InfoListCode.VBtoSQLEgal
                     ReqOnePeriod = ReqOnePeriod & " AND P.CompanyCode = PT.CompanyCode"
                     ReqOnePeriod = ReqOnePeriod & " AND P.Calendar_Type = PT.Calendar_Type"
@@ -444,10 +444,10 @@ Fin:
 
 
 	Private Sub LoadMessage()
-		cmdOk.Text = GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EmnuOk)
-		cmdAllOK.Text = GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EmnuAllOK)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EmnuCancel)
-		cmdCancelOperation.Text = GGlobal.MMessage.FindMessage(ModuleMessage.EModMessage.GUISale, ELabel.EcmdCancelOperation)
+		cmdOk.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EmnuOk)
+		cmdAllOK.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EmnuAllOK)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EmnuCancel)
+		cmdCancelOperation.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDMoreInfo, ELabel.EcmdCancelOperation)
 	End Sub
 	
 	

@@ -286,8 +286,8 @@ Partial Friend Class frmSale
                 End If
 
                 ' The add commands are enabled only once a price has been set.
-                MTape.SetEnabled(ENumPad.ENPRegister, "CTRLENTER", True)
-                MTape.SetEnabled(ENumPad.ENPRegister, "ENTER", True)
+                MTape.SetEnabled(GTape.ETape.ETTape, "CTRLENTER", True)
+                MTape.SetEnabled(GTape.ETape.ETTape, "ENTER", True)
                 cmdAdd.Enabled = True
             End If
         Else

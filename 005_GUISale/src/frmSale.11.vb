@@ -177,7 +177,7 @@ Partial Friend Class frmSale
 
         GGlobal.SMOrder.ReShowOrderList()
     End Sub
-    Public Sub UpdateOperationType(ByRef NewValue As GSale.GDeclaration.EOperation, ByVal bRefresh As Boolean)
+    Public Sub UpdateOperationType(ByRef NewValue As GSale.GDeclaration.EOperation, Optional ByVal bRefresh As Boolean = True)
         Dim i As Short
         Dim iFrame As Integer
         Dim SOperationNext As New GSOperation

@@ -606,13 +606,13 @@ Partial Friend Class frmSale
         SetClient(CautionSOpe)
         SetOrder(CautionSOpe)
 
-        If MGUISale.AddNewUpdateSOperation(CautionSOpe, GDeclaration.EAddNewUpdateSOperation.EAddNewMode) = False Then
+        If MGUISale.AddNewUpdateSOperation(CautionSOpe, GDeclaration.EAddNewUpdateSOperation.EAddNewMode, False) = False Then
             AddCaution = False
             Exit Function
         End If
         ' At this point the deposit operation is already added, so returning False does not
         ' remove it.
-        If SMClient.AddMoreInfoLoyaltyCard(CautionSOpe) = False Then
+        If SMClient.AddMoreInfoLoyaltyCard(CautionSOpe, False) = False Then
             Return False
         End If
         Return True

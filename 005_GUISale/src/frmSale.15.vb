@@ -191,9 +191,9 @@ Partial Friend Class frmSale
         ' The sign of the total picks the frame caption (message 8 or 9). The amount labels always
         ' show the magnitude.
         If TotalAmount >= 0 Then
-            fraPayed.Text = GGlobal.MMessage.FindMessage(eMessage.eSale, 8)
+            fraPayed.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSale, 8)
         Else
-            fraPayed.Text = GGlobal.MMessage.FindMessage(eMessage.eSale, 9)
+            fraPayed.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSale, 9)
         End If
 
         lblTotalAmount.Text = GDataGDGlobal_definst.GD.MainCurrency.FormatCurr((System.Math.Abs(TotalAmount)))
@@ -354,7 +354,7 @@ Partial Friend Class frmSale
         ' The question is asked only above the configured ticket quantity. Any answer except No
         ' counts as confirmation.
         If GGlobal.SOperation.Quantity > GGlobal.SConfig.TicketQuantity Then
-            Rep = GUI.GMessageBox.Question(GGlobal.MMessage.FindMessage(eMessage.eSale, 12), GGlobal.MMessage.FindMessage(eMessage.eSale, 13))
+            Rep = GUI.GMessageBox.Question(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSale, 12), GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSale, 13))
             ' On No, focus goes back to the quantity so the cashier can correct it.
             If Rep = GUI.GDeclaration.EAction.eNo Then
                 GUIGUIGlobal_definst.GU.SetFocus(mskQuantity)

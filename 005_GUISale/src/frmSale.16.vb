@@ -642,7 +642,7 @@ Partial Friend Class frmSale
                 Else
                     MyViewSupport = MGUISale.DefaultViewSupport
                 End If
-                SMSDControl.ViewSupport(MyViewSupport)
+                SMSDControl.ViewSupport(MyViewSupport, Nothing)
             End If
 
             MGUISale.ReActivateTimer()

@@ -359,7 +359,7 @@ Partial Friend Class frmSale
             End If
             mnuConnectSuper.Checked = True
             ' Needs UI.SuperCashier set once ShowConnect returns True.
-            Me.Text = NormalFormTitle & " - " & MMessage.FindMessage(EUISaleMessageKey.EfrmSale, 130) & ": " & UI.SuperCashier.Name.Value
+            Me.Text = NormalFormTitle & " - " & MMessage.FindMessage(EUISaleDomain.EUISDSale, 130) & ": " & UI.SuperCashier.Name.Value
         End If
 
         ' Runs after both login and logout, so the cancel right is recomputed either way.
@@ -416,8 +416,8 @@ Partial Friend Class frmSale
 
                 If (Not UI.Cashier.Allow("SSValidityDateOutOfSeason")) Then
                     If (Not UI.CurrentMode = EUISaleMode.EUISMadj) Then
-                        Message = MMessage.FindMessage(EUISaleMessageKey.EMessageBox, EMsgBox.EMBStartValidityDateInf)
-                        Title = MMessage.FindMessage(EUISaleMessageKey.EMessageBox, EMsgBox.EMBStartValidityDateTitle)
+                        Message = MMessage.FindMessage(EUISaleDomain.EUISDMsgBox, EMsgBox.EMBStartValidityDateInf)
+                        Title = MMessage.FindMessage(EUISaleDomain.EUISDMsgBox, EMsgBox.EMBStartValidityDateTitle)
                         GUI.GMessageBox.Exclamation(Message, Title)
                         mskStartValidityDate.Text = SOperation.StartValidityDate.DateFormatString
                         Exit Sub
@@ -427,8 +427,8 @@ Partial Friend Class frmSale
                 ' Past the season end, no cashier right overrides the check; only adjustment mode
                 ' does.
                 If (DateTemp.IsSupTo(GD.GDConfig.EndDate) And (Not UI.CurrentMode = EUISaleMode.EUISMadj)) Then
-                    Message = MMessage.FindMessage(EUISaleMessageKey.EMessageBox, EMsgBox.EMBStartValidityDateSup)
-                    Title = MMessage.FindMessage(EUISaleMessageKey.EMessageBox, EMsgBox.EMBStartValidityDateTitle)
+                    Message = MMessage.FindMessage(EUISaleDomain.EUISDMsgBox, EMsgBox.EMBStartValidityDateSup)
+                    Title = MMessage.FindMessage(EUISaleDomain.EUISDMsgBox, EMsgBox.EMBStartValidityDateTitle)
                     GUI.GMessageBox.Exclamation(Message, Title)
                     mskStartValidityDate.Text = SOperation.StartValidityDate.DateFormatString
                     Exit Sub
@@ -458,8 +458,8 @@ Partial Friend Class frmSale
         ' An invalid entry is not stored. Either way the field is rewritten from the stored start
         ' date, so the display always matches the operation.
         If (Not Me.StringIsDate(mskStartValidityDate.Text)) Then
-            Message = MMessage.FindMessage(EUISaleMessageKey.EMessageBox, EMsgBox.EMBExclam1)
-            Title = MMessage.FindMessage(EUISaleMessageKey.EMessageBox, EMsgBox.EMBExclam2)
+            Message = MMessage.FindMessage(EUISaleDomain.EUISDMsgBox, EMsgBox.EMBExclam1)
+            Title = MMessage.FindMessage(EUISaleDomain.EUISDMsgBox, EMsgBox.EMBExclam2)
             GUI.GMessageBox.Exclamation(Message, Title)
         Else
             SOperation.StartValidityDate.Value = mskStartValidityDate.Text
@@ -468,7 +468,7 @@ Partial Friend Class frmSale
     End Sub
 
     Private Sub cmdFamily_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFamily.Click
-        SMClient.ShowClient(DefInstance, UI.CompanyCode, , , GStockDeclaration.EStock.EFamily)
+        SMClient.ShowClient(DefInstance, UI.CompanyCode, GGCLient.GDeclaration.ECallMode.ENormalMode, , GDeclaration.EUseOfFamily.EUseOfFamilyList)
     End Sub
 #End Region
 
@@ -522,7 +522,7 @@ Partial Friend Class frmSale
             StatusPanelAccessControlServer.Visible = False
         Else
             StatusPanelAccessControlServer.Visible = True
-            StatusPanelAccessControlServer.ToolTipText = MMessage.FindMessage(EUISaleMessageKey.EfrmSale, ELabel.ToolTipServerOffline) _
+            StatusPanelAccessControlServer.ToolTipText = MMessage.FindMessage(EUISaleDomain.EUISDSale, ELabel.ToolTipServerOffline) _
             & " " & offlinelist
         End If
     End Sub

@@ -37,6 +37,8 @@ Partial Friend Class frmSale
     Private Calculate As New GUI.GCalculate
     Private SError As New GSale.GSError
     Private bComboTicketHandleChange As Boolean = True
+    Private PaymentNeverUse As Boolean
+    Private z As String
     Friend MoreInfo As New GData.GMoreInfo
     Friend Obligatory As New GBasic.GBBoolean
     Private P As New GBasic.GBDouble

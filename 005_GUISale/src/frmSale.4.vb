@@ -326,7 +326,7 @@ Partial Friend Class frmSale
                 ' for a cancellation of a CRetraining ticket.
                 GGlobal.SOperation.NumberOfPrinted = -2
                 GGlobal.SOperation.NumberOfDuplicate = -2
-                If GGlobal.UI.CurrentMode = GUIModes.EUIManagerOperational Then
+                If GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
                     If Not UpgradeSupport.GSaleGSLGlobal_definst.GSL.IsCancelOperation(GGlobal.SOperation.OperationType) Then
                         If MyTicket.Printable.Value And GGlobal.UI.PrintEnabled Then
                             GGlobal.SOperation.NumberOfPrinted = -1

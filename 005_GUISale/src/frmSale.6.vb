@@ -43,7 +43,7 @@ Partial Friend Class frmSale
 			Case "Receipt"
 				' Receipts are reprinted only in MDI mode, and never for the transaction in
 				' progress.
-				If GGlobal.UI.CurrentMode = GUIEnumWork.EuUIMode.uiMDI Then
+				If GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
 					Index = TDBGridSale.Bookmark
 					If TDBGridSale.Columns.Item(2).CellValue(Index) = GSale.GDeclaration.EOperation.VenteInit Then
 						TransactionCode = CInt(TDBGridSale.Columns.Item(1).CellText(Index))
@@ -104,7 +104,7 @@ Partial Friend Class frmSale
 					' is not the transaction in progress, and the last line on the tape is itself
 					' a header.
 					If SOperationType = GSale.GDeclaration.EOperation.VenteInit And Not GGlobal.SOperation.TransactionCode = CDbl(TDBGridSale.Columns.Item(1).CellText(CurPos)) And LastSOperation.OperationType = GSale.GDeclaration.EOperation.VenteInit Then
-						If GGlobal.UI.CurrentMode = GUIEnumWork.EuUIMode.uiMDI Then
+						If GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
 							' The False argument and the SOperation buffer are reused by
 							' FindNextSOperationFromTransaction below.
 							FirstSOperation = UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.FindFirstSOperationFromTransaction(CInt(TDBGridSale.Columns.Item(1).CellText(CurPos)), False, SOperation)
@@ -409,7 +409,7 @@ Partial Friend Class frmSale
 				End If
 			Case "Duplicate"
 				If mnuDuplicate.Enabled Then
-					If GGlobal.UI.CurrentMode = GUIEnumWork.EuUIMode.uiMDI Then
+					If GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale Then
 						CurPos = TDBGridSale.Bookmark
 						ClientCode = UpgradeSupport.GBasicGBGlobal_definst.GB.StringToDouble(TDBGridSale.Columns.Item(0).CellValue(CurPos))
 						Dim IOperation As New GSale.GSOperation

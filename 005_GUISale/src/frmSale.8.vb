@@ -49,7 +49,7 @@ Partial Friend Class frmSale
             GGlobal.ShowPaperConso(True)
 
             Dim frmAObject As New frmStopCashDesk
-            frmAObject.AccountingDate = CloseD
+            frmAObject.d = CloseD
 
             frmAObject.ShowDialog()
 

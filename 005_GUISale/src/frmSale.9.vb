@@ -106,7 +106,7 @@ Partial Friend Class frmSale
 
 #Region "Menu Help handles"
     Public Sub mnuFollowKeycard_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFollowKeycard.Click
-        SMReportControl.ShowReportControl()
+        SMReportControl.ShowReportControl(GWGSDControl.GDeclaration.EReportControlName.EFollowKeycard)
     End Sub
 
     Public Sub mnuHelpDoc_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuHelpDoc.Click
@@ -631,7 +631,7 @@ Partial Friend Class frmSale
         Else
             SOperation.TicketCompanyCode.Value = NewValue
 
-            MainRecArtContractCustomer = MakeReqContractCustomer()
+            MainRecArtContractCustomer = GSaleManager.MakeReqContractCustomer()
 
             'Rinitialisation de GComboContractCustomer
             On Error Resume Next

@@ -114,13 +114,13 @@ Friend Class frmSearchCustomer
         MyBase.Dispose()
     End Sub
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.ETitle)
-        LblCustomer.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.ECustomer)
-        LblVoucher.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.EVoucher)
-        CmdSearch.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.ESearch)
-        CmdNext.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.ENext)
-        CmdCancel.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.ECancel)
-        CmdHelp.Text = GGlobal.MMessage.FindMessage(GMMessage.ETypeMessage.EFrmSearchCustomer, ELabel.EHelp)
+        Me.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.ETitle)
+        LblCustomer.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.ECustomer)
+        LblVoucher.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.EVoucher)
+        CmdSearch.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.ESearch)
+        CmdNext.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.ENext)
+        CmdCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.ECancel)
+        CmdHelp.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchCustomer, ELabel.EHelp)
 
     End Sub
     Private Sub LoadGCombo()
@@ -156,15 +156,15 @@ Friend Class frmSearchCustomer
             tmpStr = tmpStr & " WHERE ContractCustomerCode" & Voucher.VBtoSQLEgal
             tmpStr = tmpStr & " AND Voucher IS NOT NULL"
             ' Only customer invoices and discount invoices that have an order number appear.
-            tmpStr = tmpStr & " AND (OperationType = " & CStr(GOperationSQL.ETypeOperation.EInvoiceCustomer)
-            tmpStr = tmpStr & " OR OperationType= " & CStr(GOperationSQL.ETypeOperation.EDiscountInvoiceCustomer)
+            tmpStr = tmpStr & " AND (OperationType = " & CStr(GSale.GDeclaration.EOperation.EOPAutomaticReturn)
+            tmpStr = tmpStr & " OR OperationType= " & CStr(GSale.GDeclaration.EOperation.EOPAutomaticReturnNotCounted)
             tmpStr = tmpStr & " ) "
         Else
             tmpStr = "SELECT DISTINCT Voucher AS GVoucher"
             tmpStr = tmpStr & " FROM SOperation "
             tmpStr = tmpStr & " WHERE Voucher IS NOT NULL"
-            tmpStr = tmpStr & " AND ( OperationType = " & CStr(GOperationSQL.ETypeOperation.EInvoiceCustomer)
-            tmpStr = tmpStr & " OR OperationType= " & CStr(GOperationSQL.ETypeOperation.EDiscountInvoiceCustomer)
+            tmpStr = tmpStr & " AND ( OperationType = " & CStr(GSale.GDeclaration.EOperation.EOPAutomaticReturn)
+            tmpStr = tmpStr & " OR OperationType= " & CStr(GSale.GDeclaration.EOperation.EOPAutomaticReturnNotCounted)
             tmpStr = tmpStr & " ) "
         End If
         GSaleGSLGlobal_definst.GSL.ExecuteQueryWithResult(tmpStr, Rs, NbVal)

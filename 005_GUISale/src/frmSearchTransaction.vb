@@ -10,7 +10,7 @@ Friend Class frmSearchTransaction
 	Private SearchNbr As Integer
 	Private indice As Short
 	''' <summary>
-	''' These values are message numbers in the FormID.ESearch table.
+	''' These values are message numbers in the EUISaleDomain.EUISDfrmSearchTransaction table.
 	''' </summary>
 	Private Enum EfrmSearchTransaction
 		ETitle = 0
@@ -22,13 +22,13 @@ Friend Class frmSearchTransaction
 	End Enum
 	Private Sub LoadMessage()
 
-		Text = GGlobal.MMessage.FindMessage(FormID.ESearch, EfrmSearchTransaction.ETitle)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(FormID.ESearch, EfrmSearchTransaction.EcmdCancel)
-		cmdSearch.Text = GGlobal.MMessage.FindMessage(FormID.ESearch, EfrmSearchTransaction.EcmdSearch)
-		lblTransaction.Text = GGlobal.MMessage.FindMessage(FormID.ESearch, EfrmSearchTransaction.ElblTransaction)
-		lblAmount.Text = GGlobal.MMessage.FindMessage(FormID.ESearch, EfrmSearchTransaction.ElblAmount)
+		Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmSearchTransaction, EfrmSearchTransaction.ETitle)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmSearchTransaction, EfrmSearchTransaction.EcmdCancel)
+		cmdSearch.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmSearchTransaction, EfrmSearchTransaction.EcmdSearch)
+		lblTransaction.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmSearchTransaction, EfrmSearchTransaction.ElblTransaction)
+		lblAmount.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmSearchTransaction, EfrmSearchTransaction.ElblAmount)
 
-        cmdNext.Text = GGlobal.MMessage.FindMessage(FormID.ESearch, EfrmSearchTransaction.EcmdNext)
+        cmdNext.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDfrmSearchTransaction, EfrmSearchTransaction.EcmdNext)
         ' The help caption comes from the global message table, not this form's table.
         cmdHelp.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.HLPLbl)
 

@@ -102,13 +102,13 @@ Friend Class frmSearchVoucher
     ' Load messages
     Private Sub LoadMessage()
 
-        Me.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.ETitle)
-        LblMoreInfo.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.EMoreInfo)
-        LblValue.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.EValue)
-        CmdSearch.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.ESearch)
-        CmdNext.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.ENext)
-        CmdCancel.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.ECancel)
-        CmdHelp.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_SEARCH, ELabel.EHelp)
+        Me.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.ETitle)
+        LblMoreInfo.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.EMoreInfo)
+        LblValue.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.EValue)
+        CmdSearch.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.ESearch)
+        CmdNext.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.ENext)
+        CmdCancel.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.ECancel)
+        CmdHelp.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDSearchVoucher, ELabel.EHelp)
     End Sub
 	
     Private Sub LoadGCombo()

@@ -15,8 +15,8 @@ Friend Class frmStartCashRemark
 	
 
     Private Sub loadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_STARTCASHREMARK, ELabel.ETitle)
-        CmndOK.Text = GGlobal.MMessage.FindMessage(GCardSystem.ESCIMessage.EHD_STARTCASHREMARK, ELabel.ELOK)
+        Me.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDStartCashRemark, ELabel.ETitle)
+        CmndOK.Text = GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDStartCashRemark, ELabel.ELOK)
     End Sub
 
     Private Sub CmndOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmndOK.Click

@@ -371,6 +371,12 @@ CREATE TABLE ContractPriceGroup (
     PGType INTEGER
 );
 
+-- Commercial, flight-ticket and ride contracts (GDCComm), flight-reservation contracts (GDCReservation).
+CREATE TABLE ContractComm (CompanyCode TEXT, Code TEXT, PrivilegedPriceGroup TEXT);
+CREATE TABLE ContractFlightTicket (CompanyCode TEXT, Code TEXT, PrivilegedPriceGroup TEXT);
+CREATE TABLE ContractRide (CompanyCode TEXT, Code TEXT, PrivilegedPriceGroup TEXT);
+CREATE TABLE ContractReservation (CompanyCode TEXT, Code TEXT, PriceGroup_Code TEXT);
+
 -- Bed-day contracts (GDCBedDay).
 CREATE TABLE ContractBedDay (
     CompanyCode TEXT,

@@ -77,6 +77,11 @@ Partial Public Class GGData
 
     ''' <summary>The bed-day contracts, read from the same database.</summary>
     Public ReadOnly Property GDCBedDay As New GDCBedDay.GGDCBedDay()
+    ''' <summary>The flight-reservation, commercial, flight-ticket and ride contracts, read from the same database.</summary>
+    Public ReadOnly Property GDCReservation As New GDCReservation.GGDCReservation()
+    Public ReadOnly Property GDCComm As New GDCComm.GGDCComm()
+    Public ReadOnly Property GDCB As New GDCComm.GGDCComm("ContractFlightTicket")
+    Public ReadOnly Property GDCRide As New GDCComm.GGDCComm("ContractRide")
 
     Friend Shared ReadOnly Property GB() As GGBasic
         Get
@@ -123,7 +128,7 @@ Partial Public Class GGData
             m_EuroCurrency = New GCurrency()
             If Not FindCurrency(GDConfig.MainCurrency_CompanyCode, GDConfig.EuroCurrency_Code, m_EuroCurrency) Then Return False
         End If
-        Return GDCBedDay.Init(DSN)
+        Return GDCBedDay.Init(DSN) AndAlso GDCReservation.Init(DSN) AndAlso GDCComm.Init(DSN) AndAlso GDCB.Init(DSN) AndAlso GDCRide.Init(DSN)
     End Function
 
     ''' <summary>Opens the data database; the admin tool closes it while it moves the files.</summary>

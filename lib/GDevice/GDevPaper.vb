@@ -13,8 +13,8 @@ End Class
 
 ''' <summary>The personalisation of a card: whose it is and until when.</summary>
 Public Class GPersoClient
-    Public ReadOnly ClientCode As New GBString()
-    Public ReadOnly ContractCode As New GBString()
-    Public ReadOnly EndValidityDate As New GBDate()
+    Public ClientCode As String
+    Public ContractCode As String
+    Public EndValidityDate As Date
     Public CardType As Integer
 End Class

@@ -11,6 +11,15 @@ Public Class GDevGlobal
     End Property
 End Class
 
+''' <summary>The engine under its bare name GDev, for the code that imports the GDevice namespace.</summary>
+Public Module GDevGlobals
+    Public ReadOnly Property GDev() As GGDevice
+        Get
+            Return New GDevGlobal().GDev
+        End Get
+    End Property
+End Module
+
 ''' <summary>
 ''' The device engine: the request queue (request files in GLocalPath\PRINT\WAIT, their state in
 ''' PRINT\INPROCESS), the pause file PRINT\PAUSE and the last ticket numbers (GDevice database).
@@ -64,6 +73,13 @@ Public Class GGDevice
     Public Function FindRequestInProcess(ByVal CashDeskCode As GBString, ByVal Code As GBString, ByVal LocalPrinterCode As Short, ByVal DistantPrinterCode As Short, ByRef Request As GRequest) As Boolean
         Return Request.Load(PrintFolder("INPROCESS") & "\" & GRequest.BuildFileName(CashDeskCode.Value, Code.Value, LocalPrinterCode, DistantPrinterCode))
     End Function
+
+    ''' <summary>Takes back every request of PRINT\WAIT whose file name matches Pattern, before the print task takes it.</summary>
+    Public Sub CancelRequest(ByVal Pattern As String)
+        For Each fileName As String In Directory.GetFiles(PrintFolder("WAIT"), Pattern)
+            File.Delete(fileName)
+        Next
+    End Sub
 
     ''' <summary>True while the pause file PRINT\PAUSE exists.</summary>
     Public Function GetPausePrint() As Boolean

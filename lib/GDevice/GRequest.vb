@@ -26,7 +26,7 @@ Public Class GRequest
     Public ReadOnly StartValidityDate As New GBDate()
     Public ReadOnly StopValidityDate As New GBDate()
     Public RequestType As ERequestType
-    Public Status As ERequestStatus
+    Public Property Status As ERequestStatus
     Public StatusText As String = ""
     Public Quantity As Integer
     Public NumberOfPrinted As Integer
@@ -85,6 +85,11 @@ Public Class GRequest
     ''' <summary>Label of a request status.</summary>
     Public Shared Function GetStatus(ByVal Status As ERequestStatus) As String
         Return Status.ToString()
+    End Function
+
+    ''' <summary>Label of the request's own status.</summary>
+    Public Function GetStatus() As String
+        Return GetStatus(Status)
     End Function
 
     Public Sub ClearSerialAndData()
@@ -234,10 +239,11 @@ Public Class GRequest
         For Each field As FieldInfo In PlainFields
             add(field.Name, FieldText(field))
         Next
+        add("Status", CStr(CInt(Status)))
         If Support IsNot Nothing Then add("Support.Code", Support.Code) : add("Support.CompanyCode", Support.CompanyCode)
         If PersoClient IsNot Nothing Then
-            add("PersoClient.ClientCode", PersoClient.ClientCode.Value) : add("PersoClient.ContractCode", PersoClient.ContractCode.Value)
-            add("PersoClient.EndValidityDate", PersoClient.EndValidityDate.Value.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)) : add("PersoClient.CardType", CStr(PersoClient.CardType))
+            add("PersoClient.ClientCode", PersoClient.ClientCode) : add("PersoClient.ContractCode", PersoClient.ContractCode)
+            add("PersoClient.EndValidityDate", PersoClient.EndValidityDate.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)) : add("PersoClient.CardType", CStr(PersoClient.CardType))
         End If
         For i As Integer = 1 To RTicketsCodes.Count
             RTicketsCodes(i).Save(Sub(key, value) add("RTicket." & i & "." & key, value))
@@ -280,6 +286,8 @@ Public Class GRequest
                 Dim field As FieldInfo = PlainFields.FirstOrDefault(Function(f) f.Name = key)
                 If field IsNot Nothing Then
                     SetField(field, value)
+                ElseIf key = "Status" Then
+                    Status = CType(CInt(value), ERequestStatus)
                 ElseIf key = "Line" Then
                     Lines.Add(value)
                 ElseIf key = "Data" Then
@@ -296,9 +304,9 @@ Public Class GRequest
                 ElseIf parts(0) = "PersoClient" Then
                     If PersoClient Is Nothing Then PersoClient = New GPersoClient()
                     Select Case parts(1)
-                        Case "ClientCode" : PersoClient.ClientCode.Value = value
-                        Case "ContractCode" : PersoClient.ContractCode.Value = value
-                        Case "EndValidityDate" : PersoClient.EndValidityDate.Value = Date.Parse(value, Globalization.CultureInfo.InvariantCulture)
+                        Case "ClientCode" : PersoClient.ClientCode = value
+                        Case "ContractCode" : PersoClient.ContractCode = value
+                        Case "EndValidityDate" : PersoClient.EndValidityDate = Date.Parse(value, Globalization.CultureInfo.InvariantCulture)
                         Case "CardType" : PersoClient.CardType = CInt(value)
                     End Select
                 ElseIf parts(0) = "RTicket" Then

@@ -252,10 +252,10 @@ Partial Public Class GGSale
 
     ''' <summary>
     ''' The amount of a transaction in the main currency and in the second one (SecondOK tells
-    ''' whether there is one): with OnlySale, the total of its sales (cancels deducted); otherwise
+    ''' whether there is one): with OnlySale (the default), the total of its sales (cancels deducted); otherwise
     ''' what remains to pay, its payments (and their differences) deducted.
     ''' </summary>
-    Public Function CalculateAmount(ByVal TransactionCode As Integer, ByVal MainCurrency As GData.GCurrency, ByVal SecondCurrency As GData.GCurrency, ByRef Amount As Double, ByRef SecondAmount As Double, ByRef SecondOK As Boolean, ByVal OnlySale As Boolean) As Boolean
+    Public Function CalculateAmount(ByVal TransactionCode As Integer, ByVal MainCurrency As GData.GCurrency, ByVal SecondCurrency As GData.GCurrency, ByRef Amount As Double, ByRef SecondAmount As Double, Optional ByRef SecondOK As Boolean = False, Optional ByVal OnlySale As Boolean = True) As Boolean
         Dim rows As DataTable = TransactionRows(TransactionCode, "CalculateAmount")
         Amount = 0
         SecondAmount = 0

@@ -11,7 +11,7 @@ Public Class GSOperation
     Public ReadOnly CompanyCode As New GBString()
     Public ReadOnly SCashState_InternalRef As New GBString()
     Public InternalRef As Double
-    Public TransactionCode As Integer
+    Public Property TransactionCode As Integer
     Public OperationType As EOperation
     Public ReadOnly OperationDate As New GBDate()
     ''' <summary>For a cancel: the desk, model and cashier that sold the cancelled tickets.</summary>

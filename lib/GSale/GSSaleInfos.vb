@@ -98,12 +98,12 @@ End Class
 
 ''' <summary>An extra information of a payment (table SPaymentMoreInfo): the value Info of the information Code.</summary>
 Public Class GSPaymentMoreInfo
-    Public ReadOnly CompanyCode As New GBString()
+    Public CompanyCode As New GBString()
     Public ReadOnly SCashState_InternalRef As New GBString()
     Public SOperation_InternalRef As Double
     Public InternalRef As Double
-    Public ReadOnly Code As New GBString()
-    Public ReadOnly Info As New GBString()
+    Public Code As New GBString()
+    Public Info As New GBString()
 
     Friend Const InsertSql As String = "INSERT INTO SPaymentMoreInfo (CompanyCode, SCashState_InternalRef, SOperation_InternalRef, InternalRef, Code, Info) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)"
 

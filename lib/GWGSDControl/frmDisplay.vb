@@ -59,7 +59,7 @@ Friend Class frmDisplay
         If m_ReadData.ErrorMessage <> "" Then Return m_ReadData.ErrorMessage
         Dim text As String = "Serial number " & m_ReadData.SerialNumber
         If m_ReadData.DataCarrierId IsNot Nothing Then text &= "   Chip " & m_ReadData.DataCarrierId.ToString()
-        If m_ReadData.PersoClient IsNot Nothing Then text &= vbCrLf & "Client " & m_ReadData.PersoClient.ClientCode.Value & "   Contract " & m_ReadData.PersoClient.ContractCode.Value
+        If m_ReadData.PersoClient IsNot Nothing Then text &= vbCrLf & "Client " & m_ReadData.PersoClient.ClientCode & "   Contract " & m_ReadData.PersoClient.ContractCode
         Dim accessControl As GAccessControl = GAccessControl.CurrentAccessControl
         If accessControl IsNot Nothing AndAlso m_ReadData.DataCarrierId IsNot Nothing Then
             For Each row As DataRow In accessControl.FindBlockedDataCarriers(CompanyCode).Rows

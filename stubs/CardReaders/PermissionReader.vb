@@ -61,11 +61,11 @@ Public Class PermissionReader
                 Case "CHIPID"
                     chipId = value
                 Case "PERSO.CLIENTCODE"
-                    Perso(data).ClientCode.Value = value
+                    Perso(data).ClientCode = value
                 Case "PERSO.CONTRACTCODE"
-                    Perso(data).ContractCode.Value = value
+                    Perso(data).ContractCode = value
                 Case "PERSO.ENDVALIDITYDATE"
-                    Perso(data).EndValidityDate.Value = Date.Parse(value, Globalization.CultureInfo.InvariantCulture)
+                    Perso(data).EndValidityDate = Date.Parse(value, Globalization.CultureInfo.InvariantCulture)
                 Case "PERSO.CARDTYPE"
                     Perso(data).CardType = CInt(Val(value))
                 Case Else
