@@ -442,7 +442,7 @@ Friend Class GSConfig
                     GGlobal.Config.ReadInteger(currentSection, currentKey, 1, _value)
                     propInfo.SetValue(Me, _value, Nothing)
                 Case "ENumberOperationByClient"
-                    Dim _value As GDeclaration.EInvoicingReportType
+                    Dim _value As GDeclaration.ENumberOperationByClient
                     GGlobal.Config.ReadInteger(currentSection, currentKey, 1, _value)
                     propInfo.SetValue(Me, _value, Nothing)
                 Case "ECutKeyDisplay"

@@ -799,21 +799,18 @@ Partial Friend Class frmSale
 
     Private Sub RefreshDatabaseSale(Optional ByVal Req As String = Nothing)
 
-        Dim conAccess As String ' The DSN Connection
-        Dim adpGridSale As OleDb.OleDbDataAdapter ' The Data Adaptor
+        Dim dbGridSale As New GBasic.GMDB ' The session database, by its DSN
+        Dim tblGridSale As DataTable = Nothing
 
         ' An empty or Nothing Req reuses the last query kept in z.
         If Req <> "" Then
             z = Req
         End If
 
-        conAccess = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=""" & GSL.DBPath & """;User Id=" & GB.UserName + ";Password=" & GB.Password + ";Jet OLEDB:System database=""" & GB.SystemDB & """;"
-        adpGridSale = New OleDb.OleDbDataAdapter(z, conAccess)
-
-        ' Fill adds rows to an existing table, so the table is cleared first.
+        ' The rows are merged into the existing table, so the table is cleared first.
         dtGridSale.Clear()
-        adpGridSale.Fill(dtGridSale)
-        adpGridSale.Dispose()
+        If dbGridSale.Init("GCashState") AndAlso dbGridSale.ExecuteQueryWithResultNoNbr(z, tblGridSale) Then dtGridSale.Merge(tblGridSale)
+        dbGridSale.Dispose()
 
         With TDBGridSale
             .Columns(3).DataField = "NumberOfPrinted"

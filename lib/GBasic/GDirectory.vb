@@ -2,11 +2,18 @@
 Public Class GDirectory
     Public Property Root As String = ""
 
-    ''' <summary>True when the folder exists; ShowError shows when it does not.</summary>
-    Public Function IsAccessible(Optional ByVal ShowError As Boolean = False) As Boolean
-        If Directory.Exists(Root) Then Return True
-        If ShowError Then MsgBox("Folder not found: " & Root, MsgBoxStyle.Exclamation)
-        Return False
+    ''' <summary>True when the folder exists (and, with WriteAccess, takes a new file).</summary>
+    Public Function IsAccessible(Optional ByVal WriteAccess As Boolean = False) As Boolean
+        If Not Directory.Exists(Root) Then Return False
+        If Not WriteAccess Then Return True
+        Try
+            Dim probe As String = Path.Combine(Root, Path.GetRandomFileName())
+            File.WriteAllText(probe, "")
+            File.Delete(probe)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
     ''' <summary>Makes the folder and its parents.</summary>

@@ -101,6 +101,12 @@ Partial Public Class GGData
     ''' companies. False, with Error set, when the database or its configuration can't be read.
     ''' </summary>
     Public Function Init() As Boolean
+        If Open() Then Return True
+        GB.ErrorInitMessage([Error].message.Message, "GGData", "Init", [Error].Info)
+        Return False
+    End Function
+
+    Private Function Open() As Boolean
         Dim config As New GConfig()
         Dim dsnName As String = ""
         config.Init(GB.ConcatDirectoryFile(GB.GPath, "Ini\GData.ini"))
