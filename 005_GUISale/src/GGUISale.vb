@@ -129,12 +129,12 @@ Friend Class GGUISale
                 If CommonLocalPath.IsAccessible(True) = False Then
                     C = CommonLocalPath.Create()
                 End If
-                ConfigFile.Path = UpgradeSupport.GBasicGBGlobal_definst.GB.ConcatDirectoryFile(CommonLocalPath.Root, "GUISale.INI")
+                ConfigFile.Path = UpgradeSupport.GBasicGBGlobal_definst.GB.ConcatDirectoryFile(CommonLocalPath.Root, "GUISale.ini")
                 ' A season with no GUISale.INI of its own gets a copy of the shared
                 ' LocalIni\GUISale.INI. Later edits then stay within that season.
                 If ConfigFile.IsAccessible(False) = False Then
                     CommonLocalIniFile.Path = UpgradeSupport.GBasicGBGlobal_definst.GB.ConcatDirectoryFile(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath, "LocalIni")
-                    CommonLocalIniFile.Path = UpgradeSupport.GBasicGBGlobal_definst.GB.ConcatDirectoryFile(CommonLocalIniFile.Path, "GUISale.INI")
+                    CommonLocalIniFile.Path = UpgradeSupport.GBasicGBGlobal_definst.GB.ConcatDirectoryFile(CommonLocalIniFile.Path, "GUISale.ini")
 
                     C = CommonLocalIniFile.Copy((ConfigFile.Path), True)
                 End If

@@ -389,12 +389,12 @@ Friend Class GSConfig
         bBak = GGlobal.Config.bUseOpenFile
         GGlobal.Config.bUseOpenFile = True
         Dim sPath As String
-        sPath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\Localini\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value
+        sPath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value
         If Not IO.Directory.Exists(sPath) Then
-            GGlobal.Config.Init(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\localini\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\" & FileName)
+            GGlobal.Config.Init(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\" & FileName)
         ElseIf FileName = "GUISale.ini" Then
             If Dir(sPath & "\" & FileName) <> "GUISale.ini" Then
-                GGlobal.Config.Init(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\localini\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\" & FileName)
+                GGlobal.Config.Init(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\" & FileName)
             Else
                 GGlobal.Config.Init(sPath & "\" & FileName)
             End If
@@ -471,11 +471,11 @@ Friend Class GSConfig
         Dim i As Integer, sSQL As String, Res As Boolean
         Dim spath As String = ""
         If FileName = "GUISale.ini" Then
-            spath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalINI\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value
+            spath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value
         ElseIf FileName = GGlobal.UI.CashDeskModel.Code.Value & ".ini" Then
-            spath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalINI\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value & "\CashDeskModel"
+            spath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value & "\CashDeskModel"
         ElseIf Not GGlobal.ConfigFromGD Then
-            spath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalINI\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value & "\User"
+            spath = UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & GGlobal.UI.CompanyCode.Value & "\User"
         End If
         If Not IO.Directory.Exists(spath) Then
             IO.Directory.CreateDirectory(spath)
@@ -483,7 +483,7 @@ Friend Class GSConfig
         ' A missing target file starts as a copy of the season-level GUISale.ini. Keys this class
         ' does not manage are kept that way.
         If Not IO.File.Exists(IO.Path.Combine(spath, FileName)) Then
-            IO.File.Copy(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\localini\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale.ini", IO.Path.Combine(spath, FileName))
+            IO.File.Copy(UpgradeSupport.GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale.ini", IO.Path.Combine(spath, FileName))
         End If
         ' Clears attributes such as read-only so the writes that follow can change the file.
         IO.File.SetAttributes(IO.Path.Combine(spath, FileName), IO.FileAttributes.Normal)

@@ -94,7 +94,7 @@ Friend Class frmAdjustment
         PositionNumber = GBasicGBGlobal_definst.GB.StringToInteger(List.Columns.Item(CPOSITION).Text)
 
         ' Search for the Till directory
-        TillDirectory = GBasicGBGlobal_definst.GB.GPath & "\Db\" & CompanyCode.Value & "\" & CurrentAccountingDate.DateFormatStringRevDB
+        TillDirectory = GBasicGBGlobal_definst.GB.GPath & "\DB\" & CompanyCode.Value & "\" & CurrentAccountingDate.DateFormatStringRevDB
 
         Dim UI As New frmNewAccountingDate
         UI.CalendarDate.Value = CurrentAccountingDate.Value

@@ -253,18 +253,18 @@ Partial Friend Class frmConfig
 		
 		i = GUI.GMessageBox.Question(strTitle, strQuestion, MsgBoxStyle.OkOnly)
 		If i = MsgBoxResult.Yes Then
-			' Path layout is GLocalPath\localIni\<season>\GUISale\<company>\User\<cashier>.ini.
-			strFile = GBasicGBGlobal_definst.GB.GLocalPath & "\localIni\" & GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & UI.CompanyCode.Value & "\User\" & UI.Cashier.Code.Value & ".ini"
+			' Path layout is GLocalPath\LocalIni\<season>\GUISale\<company>\User\<cashier>.ini.
+			strFile = GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & UI.CompanyCode.Value & "\User\" & UI.Cashier.Code.Value & ".ini"
 			If Dir(strFile) <> "" Then
 				Kill(strFile)
-				strFile = GBasicGBGlobal_definst.GB.GLocalPath & "\localIni\" & GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & UI.CompanyCode.Value & "\CashDeskModel\" & GSaleGSLGlobal_definst.GSL.SCashState.CashDeskModelCode.Value & ".ini"
+				strFile = GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & UI.CompanyCode.Value & "\CashDeskModel\" & GSaleGSLGlobal_definst.GSL.SCashState.CashDeskModelCode.Value & ".ini"
 				If Dir(strFile) <> "" Then
 					strIniFile = UI.CashDeskModel.Code.Value & ".ini"
 				Else
 					strIniFile = "GUISale.ini"
 				End If
 			Else
-				strFile = GBasicGBGlobal_definst.GB.GLocalPath & "\localIni\" & GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & UI.CompanyCode.Value & "\CashDeskModel\" & UI.CashDeskModel.Code.Value & ".ini"
+				strFile = GBasicGBGlobal_definst.GB.GLocalPath & "\LocalIni\" & GBasicGBGlobal_definst.GB.ActiveSeasonCode & "\GUISale\" & UI.CompanyCode.Value & "\CashDeskModel\" & UI.CashDeskModel.Code.Value & ".ini"
 				If Dir(strFile) <> "" Then
 					Kill(strFile)
 				End If

@@ -32,7 +32,7 @@ Public Class GConfig
             If name IsNot Nothing Then
                 If entries IsNot Nothing Then Exit For
                 If String.Equals(name, Section, StringComparison.OrdinalIgnoreCase) Then entries = New List(Of KeyValuePair(Of String, String))
-            ElseIf entries IsNot Nothing AndAlso line.Contains("=") Then
+            ElseIf entries IsNot Nothing AndAlso line.Contains("=") AndAlso Not line.TrimStart().StartsWith(";") Then
                 entries.Add(New KeyValuePair(Of String, String)(line.Substring(0, line.IndexOf("=")).Trim(), line.Substring(line.IndexOf("=") + 1).Trim()))
             End If
         Next

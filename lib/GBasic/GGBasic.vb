@@ -57,7 +57,7 @@ Partial Public Class GGBasic
         If Reload OrElse m_G7Path Is Nothing Then
             m_G7Path = If(Environment.GetEnvironmentVariable("G7ROOT"), "C:\Geski7")
             GBasicCS.GTrace.Folder = ConcatDirectoryFile(GLocalPath, "TRACE")
-            Config.Init(ConcatDirectoryFile(GPath, "ini\GBasic.ini"))
+            Config.Init(ConcatDirectoryFile(GPath, "INI\GBasic.ini"))
             Dim season As New GConfig()
             season.Init(ConcatDirectoryFile(GPath, "INI\GSeason.ini"))
             season.ReadString("Season", "Code", "", ActiveSeasonCode, False)

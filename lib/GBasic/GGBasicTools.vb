@@ -71,7 +71,9 @@ Partial Public Class GGBasic
     End Function
 
     Public Function LastTicketProducedRead(ByRef TicketNumber As Integer) As Boolean
-        Return StationConfig.ReadLong("Sale", "LastTicketProduced", 0, TicketNumber)
+        ' A station that has not produced a ticket yet reads 0.
+        StationConfig.ReadLong("Sale", "LastTicketProduced", 0, TicketNumber)
+        Return True
     End Function
 
     Public Function LastTicketProducedStore(ByVal TicketNumber As Integer) As Boolean

@@ -109,7 +109,7 @@ Partial Public Class GGData
     Private Function Open() As Boolean
         Dim config As New GConfig()
         Dim dsnName As String = ""
-        config.Init(GB.ConcatDirectoryFile(GB.GPath, "Ini\GData.ini"))
+        config.Init(GB.ConcatDirectoryFile(GB.GPath, "INI\GData.ini"))
         config.ReadString("Database", "GData", "GData", dsnName, False)
         If dsnName <> "" Then m_DSN = dsnName
         If GSharedPath = "" Then GSharedPath = GB.GPath

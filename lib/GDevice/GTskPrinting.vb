@@ -55,7 +55,11 @@ Public Class GTskPrinting
         If RunningTask() IsNot Nothing AndAlso File.Exists(statusFile) AndAlso File.ReadAllText(statusFile).StartsWith("OK") Then Return True
         File.Delete(statusFile)
         Try
-            Process.Start(Path.Combine(GGBasic.GetExePath(), "GTSKPrinting.exe"), "auto")
+            ' A host program named after the task beside it (as the start command sets it up under
+            ' Mono) runs the task under the task's own process name.
+            Dim task As String = Path.Combine(GGBasic.GetExePath(), "GTSKPrinting.exe")
+            Dim host As String = Path.Combine(GGBasic.GetExePath(), "GTSKPrinting")
+            If File.Exists(host) Then Process.Start(host, """" & task & """ auto") Else Process.Start(task, "auto")
         Catch ex As Exception
             engine.Error.InitWithString(ex.Message, EErrorLevel.Critical, "GTskPrinting", "StartTskPrinting", "GTSKPrinting.exe", "", 0, "")
             Return False

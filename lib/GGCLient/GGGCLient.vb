@@ -113,7 +113,7 @@ Partial Public Class GGGCLient
 
     Private ReadOnly Property SettingsFile As String
         Get
-            Return GB.ConcatDirectoryFile(GB.GPath, "Ini\GGCLient.ini")
+            Return GB.ConcatDirectoryFile(GB.GPath, "INI\GGCLient.ini")
         End Get
     End Property
 
