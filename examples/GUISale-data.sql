@@ -1,28 +1,28 @@
 -- Sale data for the till (part 005): run it against the data database of a run folder,
 --   sqlite3 "$G7ROOT/DB/GData.MDB" < examples/GUISale-data.sql
--- One company SKI with its season (2000 to 2099), its currency EUR, the cash desk C1 of the
+-- One company 1 with its season (2000 to 2099), its currency EUR, the cash desk C1 of the
 -- station STATION1 (data/LocalIni/GBasic.INI), the point of sale PV and the cashier AA (both
 -- without password, as the testperf mode types them), one price group PUB with a day ticket DAY
 -- at 45.00 EUR, and the cash and term payment types.
-INSERT INTO Config VALUES ('2000-01-01 00:00:00', '2099-12-31 23:59:59', 0, 0, 'CASH', 'TERM', 'SKI', 'EUR', '', '', '');
+INSERT INTO Config VALUES ('2000-01-01 00:00:00', '2099-12-31 23:59:59', 0, 0, 'CASH', 'TERM', '1', 'EUR', '', '', '');
 INSERT INTO Company (Code, Name, UseTax, WithDongle, AutomaticMoreInfoCancel, B2BOrderBy, PriceGroup_Code, ConfigCode)
-    VALUES ('SKI', 'Ski area', 1, 0, 0, 0, 'PUB', 'SKI');
-INSERT INTO TCurrency VALUES ('SKI', 'EUR', 'Euro', 'EUR', '#,##0.00', 0, 0.01, 0.01, 0.05, 0, 0, 1);
-INSERT INTO CashDesk (CompanyCode, Code, Label, LockKey, TypeCode, Sale, "Order") VALUES ('SKI', 'C1', 'Desk 1', 'STATION1', 0, 1, 0);
-INSERT INTO CashDeskModel (CompanyCode, Code, Label, Password, Geographic, LockContractCustomer) VALUES ('SKI', 'PV', 'Main till', '', 0, 0);
-INSERT INTO CashDeskSaleProfile VALUES ('SKI', 'C1', 'SKI', 'PV');
-INSERT INTO Cashier VALUES ('SKI', 'AA', 'Cashier', 'A', '', 0);
+    VALUES ('1', 'Ski area', 1, 0, 0, 0, 'PUB', '1');
+INSERT INTO TCurrency VALUES ('1', 'EUR', 'Euro', 'EUR', '#,##0.00', 0, 0.01, 0.01, 0.05, 0, 0, 1);
+INSERT INTO CashDesk (CompanyCode, Code, Label, LockKey, TypeCode, Sale, "Order") VALUES ('1', 'C1', 'Desk 1', 'STATION1', 0, 1, 0);
+INSERT INTO CashDeskModel (CompanyCode, Code, Label, Password, Geographic, LockContractCustomer) VALUES ('1', 'PV', 'Main till', '', 0, 0);
+INSERT INTO CashDeskSaleProfile VALUES ('1', 'C1', '1', 'PV');
+INSERT INTO Cashier VALUES ('1', 'AA', 'Cashier', 'A', '', 0);
 INSERT INTO CashierRight (CompanyCode, Cashier_Code, RightCode)
-    SELECT 'SKI', 'AA', column1 FROM (VALUES ('SSale'), ('SAdjustment'), ('SAdjUpdateDate'), ('SSCancel'), ('SSSaleConfiguration'),
+    SELECT '1', 'AA', column1 FROM (VALUES ('SSale'), ('SAdjustment'), ('SAdjUpdateDate'), ('SSCancel'), ('SSSaleConfiguration'),
         ('SSCashDeskModelConfigurationUpd'), ('SSCashDeskConfigurationUpd'), ('SSUserConfigurationUpd'), ('SSChangeAccountDate'),
         ('SSRBalance'), ('SSRHistoryBook'), ('SGDStock'), ('SSPriceGroup'), ('SSSaleToContractCustomer'));
-INSERT INTO TaxRate VALUES ('SKI', 'T1', '2000-01-01 00:00:00', 20);
-INSERT INTO Unit VALUES ('SKI', 'DAY', 'Day', 0, 1);
+INSERT INTO TaxRate VALUES ('1', 'T1', '2000-01-01 00:00:00', 20);
+INSERT INTO Unit VALUES ('1', 'DAY', 'Day', 0, 1);
 INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable, Duplicate, CDuplicate)
-    VALUES ('SKI', 'DAY', 1, 1, 'Day pass', 'DAY', 'T1', 0, 1, 0, 0);
-INSERT INTO PriceGroup VALUES ('SKI', 'PUB', 'Public', 0, 1, 0, '', '', 'SKI', 'SEASON');
-INSERT INTO PeriodType VALUES ('SKI', 0, 'SEASON', 'ALL', 'Whole season');
-INSERT INTO Period VALUES ('SKI', 0, 'SEASON', 'ALL', '2000-01-01 00:00:00', '2099-12-31 23:59:59');
-INSERT INTO Price VALUES ('SKI', 'PUB', 'SKI', 'DAY', 1, 0, 'SKI', 0, 'SEASON', 'ALL', 'SKI', 'EUR', 45, NULL);
+    VALUES ('1', 'DAY', 1, 1, 'Day pass', 'DAY', 'T1', 0, 1, 0, 0);
+INSERT INTO PriceGroup VALUES ('1', 'PUB', 'Public', 0, 1, 0, '', '', '1', 'SEASON');
+INSERT INTO PeriodType VALUES ('1', 0, 'SEASON', 'ALL', 'Whole season');
+INSERT INTO Period VALUES ('1', 0, 'SEASON', 'ALL', '2000-01-01 00:00:00', '2099-12-31 23:59:59');
+INSERT INTO Price VALUES ('1', 'PUB', '1', 'DAY', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 45, NULL);
 INSERT INTO PaymentType (CompanyCode, Code, Label, Cash, PrincipalCurrency, SelectCurrency, Tape, Sale, DisplayOrder)
-    VALUES ('SKI', 'CASH', 'Cash', 1, 1, 0, 0, 1, 1), ('SKI', 'TERM', 'On account', 0, 1, 0, 0, 1, 2);
+    VALUES ('1', 'CASH', 'Cash', 1, 1, 0, 0, 1, 1), ('1', 'TERM', 'On account', 0, 1, 0, 0, 1, 2);

@@ -31,6 +31,48 @@ Public Class TestRoot
         Environment.SetEnvironmentVariable("G7ROOT", Path)
     End Sub
 
+    ''' <summary>Runs SQL on a database file of the root, such as DB/GData.MDB.</summary>
+    Public Sub Execute(ByVal database As String, ByVal sql As String)
+        Using connection As New SqliteConnection("Data Source=" & Combine(database))
+            connection.Open()
+            Using command As New SqliteCommand(sql, connection)
+                command.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>The first column of the first row of a query on a database file of the root.</summary>
+    Public Function Scalar(ByVal database As String, ByVal sql As String) As Object
+        Using connection As New SqliteConnection("Data Source=" & Combine(database))
+            connection.Open()
+            Using command As New SqliteCommand(sql, connection)
+                Return command.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    '''
+    ''' Runs an action and, each time a modal window is on top, takes the next step on it (fill
+    ''' its fields and click, close a message box, ...). Returns the number of steps taken.
+    '''
+    Public Shared Function Answering(ByVal action As Action, ByVal ParamArray steps() As Action(Of Form)) As Integer
+        Dim taken As Integer = 0
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+                                   If dialog Is Nothing OrElse taken >= steps.Length Then Return
+                                   taken += 1
+                                   ' Taken after the tick returns: a step that opens a modal window blocks, and the
+                                   ' timer does not tick again while a tick is running.
+                                   Dim [step] As Action(Of Form) = steps(taken - 1)
+                                   dialog.BeginInvoke(Sub() [step](dialog))
+                               End Sub
+        timer.Start()
+        action()
+        timer.Dispose()
+        Return taken
+    End Function
+
     Public Function Combine(ByVal ParamArray parts() As String) As String
         Return IO.Path.Combine({Path}.Concat(parts).ToArray())
     End Function

@@ -1,0 +1,159 @@
+Imports GUISale
+Imports EUISaleMode = GUISale.GDeclaration.EUISaleMode
+
+''' <summary>The till's start-up, sign-in and adjustment jobs, on a fresh root holding the README's example data.</summary>
+Public Class GUISaleTests
+    Private ReadOnly m_Root As New TestRoot()
+    Private ReadOnly m_Today As String = Date.Today.ToString("yyyyMMdd")
+
+    Public Sub New()
+        m_Root.Execute("DB/GData.MDB", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GUISale-data.sql")))
+    End Sub
+
+    ''' <summary>The engines and settings of the till started as Sub main starts them, in a mode.</summary>
+    Private Shared Function StartTill(ByVal mode As EUISaleMode) As Boolean
+        UpgradeSupport.InitUpgradeSupport()
+        GGlobal.UI = New GGUISale()
+        GGlobal.UI.CurrentMode = mode
+        Return GGlobal.UI.Init(True)
+    End Function
+
+    Private Shared ReadOnly CloseBox As Action(Of Form) = Sub(box) box.Close()
+
+    ''' <summary>
+    ''' Signs in through frmConnect as a cashier types it. A message box that follows is closed and a
+    ''' sign-in left open is then cancelled.
+    ''' </summary>
+    Private Shared Function SignIn(ByVal form As frmConnect, ByVal show As Func(Of DialogResult), ByVal model As String, ByVal modelPassword As String, ByVal user As String, ByVal password As String) As DialogResult
+        Dim result As DialogResult
+        TestRoot.Answering(Sub() result = show(),
+                           Sub(f)
+                               form.GComboCashDeskModel.BoundText = model
+                               form.mskPassSalePoint.Text = modelPassword
+                               form.mskUserCode.Text = user
+                               form.mskPassword.Text = password
+                               form.cmdOK.PerformClick()
+                           End Sub, CloseBox, Sub(f) form.cmdCancel.PerformClick())
+        Return result
+    End Function
+
+    Private Function SignIn(ByVal model As String, ByVal modelPassword As String, ByVal user As String, ByVal password As String) As DialogResult
+        Dim form As New frmConnect()
+        Return SignIn(form, AddressOf form.ShowConnect, model, modelPassword, user, password)
+    End Function
+
+    ''' <summary>A click of the user on the first row of a grid.</summary>
+    Private Shared Sub ClickOn(ByVal grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid)
+        grid.Row = 0
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {EventArgs.Empty})
+    End Sub
+
+    Private ReadOnly Property ErrorText As String
+        Get
+            Return UpgradeSupport.GD.Error.message.Message
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub TestPerformanceModeSignsInOpensTheSaleScreenAndCloses()
+        Dim folder As String = AppDomain.CurrentDomain.BaseDirectory
+        ' As the start command runs it: under a copy of Mono named after the till.
+        Dim host As String = Path.Combine(folder, "GUISale")
+        If Not File.Exists(host) Then Process.Start("cp", Process.GetCurrentProcess().MainModule.FileName & " " & host).WaitForExit()
+        Dim till As Process = Process.Start(New ProcessStartInfo(host, "GUISale.exe testperf") With {.WorkingDirectory = folder, .UseShellExecute = False})
+        Dim ended As Boolean = till.WaitForExit(90000)
+        If Not ended Then till.Kill()
+        Assert.True(ended)
+        Assert.Equal(0, till.ExitCode)
+        Assert.True(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")))
+        Assert.Equal(1L, m_Root.Scalar("LocalDB/S1/GUISale.MDB", "SELECT COUNT(*) FROM SCashStateControl WHERE UserCode = 'AA' AND CashDeskCode = 'C1'"))
+        Assert.Equal(0L, m_Root.Scalar("DB/GData.MDB", "SELECT COUNT(*) FROM CashDeskConnection"))
+    End Sub
+
+    <Fact>
+    Public Sub SignInOpensTheSessionAndRefusesWhatTheCodeChecks()
+        m_Root.Execute("DB/GData.MDB", "UPDATE CashDeskModel SET Password = 'PW'; UPDATE Cashier SET Password = 'AAPW'; UPDATE Config SET EndDate = '2001-01-01 00:00:00'")
+        Assert.Equal(1, TestRoot.Answering(Sub() Assert.False(StartTill(EUISaleMode.EUISMSale)), CloseBox))
+        m_Root.Execute("DB/GData.MDB", "UPDATE Config SET EndDate = '2099-12-31 23:59:59'")
+        Assert.True(StartTill(EUISaleMode.EUISMSale))
+
+        Assert.Equal(DialogResult.Cancel, SignIn("PV", "XX", "AA", "AAPW"))
+        Assert.Equal("Wrong password of the point of sale PV", ErrorText)
+        Assert.Equal(DialogResult.Cancel, SignIn("PV", "PW", "AA", "XX"))
+        Assert.Equal("Wrong password of user AA", ErrorText)
+        m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET Sale = 0")
+        Assert.Equal(DialogResult.Cancel, SignIn("PV", "PW", "AA", "AAPW"))
+        Assert.Equal(GGlobal.MMessage.FindMessage(14, 10), ErrorText)
+        m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET Sale = 1; DELETE FROM CashierRight WHERE RightCode = 'SSale'")
+        Assert.Equal(DialogResult.Cancel, SignIn("PV", "PW", "AA", "AAPW"))
+        Assert.Equal(GGlobal.MMessage.FindMessage(14, 11), ErrorText)
+        ' The dongle stays in force: a company that needs one refuses a cashier who is not an admin.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSale'); UPDATE Company SET WithDongle = 1")
+        Assert.Equal(DialogResult.Cancel, SignIn("PV", "PW", "AA", "AAPW"))
+        Assert.False(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")))
+
+        m_Root.Execute("DB/GData.MDB", "UPDATE Company SET WithDongle = 0")
+        Assert.Equal(DialogResult.OK, SignIn("PV", "PW", "AA", "AAPW"))
+        Assert.True(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")))
+        Assert.Equal("C1", UpgradeSupport.GSL.SCashState.CashDeskCode.Value)
+        Assert.Equal(1L, m_Root.Scalar("DB/GData.MDB", "SELECT COUNT(*) FROM CashDeskConnection WHERE Cashier_Code = 'AA'"))
+        GGlobal.UI.CashDesk.Disconnect(1)
+    End Sub
+
+    <Fact>
+    Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
+        Assert.True(StartTill(EUISaleMode.EUISMadj))
+        Dim login As New frmConnectAdj()
+        TestRoot.Answering(Sub() Assert.Equal(DialogResult.OK, login.ShowDialog()),
+                           Sub(f)
+                               login.mskUserCode.Text = "AA"
+                               login.cmdOK.PerformClick()
+                           End Sub)
+
+        ' Create empty: a stopped session of the day, through the sign-in of frmConnect.
+        Dim adjustment As New frmAdjustment()
+        TestRoot.Answering(Sub() Assert.Equal(DialogResult.OK, adjustment.ShowDialog()),
+                           Sub(f) adjustment.cmdCreateEmpty.PerformClick(),
+                           Sub(f)
+                               Dim form As frmConnect = DirectCast(f, frmConnect)
+                               form.GComboCashDeskModel.BoundText = "PV"
+                               form.mskUserCode.Text = "AA"
+                               form.cmdOK.PerformClick()
+                           End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", m_Today, "1-AA-PV-C1-1.MDB")
+        Assert.True(File.Exists(session))
+        UpgradeSupport.GSL.UnLockDatabase()
+        GGlobal.UI.CashDesk.Disconnect(1)
+
+        ' Change date: the session moves to the day typed in.
+        Dim newDay As Date = Date.Today.AddDays(-1)
+        adjustment = New frmAdjustment()
+        TestRoot.Answering(Sub() adjustment.ShowDialog(),
+                           Sub(f)
+                               ClickOn(adjustment.List)
+                               adjustment.cmdChange.PerformClick()
+                           End Sub,
+                           Sub(f)
+                               Dim form As frmNewAccountingDate = DirectCast(f, frmNewAccountingDate)
+                               form.mskAccountingDate.Text = newDay.ToShortDateString()
+                               form.cmdOk.PerformClick()
+                           End Sub,
+                           CloseBox,
+                           Sub(f) adjustment.cmdCancel.PerformClick())
+        Dim moved As String = m_Root.Combine("DB", "1", newDay.ToString("yyyyMMdd"), "1-AA-PV-C1-1.MDB")
+        Assert.True(File.Exists(moved))
+        Assert.False(File.Exists(session))
+
+        ' OK on the session of the chosen day opens it for the sale screen.
+        adjustment = New frmAdjustment()
+        TestRoot.Answering(Sub() Assert.Equal(DialogResult.OK, adjustment.ShowDialog()),
+                           Sub(f)
+                               adjustment.fpCalendar1.CurrentDate = newDay
+                               ClickOn(adjustment.List)
+                               adjustment.cmdOK.PerformClick()
+                           End Sub)
+        Assert.Equal(newDay, UpgradeSupport.GSL.SCashState.AccountingDate.Value.Date)
+        UpgradeSupport.GSL.UnLockDatabase()
+        GGlobal.UI.CashDesk.Disconnect(1)
+    End Sub
+End Class
