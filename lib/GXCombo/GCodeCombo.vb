@@ -42,6 +42,21 @@ Public MustInherit Class GCodeCombo
     Private m_Filling As Boolean
 
     Public Event Change As EventHandler
+    Private m_Changing As Boolean
+
+    ''' <summary>
+    ''' Raises Change, once: a Change handler that gives the combo its value again is not called
+    ''' back by it.
+    ''' </summary>
+    Protected Sub RaiseChange()
+        If m_Initializing OrElse m_Changing Then Return
+        m_Changing = True
+        Try
+            RaiseEvent Change(Me, EventArgs.Empty)
+        Finally
+            m_Changing = False
+        End Try
+    End Sub
 
     Public Sub New()
         m_Code.DropDownStyle = ComboBoxStyle.DropDown
@@ -212,7 +227,7 @@ Public MustInherit Class GCodeCombo
         End If
         Dim rowChanged As Boolean = FindRow()
         If m_Initializing Then Return
-        RaiseEvent Change(Me, EventArgs.Empty)
+        RaiseChange()
         If rowChanged Then OnSelectedRowChanged()
     End Sub
 

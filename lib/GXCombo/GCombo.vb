@@ -68,7 +68,8 @@ Public Class GCombo
             Return If(SelectedRow Is Nothing, "", SelectedRow.Code)
         End Get
         Set(ByVal value As String)
-            Text = value
+            ' Giving the value again, unchanged, tells the form all the same.
+            If Text = If(value, "") Then RaiseChange() Else Text = value
         End Set
     End Property
 
