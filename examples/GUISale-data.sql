@@ -3,7 +3,8 @@
 -- One company 1 with its season (2000 to 2099), its currency EUR, the cash desk C1 of the
 -- station STATION1 (data/LocalIni/GBasic.INI), the point of sale PV and the cashier AA (both
 -- without password, as the testperf mode types them), one price group PUB with a day ticket DAY
--- at 45.00 EUR, and the cash and term payment types.
+-- at 45.00 EUR printed on the ticket support TKT by printer 1 of the station (table Printer of
+-- DB/GDevice.MDB) with the printing format DAYPASS, and the cash and term payment types.
 INSERT INTO Config VALUES ('2000-01-01 00:00:00', '2099-12-31 23:59:59', 0, 0, 'CASH', 'TERM', '1', 'EUR', '', '', '');
 INSERT INTO Company (Code, Name, UseTax, WithDongle, AutomaticMoreInfoCancel, B2BOrderBy, PriceGroup_Code, ConfigCode)
     VALUES ('1', 'Ski area', 1, 0, 0, 0, 'PUB', '1');
@@ -18,8 +19,16 @@ INSERT INTO CashierRight (CompanyCode, Cashier_Code, RightCode)
         ('SSRBalance'), ('SSRHistoryBook'), ('SGDStock'), ('SSPriceGroup'), ('SSSaleToContractCustomer'));
 INSERT INTO TaxRate VALUES ('1', 'T1', '2000-01-01 00:00:00', 20);
 INSERT INTO Unit VALUES ('1', 'DAY', 'Day', 0, 1);
-INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable, Duplicate, CDuplicate)
-    VALUES ('1', 'DAY', 1, 1, 'Day pass', 'DAY', 'T1', 0, 1, 0, 0);
+INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable, Duplicate, CDuplicate,
+    Support_CompanyCode, Support_Code, CSupport_CompanyCode, CSupport_Code)
+    VALUES ('1', 'DAY', 1, 1, 'Day pass', 'DAY', 'T1', 0, 1, 0, 0, '1', 'TKT', '1', 'TKT');
+INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'TKT', 'Ticket', 0);
+INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource)
+    VALUES ('STATION1', '1', 'TKT', 0, 1, 0);
+INSERT INTO TicketSupport VALUES ('1', 'DAY', 1, '', 0, '1', 'TKT'), ('1', 'DAY', 1, '', 1, '1', 'TKT');
+INSERT INTO PrintingFormat VALUES ('1', 'DAYPASS');
+INSERT INTO PrintingFormatLine VALUES ('1', 'DAYPASS', 1, '{Ticket}'), ('1', 'DAYPASS', 2, 'Valid {StartValidityDate} to {StopValidityDate}');
+INSERT INTO TicketPrintingFormat VALUES ('1', 'DAY', 1, '', '', 0, 0, '1', 'DAYPASS');
 INSERT INTO PriceGroup VALUES ('1', 'PUB', 'Public', 0, 1, 0, '', '', '1', 'SEASON');
 INSERT INTO PeriodType VALUES ('1', 0, 'SEASON', 'ALL', 'Whole season');
 INSERT INTO Period VALUES ('1', 0, 'SEASON', 'ALL', '2000-01-01 00:00:00', '2099-12-31 23:59:59');

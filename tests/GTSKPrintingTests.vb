@@ -56,7 +56,7 @@ Public Class GTSKPrintingTests
     Public Sub StartRecoversStaleRequestsThenServesTheQueue()
         File.Delete(m_Root.Combine("LocalIni", "GTSKPrinting.INI"))
         Directory.CreateDirectory(m_Root.Combine("PRINT", "INPROCESS"))
-        File.WriteAllText(m_Root.Combine("PRINT", "INPROCESS", "D1_OLD_1_0.REQ"), "Code=OLD" & vbCrLf & "CashDeskCode=D1" & vbCrLf & "LocalPrinterCode=1" & vbCrLf & "Status=3" & vbCrLf & "Quantity=2" & vbCrLf)
+        File.WriteAllText(m_Root.Combine("PRINT", "INPROCESS", "D1_OLD_1_0.REQ"), "Code=OLD" & vbCrLf & "CashDeskCode=D1" & vbCrLf & "LocalPrinterCode=1" & vbCrLf & "Status=" & CInt(ERequestStatus.EError) & vbCrLf & "Quantity=2" & vbCrLf)
         File.WriteAllText(m_Root.Combine("PRINT", "INPROCESS", "D1_BAD_1_0.REQ"), "Quantity=x" & vbCrLf)
         Dim task As Process = RunTask("auto", False)
         Try
@@ -64,7 +64,7 @@ Public Class GTSKPrintingTests
             Assert.Equal("OK", File.ReadAllText(m_Root.Combine("PRINT", "TSKPRINTING.STATUS")))
             Assert.True(File.Exists(m_Root.Combine("LocalIni", "GTSKPrinting.INI")))
             Dim stale As String = File.ReadAllText(m_Root.Combine("PRINT", "INPROCESS", "D1_OLD_1_0.REQ"))
-            Assert.Contains("Status=2", stale)
+            Assert.Contains("Status=" & CInt(ERequestStatus.ESuccess), stale)
             Assert.Contains("NumberOfPrinted=2", stale)
             Assert.False(File.Exists(m_Root.Combine("PRINT", "INPROCESS", "D1_BAD_1_0.REQ")))
 

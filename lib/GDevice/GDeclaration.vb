@@ -1,25 +1,28 @@
 Public Module GDeclaration
     ''' <summary>State of a request, as kept in its INPROCESS file.</summary>
     Public Enum ERequestStatus
+        ' The sale till reads the numbers: 0, 1, 5, 9, 18 and 19 still wait for the print task,
+        ' 4 is printed, 22 is printed and told, 21 to 26, 42 and 70 failed for good; any other
+        ' asks the cashier to retry or cancel.
         EAttente = 0
         EInProcess = 1
-        ESuccess = 2
         EError = 3
-        ESuccessImmediatePrint = 4
-        ECanceled = 5
-        EWaitPrinterResponse = 6
+        ESuccess = 4
+        EWaitPrinterResponse = 5
         EPrinterOff = 7
-        ETicketNumberControlError = 8
-        EWrongTicketReading = 9
-        EWrongTicketWriting = 10
+        ERSWaiting = 9
+        EWrongTicketReading = 10
         EDuplicate = 11
         ERSPaused = 12
-        ERSPrepareToCancel = 13
-        ERSTimoutExceed = 14
-        ERSCardLost = 15
-        ERSCardRetained = 16
-        RSFalseCancel = 17
-        ERSWaiting = 18
+        ERSPrepareToCancel = 18
+        RSFalseCancel = 21
+        ESuccessImmediatePrint = 22
+        ECanceled = 23
+        ERSCardLost = 24
+        ERSCardRetained = 25
+        EWrongTicketWriting = 26
+        ETicketNumberControlError = 42
+        ERSTimoutExceed = 70
         ' The names the sale till gives the same states.
         ERSToPrint = EAttente
         ERSTreating = EInProcess
