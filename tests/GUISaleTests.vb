@@ -101,6 +101,34 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ASaleIsPaidClosedAndItsTicketQueuedForThePrintTask()
+        Assert.True(StartTill(EUISaleMode.EUISMSale))
+        Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
+        Dim sale As frmSale = frmSale.DefInstance
+        Dim boxes As Integer = TestRoot.Answering(
+            Sub()
+                sale.Show()
+                Application.DoEvents()
+                sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
+                sale.txtTicketCode.Text = "DAY"
+                sale.cmdAdd.PerformClick()
+                sale.TapeProcess("Payment")
+                sale.cmdAdd.PerformClick()
+                sale.tmrSale.Enabled = False
+            End Sub, CloseBox, CloseBox, CloseBox)
+        sale.Hide()
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        ' The header, the day pass at 45.00, the cash payment, and the header of the next transaction.
+        Assert.Equal(4L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SOperation"))
+        Assert.Equal(45.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = 'DAY' AND TransactionCode = 1"))
+        Assert.Equal(45.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE OperationType = 2"))
+        Dim request As String = Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")).Single()
+        Assert.Contains("MainTicketCode=DAY", File.ReadAllText(request))
+        Assert.Equal(0, boxes)
+        GGlobal.UI.CashDesk.Disconnect(1)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
