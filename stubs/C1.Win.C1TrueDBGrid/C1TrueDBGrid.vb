@@ -205,18 +205,38 @@ Public Class C1TrueDBGrid
 
     ''' <summary>Applies AllowUpdate, Locked and ExtendRightColumn to the columns.</summary>
     Friend Sub ApplyColumnState()
-        Dim last As C1DataColumn = Nothing
         For Each column As C1DataColumn In m_Columns
             column.GridColumn.ReadOnly = Not m_AllowUpdate OrElse column.Display.Locked
-            If column.GridColumn.Visible Then last = column
+            column.GridColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.None
         Next
+        ExtendLastColumn()
+    End Sub
+
+    ' With ExtendRightColumn, the last visible column is widened to the right edge by hand (the
+    ' Fill mode of the grid widens the wrong column under Mono); it keeps its own width to go back to.
+    Private m_Extended As C1DataColumn
+    Private m_ExtendedWidth As Integer
+
+    Private Sub ExtendLastColumn()
+        Dim last As C1DataColumn = If(m_ExtendRightColumn, m_Columns.LastOrDefault(Function(c) c.GridColumn.Visible), Nothing)
+        If m_Extended IsNot Nothing AndAlso m_Extended IsNot last Then m_Extended.GridColumn.Width = m_ExtendedWidth
+        If last Is Nothing Then m_Extended = Nothing : Return
+        If m_Extended IsNot last Then m_Extended = last : m_ExtendedWidth = last.GridColumn.Width
+        Dim others As Integer = RowHeadersWidth + 2
         For Each column As C1DataColumn In m_Columns
-            If m_ExtendRightColumn AndAlso column Is last Then
-                column.GridColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
-            Else
-                column.GridColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.None
-            End If
+            If column IsNot last AndAlso column.GridColumn.Visible Then others += column.GridColumn.Width
         Next
+        last.GridColumn.Width = Math.Max(m_ExtendedWidth, ClientSize.Width - others)
+    End Sub
+
+    Protected Overrides Sub OnColumnStateChanged(ByVal e As DataGridViewColumnStateChangedEventArgs)
+        MyBase.OnColumnStateChanged(e)
+        If e.StateChanged = DataGridViewElementStates.Visible Then ExtendLastColumn()
+    End Sub
+
+    Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+        MyBase.OnSizeChanged(e)
+        ExtendLastColumn()
     End Sub
 
     Private Sub ApplySelectionMode()
