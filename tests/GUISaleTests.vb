@@ -125,7 +125,36 @@ Public Class GUISaleTests
         Dim request As String = Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")).Single()
         Assert.Contains("MainTicketCode=DAY", File.ReadAllText(request))
         Assert.Equal(0, boxes)
+        sale.Dispose()
         GGlobal.UI.CashDesk.Disconnect(1)
+    End Sub
+
+    <Fact>
+    Public Sub ASaleRefusesATicketWithoutPrintingFormatOrPrintSupport()
+        m_Root.Execute("DB/GData.MDB", "UPDATE TicketPrintingFormat SET Ticket_Code = 'WEK'; INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Printable) VALUES ('1', 'WEK', 1, 1, 'Week pass', 1)")
+        Assert.True(StartTill(EUISaleMode.EUISMSale))
+        Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
+        Dim sale As frmSale = frmSale.DefInstance
+        Dim messages As New List(Of String)
+        Dim note As Action(Of Form) = Sub(box)
+                                          ' The text of Mono's message box.
+                                          messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                          box.Close()
+                                      End Sub
+        TestRoot.Answering(Sub()
+                               sale.Show()
+                               Application.DoEvents()
+                               For Each code As String In {"DAY", "WEK"}
+                                   sale.ActiveControl = sale.txtTicketCode
+                                   sale.txtTicketCode.Text = code
+                                   sale.cmdAdd.PerformClick()
+                               Next
+                               sale.tmrSale.Enabled = False
+                           End Sub, note, note, note, note)
+        sale.Dispose()
+        GGlobal.UI.CashDesk.Disconnect(1)
+        Assert.Equal({"DAY1 " & GGlobal.MMessage.FindMessage(12, 41), "WEK1 " & GGlobal.MMessage.FindMessage(12, 56)}, messages)
+        Assert.Equal(1L, m_Root.Scalar(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB"), "SELECT COUNT(*) FROM SOperation"))
     End Sub
 
     <Fact>
