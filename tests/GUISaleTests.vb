@@ -101,7 +101,7 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub ASaleIsPaidClosedAndItsTicketQueuedForThePrintTask()
+    Public Sub ASaleLineIsDeletedTheRestPaidClosedAndItsTicketQueuedForThePrintTask()
         Assert.True(StartTill(EUISaleMode.EUISMSale))
         Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
         Dim sale As frmSale = frmSale.DefInstance
@@ -109,9 +109,15 @@ Public Class GUISaleTests
             Sub()
                 sale.Show()
                 Application.DoEvents()
-                sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
-                sale.txtTicketCode.Text = "DAY"
-                sale.cmdAdd.PerformClick()
+                For Each line As Integer In {1, 2}
+                    sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
+                    sale.txtTicketCode.Text = "DAY"
+                    sale.cmdAdd.PerformClick()
+                Next
+                ' The second line, not printed yet, is chosen in the grid and deleted.
+                sale.ActiveControl = sale.TDBGridSale
+                sale.TDBGridSale.Row = 2
+                sale.cmdDelete.PerformClick()
                 sale.TapeProcess("Payment")
                 sale.cmdAdd.PerformClick()
                 sale.tmrSale.Enabled = False

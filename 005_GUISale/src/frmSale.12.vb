@@ -190,7 +190,7 @@ Partial Friend Class frmSale
 				If TDBGridSale.Columns.Item(1).CellValue(nBookmark) = SOperation.TransactionCode Then
 					dTicketNumber = TDBGridSale.Columns.Item(0).CellValue(nBookmark)
 					nOperationType = TDBGridSale.Columns.Item(2).CellValue(nBookmark)
-					nQuantity = TDBGridSale.Columns.Item(5).CellValue(nBookmark)
+					nQuantity = TDBGridSale.Columns.Item(3).CellValue(nBookmark)
 					If GSaleGSLGlobal_definst.GSL.IsMainOperation(nOperationType) And SOperation.OperationType = nOperationType And nQuantity < 0 Then
 						If Not SMMagCard.IsCardNoSale(dTicketNumber) Then
 							cmdModify.Enabled = True
