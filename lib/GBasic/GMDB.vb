@@ -69,3 +69,25 @@ Public Class GMDB
         Return ExecuteQuery(If(Result, "COMMIT TRANSACTION", "ROLLBACK TRANSACTION"))
     End Function
 End Class
+
+''' <summary>
+''' A component that reads its rows from one database, named by its DSN at Init: the contract
+''' libraries that the data engine opens on its own database.
+''' </summary>
+Public MustInherit Class GDBComponent
+    Protected DB As GMDB
+
+    ''' <summary>Opens the database, named by its DSN; the data engine calls it at its Init.</summary>
+    Public Function Init(ByVal Dsn As String) As Boolean
+        If DB IsNot Nothing Then DB.Dispose()
+        DB = New GMDB()
+        Return DB.Init(Dsn)
+    End Function
+
+    ''' <summary>The row of a company's code in a table; Nothing when it is not there.</summary>
+    Protected Function FindCodeRow(ByVal Table As String, ByVal CompanyCode As GBString, ByVal Code As GBString) As DataRow
+        Dim rows As DataTable = Nothing
+        If DB Is Nothing OrElse Not DB.ExecuteQueryWithResultNoNbr("SELECT * FROM " & Table & " WHERE CompanyCode = @p0 AND Code = @p1", rows, If(CompanyCode Is Nothing, "", CompanyCode.Value), If(Code Is Nothing, "", Code.Value)) OrElse rows.Rows.Count = 0 Then Return Nothing
+        Return rows.Rows(0)
+    End Function
+End Class

@@ -5,14 +5,7 @@ Imports GBasic
 ''' engine as GD.GDCBedDay.
 ''' </summary>
 Public Class GGDCBedDay
-    Private m_DB As GMDB
-
-    ''' <summary>Opens the database of the contracts, named by its DSN; the data engine calls it at its Init.</summary>
-    Public Function Init(ByVal Dsn As String) As Boolean
-        If m_DB IsNot Nothing Then m_DB.Dispose()
-        m_DB = New GMDB()
-        Return m_DB.Init(Dsn)
-    End Function
+    Inherits GDBComponent
 
     ''' <summary>
     ''' Reads a contract into Contract, which is made when it is Nothing (so the caller always has
@@ -21,10 +14,9 @@ Public Class GGDCBedDay
     ''' </summary>
     Public Function FindContract(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Contract As GContract) As Boolean
         If Contract Is Nothing Then Contract = New GContract()
-        Dim rows As DataTable = Nothing
-        If m_DB Is Nothing OrElse Not m_DB.ExecuteQueryWithResultNoNbr("SELECT * FROM ContractBedDay WHERE CompanyCode = @p0 AND Code = @p1", rows, If(CompanyCode Is Nothing, "", CompanyCode.Value), If(Code Is Nothing, "", Code.Value)) Then Return False
-        If rows.Rows.Count = 0 Then Return False
-        Contract.Load(rows.Rows(0))
+        Dim row As DataRow = FindCodeRow("ContractBedDay", CompanyCode, Code)
+        If row Is Nothing Then Return False
+        Contract.Load(row)
         Return True
     End Function
 End Class
