@@ -136,6 +136,31 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub StopPrintingTakesBackTheQueuedTicketAndMarksItsLine()
+        Assert.True(StartTill(EUISaleMode.EUISMSale))
+        Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
+        Dim sale As frmSale = frmSale.DefInstance
+        ' The question is answered Yes, the reason asked next is left empty.
+        TestRoot.Answering(Sub()
+                               sale.Show()
+                               Application.DoEvents()
+                               sale.ActiveControl = sale.txtTicketCode
+                               sale.txtTicketCode.Text = "DAY"
+                               sale.cmdAdd.PerformClick()
+                               sale.TapeProcess("Payment")
+                               sale.cmdAdd.PerformClick()
+                               sale.tmrSale.Enabled = False
+                               sale.TapeProcess("StopPrint")
+                           End Sub, Sub(box) box.AcceptButton.PerformClick(), Sub(box) box.AcceptButton.PerformClick())
+        sale.Dispose()
+        GGlobal.UI.CashDesk.Disconnect(1)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Empty(Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")))
+        Assert.EndsWith("Day pass *", CStr(m_Root.Scalar(session, "SELECT Label FROM SOperation WHERE TicketCode = 'DAY'")))
+        Assert.Equal(1L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SError"))
+    End Sub
+
+    <Fact>
     Public Sub ASaleRefusesATicketWithoutPrintingFormatOrPrintSupport()
         m_Root.Execute("DB/GData.MDB", "UPDATE TicketPrintingFormat SET Ticket_Code = 'WEK'; INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Printable) VALUES ('1', 'WEK', 1, 1, 'Week pass', 1)")
         Assert.True(StartTill(EUISaleMode.EUISMSale))
