@@ -161,8 +161,10 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub ASaleRefusesATicketWithoutPrintingFormatOrPrintSupport()
-        m_Root.Execute("DB/GData.MDB", "UPDATE TicketPrintingFormat SET Ticket_Code = 'WEK'; INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Printable) VALUES ('1', 'WEK', 1, 1, 'Week pass', 1)")
+    Public Sub ASaleRefusesATicketWithoutPrintingFormatOrPrintSupportAndALineWithoutVoucher()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Printable) VALUES ('1', 'WEK', 1, 1, 'Week pass', 1), ('1', 'SEA', 1, 1, 'Season pass', 1);" &
+            "INSERT INTO TicketPrintingFormat VALUES ('1', 'SEA', 1, '', '', 0, 0, '1', 'DAYPASS');" &
+            "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'CC', 'Hotel', 1, 1, 0, 0)")
         Assert.True(StartTill(EUISaleMode.EUISMSale))
         Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
         Dim sale As frmSale = frmSale.DefInstance
@@ -175,7 +177,9 @@ Public Class GUISaleTests
         TestRoot.Answering(Sub()
                                sale.Show()
                                Application.DoEvents()
-                               For Each code As String In {"DAY", "WEK"}
+                               ' The last one is sold to a contract customer that needs voucher numbers, with none typed.
+                               For Each code As String In {"WEK", "SEA", "DAY"}
+                                   If code = "DAY" Then sale.GComboContractCustomer.BoundText = "CC"
                                    sale.ActiveControl = sale.txtTicketCode
                                    sale.txtTicketCode.Text = code
                                    sale.cmdAdd.PerformClick()
@@ -184,7 +188,7 @@ Public Class GUISaleTests
                            End Sub, note, note, note, note)
         sale.Dispose()
         GGlobal.UI.CashDesk.Disconnect(1)
-        Assert.Equal({"DAY1 " & GGlobal.MMessage.FindMessage(12, 41), "WEK1 " & GGlobal.MMessage.FindMessage(12, 56)}, messages)
+        Assert.Equal({"WEK1 " & GGlobal.MMessage.FindMessage(12, 41), "SEA1 " & GGlobal.MMessage.FindMessage(12, 56), GGlobal.MMessage.FindMessage(12, 24)}, messages)
         Assert.Equal(1L, m_Root.Scalar(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB"), "SELECT COUNT(*) FROM SOperation"))
     End Sub
 
