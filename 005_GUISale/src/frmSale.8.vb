@@ -271,13 +271,14 @@ OkEnd:
         cmdMagneticCard.Text = GGlobal.MMessage.FindMessage(1, 87)
         cmdTempoSki.Text = GGlobal.MMessage.FindMessage(1, 88)
         ' Rental takes priority over client mode. If neither is allowed, the button keeps its
-        ' design-time text and image. Image.FromFile throws when the picture file is missing.
+        ' design-time text and image. The picture is read through a stream (the native loader
+        ' takes no Windows path here); a missing file throws.
         If SMRental.IsRentalAllowed Then
             cmdFidelity.Text = GGlobal.MMessage.FindMessage(1, 100)
-            cmdFidelity.Image = System.Drawing.Image.FromFile(GBasicGBGlobal_definst.GB.G7Path & "\Picture\Rental.png")
+            cmdFidelity.Image = System.Drawing.Image.FromStream(IO.File.OpenRead(GBasicGBGlobal_definst.GB.G7Path & "\Picture\Rental.png"))
         ElseIf SMClient.IsClientAllowed Then
             cmdFidelity.Text = GGlobal.MMessage.FindMessage(1, 101)
-            cmdFidelity.Image = System.Drawing.Image.FromFile(GBasicGBGlobal_definst.GB.G7Path & "\Picture\B2CCustomer.png")
+            cmdFidelity.Image = System.Drawing.Image.FromStream(IO.File.OpenRead(GBasicGBGlobal_definst.GB.G7Path & "\Picture\B2CCustomer.png"))
         End If
         cmdFamily.Text = GGlobal.MMessage.FindMessage(1, 133)
         cmdOrder.Text = GGlobal.MMessage.FindMessage(1, 113)
