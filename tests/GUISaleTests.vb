@@ -100,29 +100,48 @@ Public Class GUISaleTests
         GGlobal.UI.CashDesk.Disconnect(1)
     End Sub
 
-    <Fact>
-    Public Sub ASaleLineIsDeletedTheRestPaidClosedAndItsTicketQueuedForThePrintTask()
+    ''' <summary>
+    ''' Signs in at PV as AA and takes the cashier's steps on the sale screen, each modal window on
+    ''' top answered by the next answer; the screen is then closed and the desk disconnected.
+    ''' Returns the number of answers taken.
+    ''' </summary>
+    Private Function OnTheSaleScreen(ByVal steps As Action(Of frmSale), ByVal ParamArray answers() As Action(Of Form)) As Integer
         Assert.True(StartTill(EUISaleMode.EUISMSale))
         Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
         Dim sale As frmSale = frmSale.DefInstance
-        Dim boxes As Integer = TestRoot.Answering(
-            Sub()
-                sale.Show()
-                Application.DoEvents()
-                For Each line As Integer In {1, 2}
-                    sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
-                    sale.txtTicketCode.Text = "DAY"
-                    sale.cmdAdd.PerformClick()
-                Next
+        Try
+            Return TestRoot.Answering(Sub()
+                                          sale.Show()
+                                          Application.DoEvents()
+                                          steps(sale)
+                                          sale.tmrSale.Enabled = False
+                                      End Sub, answers)
+        Finally
+            sale.Dispose()
+            GGlobal.UI.CashDesk.Disconnect(1)
+        End Try
+    End Function
+
+    ''' <summary>A ticket typed in by its code, then Add.</summary>
+    Private Shared Sub Sell(ByVal sale As frmSale, ByVal code As String)
+        sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
+        sale.txtTicketCode.Text = code
+        sale.cmdAdd.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub ASaleLineIsDeletedTheRestPaidClosedAndItsTicketQueuedForThePrintTask()
+        Dim boxes As Integer = OnTheSaleScreen(
+            Sub(sale)
+                Sell(sale, "DAY")
+                Sell(sale, "DAY")
                 ' The second line, not printed yet, is chosen in the grid and deleted.
                 sale.ActiveControl = sale.TDBGridSale
                 sale.TDBGridSale.Row = 2
                 sale.cmdDelete.PerformClick()
                 sale.TapeProcess("Payment")
                 sale.cmdAdd.PerformClick()
-                sale.tmrSale.Enabled = False
             End Sub, CloseBox, CloseBox, CloseBox)
-        sale.Hide()
         Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         ' The header, the day pass at 45.00, the cash payment, and the header of the next transaction.
         Assert.Equal(4L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SOperation"))
@@ -131,29 +150,18 @@ Public Class GUISaleTests
         Dim request As String = Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")).Single()
         Assert.Contains("MainTicketCode=DAY", File.ReadAllText(request))
         Assert.Equal(0, boxes)
-        sale.Dispose()
-        GGlobal.UI.CashDesk.Disconnect(1)
     End Sub
 
     <Fact>
     Public Sub StopPrintingTakesBackTheQueuedTicketAndMarksItsLine()
-        Assert.True(StartTill(EUISaleMode.EUISMSale))
-        Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
-        Dim sale As frmSale = frmSale.DefInstance
         ' The question is answered Yes, the reason asked next is left empty.
-        TestRoot.Answering(Sub()
-                               sale.Show()
-                               Application.DoEvents()
-                               sale.ActiveControl = sale.txtTicketCode
-                               sale.txtTicketCode.Text = "DAY"
-                               sale.cmdAdd.PerformClick()
-                               sale.TapeProcess("Payment")
-                               sale.cmdAdd.PerformClick()
-                               sale.tmrSale.Enabled = False
-                               sale.TapeProcess("StopPrint")
-                           End Sub, Sub(box) box.AcceptButton.PerformClick(), Sub(box) box.AcceptButton.PerformClick())
-        sale.Dispose()
-        GGlobal.UI.CashDesk.Disconnect(1)
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                            sale.tmrSale.Enabled = False
+                            sale.TapeProcess("StopPrint")
+                        End Sub, Sub(box) box.AcceptButton.PerformClick(), Sub(box) box.AcceptButton.PerformClick())
         Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         Assert.Empty(Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")))
         Assert.EndsWith("Day pass *", CStr(m_Root.Scalar(session, "SELECT Label FROM SOperation WHERE TicketCode = 'DAY'")))
@@ -165,29 +173,19 @@ Public Class GUISaleTests
         m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Printable) VALUES ('1', 'WEK', 1, 1, 'Week pass', 1), ('1', 'SEA', 1, 1, 'Season pass', 1);" &
             "INSERT INTO TicketPrintingFormat VALUES ('1', 'SEA', 1, '', '', 0, 0, '1', 'DAYPASS');" &
             "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'CC', 'Hotel', 1, 1, 0, 0)")
-        Assert.True(StartTill(EUISaleMode.EUISMSale))
-        Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
-        Dim sale As frmSale = frmSale.DefInstance
         Dim messages As New List(Of String)
         Dim note As Action(Of Form) = Sub(box)
                                           ' The text of Mono's message box.
                                           messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
                                           box.Close()
                                       End Sub
-        TestRoot.Answering(Sub()
-                               sale.Show()
-                               Application.DoEvents()
-                               ' The last one is sold to a contract customer that needs voucher numbers, with none typed.
-                               For Each code As String In {"WEK", "SEA", "DAY"}
-                                   If code = "DAY" Then sale.GComboContractCustomer.BoundText = "CC"
-                                   sale.ActiveControl = sale.txtTicketCode
-                                   sale.txtTicketCode.Text = code
-                                   sale.cmdAdd.PerformClick()
-                               Next
-                               sale.tmrSale.Enabled = False
-                           End Sub, note, note, note, note)
-        sale.Dispose()
-        GGlobal.UI.CashDesk.Disconnect(1)
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "WEK")
+                            Sell(sale, "SEA")
+                            ' Sold to a contract customer that needs voucher numbers, with none typed.
+                            sale.GComboContractCustomer.BoundText = "CC"
+                            Sell(sale, "DAY")
+                        End Sub, note, note, note, note)
         Assert.Equal({"WEK1 " & GGlobal.MMessage.FindMessage(12, 41), "SEA1 " & GGlobal.MMessage.FindMessage(12, 56), GGlobal.MMessage.FindMessage(12, 24)}, messages)
         Assert.Equal(1L, m_Root.Scalar(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB"), "SELECT COUNT(*) FROM SOperation"))
     End Sub

@@ -51,10 +51,10 @@ Public Class TestRoot
         End Using
     End Function
 
-    '''
+    ''' <summary>
     ''' Runs an action and, each time a modal window is on top, takes the next step on it (fill
     ''' its fields and click, close a message box, ...). Returns the number of steps taken.
-    '''
+    ''' </summary>
     Public Shared Function Answering(ByVal action As Action, ByVal ParamArray steps() As Action(Of Form)) As Integer
         Dim taken As Integer = 0
         Dim timer As New Timer With {.Interval = 200}
