@@ -51,9 +51,9 @@ Public Class GGDevice
         Return DB.Init("GDevice")
     End Function
 
-    ''' <summary>Label of a request status.</summary>
+    ''' <summary>Label of a request status, as GRequest gives it.</summary>
     Public Function GetStatus(ByVal Status As ERequestStatus) As String
-        Return Status.ToString()
+        Return GRequest.GetStatus(Status)
     End Function
 
     ''' <summary>Reads one request file.</summary>
