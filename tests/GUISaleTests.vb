@@ -191,6 +191,27 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub EachPriceModeGivesTheLinePriceFromWhatTheCashierTypes()
+        ' FRE is priced by the cashier, UNI by its number of units at 10.00, and DAY in the
+        ' discount price group DIS at 40.00 less the percentage typed (25 by default).
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, PriceMode, Printable) VALUES ('1', 'FRE', 1, 1, 'Free price', 1, 0), ('1', 'UNI', 1, 1, 'Units', 4, 0);" &
+            "INSERT INTO PriceGroup VALUES ('1', 'DIS', 'Discount', 1, 1, 0, '', '', '1', 'SEASON');" &
+            "UPDATE Ticket SET PriceMode = 1 WHERE Code = 'DAY';" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'UNI', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 10, NULL), ('1', 'DIS', '1', 'DAY', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 40, 25)")
+        OnTheSaleScreen(Sub(sale)
+                            For Each line As String() In {({"PUB", "FRE", "12.5"}), ({"PUB", "UNI", "3"}), ({"DIS", "DAY", "50"})}
+                                sale.GComboPriceGroup.BoundText = line(0)
+                                sale.ActiveControl = sale.txtTicketCode
+                                sale.txtTicketCode.Text = line(1)
+                                sale.mskTicketPrice.Text = line(2)
+                                sale.cmdAdd.PerformClick()
+                            Next
+                        End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal({12.5, 30.0, 20.0}, {"FRE", "UNI", "DAY"}.Select(Function(code) CDbl(m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = '" & code & "'"))))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()

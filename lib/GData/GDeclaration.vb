@@ -7,17 +7,18 @@ Public Module GDeclaration
     Public Enum ETicketPriceMode
         ''' <summary>The price of the price group, as it stands.</summary>
         PriceGroup = 0
-        ''' <summary>The cashier types the price in.</summary>
+        ''' <summary>
+        ''' The cashier types the price in; in a discount price group, the percentage taken off the
+        ''' price of the price group.
+        ''' </summary>
         ETPMFree = 1
         EPMManual = 1
         ModeManual = 1
-        ''' <summary>The price of the price group less a percentage that the cashier types in.</summary>
-        EPMPercent = 2
+        EPMPercent = 1
         ''' <summary>The price of the price group is for one unit; the cashier types the number of units.</summary>
-        EPMNumberUnit = 3
-        ppTicketPriceModeNumberOfUnits = 3
-        ''' <summary>The cashier types a quantity; the price of the price group is the unit price.</summary>
         ETPMQuantityThenPrice = 4
+        EPMNumberUnit = 4
+        ppTicketPriceModeNumberOfUnits = 4
         ''' <summary>The ticket can't be sold without a price in the price group.</summary>
         ETPMNoPrice = 5
         ''' <summary>A permission with a limited number of passages, at the price of the price group.</summary>
@@ -80,13 +81,15 @@ Public Module GDeclaration
     ''' <summary>The kinds of a price group.</summary>
     Public Enum EPriceGroupType
         EPTStandard = 0
-        ''' <summary>Its prices carry a discount rate (Price.DiscountPrice, a percentage).</summary>
+        ''' <summary>
+        ''' Its prices carry a discount rate (Price.DiscountPrice, a percentage), which varies with
+        ''' the ticket and the period.
+        ''' </summary>
         EPTDiscount = 1
+        EPGDiscountVariableTicket = 1
+        VariablePriceGroup = 1
         ''' <summary>Sold against vouchers: the price is typed in.</summary>
         EPTVoucher = 2
-        ''' <summary>The discount rate varies with the ticket and the period.</summary>
-        EPGDiscountVariableTicket = 3
-        VariablePriceGroup = 3
     End Enum
 
     ''' <summary>How an amount is rounded to a currency's business precision.</summary>
