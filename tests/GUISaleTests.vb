@@ -122,6 +122,11 @@ Public Class GUISaleTests
         End Try
     End Function
 
+    ''' <summary>The text of Mono's message box.</summary>
+    Private Shared Function MessageBoxText(ByVal box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+    End Function
+
     ''' <summary>A ticket typed in by its code, then Add.</summary>
     Private Shared Sub Sell(ByVal sale As frmSale, ByVal code As String)
         sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
@@ -175,8 +180,7 @@ Public Class GUISaleTests
             "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'CC', 'Hotel', 1, 1, 0, 0)")
         Dim messages As New List(Of String)
         Dim note As Action(Of Form) = Sub(box)
-                                          ' The text of Mono's message box.
-                                          messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                          messages.Add(MessageBoxText(box))
                                           box.Close()
                                       End Sub
         OnTheSaleScreen(Sub(sale)
@@ -209,6 +213,78 @@ Public Class GUISaleTests
                         End Sub)
         Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         Assert.Equal({12.5, 30.0, 20.0}, {"FRE", "UNI", "DAY"}.Select(Function(code) CDbl(m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = '" & code & "'"))))
+    End Sub
+
+    <Fact>
+    Public Sub ALineTakesItsLinkTicketsAndTheSupportTheCashierChooses()
+        ' DAY goes with the insurance INS (mandatory, 3.00) and the lunch LUN (optional, 12.00),
+        ' may be printed on the ticket TKT or the card KEY, and asks the skier's level from a list.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, PriceMode, Printable) VALUES ('1', 'INS', 1, 1, 'Insurance', 0, 0), ('1', 'LUN', 1, 1, 'Lunch', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'INS', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 3, NULL), ('1', 'PUB', '1', 'LUN', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 12, NULL);" &
+            "INSERT INTO LinkTicket VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'INS', 1, 0, 0, 1, 0, 0), ('1', 'DAY', 1, 'PUB', 2, '1', 'LUN', 1, 1, 0, 1, 0, 0);" &
+            "UPDATE Ticket SET VariableSupport = 1 WHERE Code = 'DAY';" &
+            "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'KEY', 'Card', 0);" &
+            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'KEY', 0, 1, 0);" &
+            "INSERT INTO TicketSupport VALUES ('1', 'DAY', 1, 'PUB', 0, '1', 'KEY');" &
+            "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 5, '1', 'LEVELS', 0, 1);" &
+            "INSERT INTO InfoListItem VALUES ('1', 'LEVELS', 'A', 'Beginner'), ('1', 'LEVELS', 'B', 'Expert');" &
+            "INSERT INTO LinkMoreInfo VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'LVL', 1, 0, NULL, NULL, 0, 99, 0)")
+        Dim offered As New List(Of String)
+        ' Ctrl+Enter offers the supports.
+        OnTheSaleScreen(Sub(sale)
+                            sale.ActiveControl = sale.txtTicketCode
+                            sale.txtTicketCode.Text = "DAY"
+                            sale.TapeProcess("CTRLENTER")
+                        End Sub,
+                        Sub(links) DirectCast(links, frmLinkTicket).cmdOk.PerformClick(),
+                        Sub(supports)
+                            Dim list As ListBox = DirectCast(supports, frmSupport).lstSupport
+                            offered.AddRange(list.Items.Cast(Of Object).Select(Function(item) list.GetItemText(item)))
+                            list.SelectedIndex = offered.FindIndex(Function(text) text.StartsWith("Card"))
+                            DirectCast(supports, frmSupport).cmdOK.PerformClick()
+                        End Sub,
+                        Sub(info)
+                            DirectCast(info, frmMoreInfo).lstMoreInfo.SelectedValue = "B"
+                            DirectCast(info, frmMoreInfo).cmdOk.PerformClick()
+                        End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal(2, offered.Count)
+        Assert.Equal(60.0, m_Root.Scalar(session, "SELECT SUM(Amount) FROM SOperation WHERE TicketCode IN ('DAY', 'INS', 'LUN')"))
+        Assert.Equal("KEY", m_Root.Scalar(session, "SELECT SupportCode FROM SSaleSupport"))
+        Assert.Equal("B", m_Root.Scalar(session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'LVL'"))
+    End Sub
+
+    <Fact>
+    Public Sub AQuantityAndValidityDateOutOfBoundsAreRefusedAndTheLineTakesTheOnesTyped()
+        ' The season ends in 30 days; AA may sell deposits.
+        m_Root.Execute("DB/GData.MDB", "UPDATE Config SET EndDate = '" & Date.Today.AddDays(30).ToString("yyyy-MM-dd") & " 23:59:59';" &
+            "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSDeposit')")
+        Dim messages As New List(Of String)
+        Dim tomorrow As Date = Date.Today.AddDays(1)
+        OnTheSaleScreen(Sub(sale)
+                            sale.mskQuantity.Text = "0"
+                            Assert.Equal("1", sale.mskQuantity.Text)
+                            ' More than the ticket quantity of the settings (10) asks, and No keeps the line out.
+                            sale.mskQuantity.Text = "12"
+                            Sell(sale, "DAY")
+                            sale.mskStartValidityDate.Text = Date.Today.AddDays(40).ToShortDateString()
+                            sale.mskStartValidityDate.Text = tomorrow.ToShortDateString()
+                            sale.mskQuantity.Text = "2"
+                            sale.chkDeposit.Checked = True
+                            Sell(sale, "DAY")
+                        End Sub,
+                        Sub(question)
+                            messages.Add(MessageBoxText(question))
+                            question.Controls.OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick()
+                        End Sub,
+                        Sub(box)
+                            messages.Add(MessageBoxText(box))
+                            box.Close()
+                        End Sub)
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 12), GGlobal.MMessage.FindMessage(12, frmSale.EMsgBox.EMBStartValidityDateSup)}, messages)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal(1L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
+        Assert.Equal({"2", "90", "True", tomorrow.ToString("yyyy-MM-dd")}, {"Quantity", "Amount", "Deposit", "date(StartValidityDate)"}.Select(Function(column) CStr(m_Root.Scalar(session, "SELECT " & column & " FROM SOperation WHERE TicketCode = 'DAY'"))))
     End Sub
 
     <Fact>
