@@ -288,6 +288,61 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub VouchersOfAnOrderArePaidOnlyOnceCopiedIntoTheSale()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'TO', 'Tour operator', 1, 0, 1, 0)")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.GComboContractCustomer.BoundText = "TO"
+                            ' The tour operator's voucher V1 for a day pass; paying it as it stands is refused.
+                            sale.GEcboOperation.BoundText = "4"
+                            sale.mskVoucher.Text = "V1"
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.TapeProcess("CopyAllVoucherIntoSale")
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                        End Sub, Sub(box)
+                                     messages.Add(MessageBoxText(box))
+                                     box.Close()
+                                 End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal({GGlobal.MMessage.FindMessage(12, 52)}, messages)
+        ' The voucher, the sale copied from it, its payment, and the header of the next transaction.
+        Assert.Equal("4 DAY 45.0|0 DAY 45.0|2  45.0|6  0.0", String.Join("|", {2, 3, 4, 5}.Select(Function(ref) CStr(m_Root.Scalar(session, "SELECT OperationType || ' ' || TicketCode || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref)))))
+    End Sub
+
+    <Fact>
+    Public Sub ATicketIsChosenByKeyOnScreenKeyAndListAndTheStandardPriceGroupKeyComesBack()
+        ' F1 is the day pass and F2 the price group DIS (DAY at 40.00); the standard one is PUB.
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Sale]" & vbLf, "[Sale]" & vbLf & "DefaultPriceGroup=PUB" & vbLf) & "[1]" & vbLf & "T DAY1=(0,112)" & vbLf & "PG DIS=(0,113)" & vbLf)
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO PriceGroup VALUES ('1', 'DIS', 'Discount', 0, 1, 0, '', '', '1', 'SEASON');" &
+            "INSERT INTO Price VALUES ('1', 'DIS', '1', 'DAY', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 40, NULL)")
+        Dim press As Action(Of frmSale, Keys) = Sub(sale, key) sale.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sale, {New KeyEventArgs(key)})
+        OnTheSaleScreen(Sub(sale)
+                            ' F2, then F1 twice: two day passes in DIS.
+                            press(sale, Keys.F2)
+                            press(sale, Keys.F1)
+                            press(sale, Keys.F1)
+                            sale.cmdAdd.PerformClick()
+                            sale.TapeProcess("GrpStd")
+                            ' The on-screen keys shown, and F1 clicked with the mouse (the keys are off while the
+                            ' ticket code is typed).
+                            sale.TapeProcess("Keyboard")
+                            sale.ActiveControl = sale.mskQuantity
+                            Dim key As Button = sale.cmdF(112)
+                            key.GetType().GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(key, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+                            key.PerformClick()
+                            sale.cmdAdd.PerformClick()
+                            ' The day pass chosen in the list of tickets.
+                            sale.cboTicket.SelectedIndex = sale.cboTicket.FindString("Day pass")
+                            sale.cmdAdd.PerformClick()
+                        End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal({"DIS 2 80.0", "PUB 1 45.0", "PUB 1 45.0"}, {2, 3, 4}.Select(Function(ref) CStr(m_Root.Scalar(session, "SELECT PriceGroupCode || ' ' || Quantity || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref))))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()

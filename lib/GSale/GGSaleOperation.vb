@@ -253,7 +253,8 @@ Partial Public Class GGSale
     ''' <summary>
     ''' The amount of a transaction in the main currency and in the second one (SecondOK tells
     ''' whether there is one): with OnlySale (the default), the total of its sales (cancels deducted); otherwise
-    ''' what remains to pay, its payments (and their differences) deducted.
+    ''' what remains to pay, its payments (and their differences) deducted. The vouchers of an
+    ''' order are not due: they count once copied into the sale.
     ''' </summary>
     Public Function CalculateAmount(ByVal TransactionCode As Integer, ByVal MainCurrency As GData.GCurrency, ByVal SecondCurrency As GData.GCurrency, ByRef Amount As Double, ByRef SecondAmount As Double, Optional ByRef SecondOK As Boolean = False, Optional ByVal OnlySale As Boolean = True) As Boolean
         Dim rows As DataTable = TransactionRows(TransactionCode, "CalculateAmount")
@@ -265,7 +266,7 @@ Partial Public Class GGSale
             Dim type As EOperation = RowType(row)
             If IsPaymentOperation(type) Then
                 If Not OnlySale Then Amount -= GBConvert.FieldNumber(row("Amount")) + GBConvert.FieldNumber(row("Difference"))
-            Else
+            ElseIf Not IsVoucherOperation(type) Then
                 Amount += SaleAmount(type, GBConvert.FieldNumber(row("Amount")))
             End If
         Next
