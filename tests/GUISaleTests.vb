@@ -19,6 +19,7 @@ Public Class GUISaleTests
     End Function
 
     Private Shared ReadOnly CloseBox As Action(Of Form) = Sub(box) box.Close()
+    Private Shared ReadOnly AnswerNo As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick()
 
     ''' <summary>
     ''' Signs in through frmConnect as a cashier types it. A message box that follows is closed and a
@@ -275,7 +276,7 @@ Public Class GUISaleTests
                         End Sub,
                         Sub(question)
                             messages.Add(MessageBoxText(question))
-                            question.Controls.OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick()
+                            AnswerNo(question)
                         End Sub,
                         Sub(box)
                             messages.Add(MessageBoxText(box))
@@ -340,6 +341,46 @@ Public Class GUISaleTests
                         End Sub)
         Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         Assert.Equal({"DIS 2 80.0", "PUB 1 45.0", "PUB 1 45.0"}, {2, 3, 4}.Select(Function(ref) CStr(m_Root.Scalar(session, "SELECT PriceGroupCode || ' ' || Quantity || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref))))
+    End Sub
+
+    <Fact>
+    Public Sub EscStepsBackThroughTheCustomerTheEntryTheLinesAndThePaymentsAndQuitIsRefused()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0)")
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Dim lines As Func(Of String) = Function() CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation"))
+        OnTheSaleScreen(Sub(sale)
+                            ' At the header, Esc drops the contract customer.
+                            sale.GComboContractCustomer.BoundText = "HC"
+                            sale.TapeProcess("ESC")
+                            Assert.Equal("", sale.GComboContractCustomer.BoundText)
+                            ' A ticket typed in but not added is cleared; then the last line goes.
+                            Sell(sale, "DAY")
+                            Sell(sale, "DAY")
+                            sale.ActiveControl = sale.txtTicketCode
+                            sale.txtTicketCode.Text = "DAY"
+                            sale.TapeProcess("ESC")
+                            Assert.Equal("", sale.txtTicketCode.Text)
+                            sale.TapeProcess("ESC")
+                            Assert.Equal("6 45.0|0 45.0", lines())
+                            ' 20.00 paid; 10 typed is put back to the 25.00 due, then the payment goes.
+                            sale.TapeProcess("Payment")
+                            sale.mskAmountPay.Text = "20"
+                            sale.cmdAdd.PerformClick()
+                            sale.mskAmountPay.Text = "10"
+                            sale.TapeProcess("ESC")
+                            Assert.Equal(25.0, UpgradeSupport.GB.StringToDouble(sale.mskAmountPay.Text))
+                            sale.TapeProcess("ESC")
+                            Assert.Equal("6 45.0|0 45.0", lines())
+                            ' Back to the sale, quitting is refused while the line is there; then the line goes,
+                            ' and on the empty tape Esc asks to leave (answered No).
+                            sale.TapeProcess("ESC")
+                            sale.Close()
+                            Assert.True(sale.Visible)
+                            sale.TapeProcess("ESC")
+                            Assert.Equal("6 0.0", lines())
+                            sale.TapeProcess("ESC")
+                            Assert.True(sale.Visible)
+                        End Sub, AnswerNo)
     End Sub
 
     <Fact>

@@ -82,14 +82,17 @@ Public Class GECombo
         End Set
     End Property
 
-    ''' <summary>The number of the chosen message; "" when none is chosen. A number not in the list chooses none.</summary>
+    ''' <summary>
+    ''' The number of the chosen message; "" when none is chosen. A number not in the list chooses
+    ''' none. Setting a listed number already chosen raises Change again, as the data-bound combo does.
+    ''' </summary>
     Public Property BoundText() As String
         Get
             Dim entry As GEntry = TryCast(SelectedItem, GEntry)
             Return If(entry Is Nothing, "", entry.Number)
         End Get
         Set(ByVal value As String)
-            SelectedIndex = IndexOf(value)
+            If IndexOf(value) = SelectedIndex AndAlso SelectedIndex >= 0 AndAlso Not m_Initializing Then RaiseEvent Change(Me, EventArgs.Empty) Else SelectedIndex = IndexOf(value)
         End Set
     End Property
 
