@@ -128,6 +128,11 @@ Public Class GUISaleTests
         Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
     End Function
 
+    ''' <summary>A key pressed on the sale screen.</summary>
+    Private Shared Sub Press(ByVal sale As frmSale, ByVal key As Keys)
+        sale.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sale, {New KeyEventArgs(key)})
+    End Sub
+
     ''' <summary>A ticket typed in by its code, then Add.</summary>
     Private Shared Sub Sell(ByVal sale As frmSale, ByVal code As String)
         sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
@@ -319,12 +324,11 @@ Public Class GUISaleTests
         File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Sale]" & vbLf, "[Sale]" & vbLf & "DefaultPriceGroup=PUB" & vbLf) & "[1]" & vbLf & "T DAY1=(0,112)" & vbLf & "PG DIS=(0,113)" & vbLf)
         m_Root.Execute("DB/GData.MDB", "INSERT INTO PriceGroup VALUES ('1', 'DIS', 'Discount', 0, 1, 0, '', '', '1', 'SEASON');" &
             "INSERT INTO Price VALUES ('1', 'DIS', '1', 'DAY', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 40, NULL)")
-        Dim press As Action(Of frmSale, Keys) = Sub(sale, key) sale.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sale, {New KeyEventArgs(key)})
         OnTheSaleScreen(Sub(sale)
                             ' F2, then F1 twice: two day passes in DIS.
-                            press(sale, Keys.F2)
-                            press(sale, Keys.F1)
-                            press(sale, Keys.F1)
+                            Press(sale, Keys.F2)
+                            Press(sale, Keys.F1)
+                            Press(sale, Keys.F1)
                             sale.cmdAdd.PerformClick()
                             sale.TapeProcess("GrpStd")
                             ' The on-screen keys shown, and F1 clicked with the mouse (the keys are off while the
@@ -381,6 +385,28 @@ Public Class GUISaleTests
                             sale.TapeProcess("ESC")
                             Assert.True(sale.Visible)
                         End Sub, AnswerNo)
+    End Sub
+
+    <Fact>
+    Public Sub TwoPaymentTypesPayTheSaleAndWhatIsPaidOverIsGivenBack()
+        ' The bank card is chosen by its key, Shift+B.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO PaymentType (CompanyCode, Code, Label, Cash, PrincipalCurrency, SelectCurrency, Tape, Sale, DisplayOrder) VALUES ('1', 'CARD', 'Bank card', 0, 1, 0, 66, 1, 3)")
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            Sell(sale, "DAY")
+                            ' 40.00 by card, then 60.00 in cash for the 50.00 left: 10.00 is given back.
+                            Press(sale, Keys.Shift Or Keys.B)
+                            sale.mskAmountPay.Text = "40"
+                            sale.cmdAdd.PerformClick()
+                            sale.cboPaymentType.SelectedIndex = sale.cboPaymentType.FindString("Cash")
+                            sale.mskAmountPay.Text = "60"
+                            sale.cmdAdd.PerformClick()
+                            Assert.True(sale.mskAmountRePay.Visible)
+                            Assert.Equal(10.0, UpgradeSupport.GB.StringToDouble(sale.mskAmountRePay.Text))
+                            sale.cmdAdd.PerformClick()
+                        End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal("2 CARD 40.0|2 CASH 60.0|3 CASH -10.0|6  0.0", CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE InternalRef > 3")))
     End Sub
 
     <Fact>
