@@ -141,7 +141,7 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub ASaleLineIsDeletedTheRestPaidClosedAndItsTicketQueuedForThePrintTask()
+    Public Sub ASaleLineIsModifiedAnotherDeletedTheRestPaidClosedAndItsTicketsQueuedForThePrintTask()
         Dim boxes As Integer = OnTheSaleScreen(
             Sub(sale)
                 Sell(sale, "DAY")
@@ -150,16 +150,24 @@ Public Class GUISaleTests
                 sale.ActiveControl = sale.TDBGridSale
                 sale.TDBGridSale.Row = 2
                 sale.cmdDelete.PerformClick()
+                ' The first one is taken back and added again for two.
+                sale.ActiveControl = sale.TDBGridSale
+                sale.TDBGridSale.Row = 1
+                sale.cmdModify.PerformClick()
+                sale.mskQuantity.Text = "2"
+                sale.cmdAdd.PerformClick()
                 sale.TapeProcess("Payment")
                 sale.cmdAdd.PerformClick()
             End Sub, CloseBox, CloseBox, CloseBox)
         Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        ' The header, the day pass at 45.00, the cash payment, and the header of the next transaction.
+        ' The header, two day passes at 90.00, the cash payment, and the header of the next transaction.
         Assert.Equal(4L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SOperation"))
-        Assert.Equal(45.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = 'DAY' AND TransactionCode = 1"))
-        Assert.Equal(45.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE OperationType = 2"))
-        Dim request As String = Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")).Single()
-        Assert.Contains("MainTicketCode=DAY", File.ReadAllText(request))
+        Assert.Equal(90.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = 'DAY' AND TransactionCode = 1"))
+        Assert.Equal(90.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE OperationType = 2"))
+        ' One request a ticket.
+        Dim requests As String() = Directory.GetFiles(m_Root.Combine("PRINT", "WAIT"))
+        Assert.Equal(2, requests.Length)
+        Assert.All(requests, Sub(request) Assert.Contains("MainTicketCode=DAY", File.ReadAllText(request)))
         Assert.Equal(0, boxes)
     End Sub
 
