@@ -128,6 +128,29 @@ Public Class GUISaleTests
         Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
     End Function
 
+    '''
+    ''' The print task (part 002) prints what the till has queued, and the till follows its queue until
+    ''' the screen is free again.
+    '''
+    Private Shared Sub PrintTheQueue(ByVal sale As frmSale)
+        GTSKPrinting.DMain.TskStartMode = GDevice.GTskPrinting.StartModeEnum.automatic
+        GTSKPrinting.DMain._printers.Clear()
+        GTSKPrinting.DMain.TSK = New GTSKPrinting.GGTSKPrinting()
+        Assert.True(GTSKPrinting.DMain.TSK.Init())
+        Dim message As String = Nothing
+        Assert.True(GTSKPrinting.DMain.LoadPrinters(message), message)
+        Dim request As GDevice.GRequest = GTSKPrinting.DMain.FindRequest()
+        While request IsNot Nothing
+            GTSKPrinting.DMain.TreatRequest(request)
+            request = GTSKPrinting.DMain.FindRequest()
+        End While
+        sale.tmrSale.Enabled = True
+        Dim limit As Date = Now.AddSeconds(10)
+        While Not sale.txtTicketCode.Enabled AndAlso Now < limit
+            Application.DoEvents()
+        End While
+    End Sub
+
     ''' <summary>A key pressed on the sale screen.</summary>
     Private Shared Sub Press(ByVal sale As frmSale, ByVal key As Keys)
         sale.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sale, {New KeyEventArgs(key)})
@@ -415,6 +438,41 @@ Public Class GUISaleTests
                         End Sub)
         Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         Assert.Equal("2 CARD 40.0|2 CASH 60.0|3 CASH -10.0|6  0.0", CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE InternalRef > 3")))
+    End Sub
+
+    <Fact>
+    Public Sub ACancelLineTakesBackAPrintedLineOfAnEarlierTransactionOnlyWithinTheCancelTime()
+        ' Ten minutes to cancel a line.
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("CancelTime=00:00:00", "CancelTime=00:10:00"))
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Dim soldAt As Action(Of Date) = Sub(time) m_Root.Execute(session, "UPDATE SOperation SET OperationDate = '" & time.ToString("yyyy-MM-dd HH:mm:ss") & "' WHERE InternalRef = 2")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            ' A day pass sold, paid and printed; the next transaction begins with another.
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                            PrintTheQueue(sale)
+                            Sell(sale, "DAY")
+                            ' The first pass, chosen in the grid: an hour old it is refused, just sold it is cancelled.
+                            For Each time As Date In {Now.AddHours(-1), Now}
+                                soldAt(time)
+                                sale.ActiveControl = sale.TDBGridSale
+                                sale.TDBGridSale.Row = 1
+                                sale.TapeProcess("Cancel")
+                            Next
+                            ' The cancel line itself can't be cancelled.
+                            sale.ActiveControl = sale.TDBGridSale
+                            sale.TDBGridSale.Row = 5
+                            sale.TapeProcess("Cancel")
+                        End Sub, Sub(box)
+                                     messages.Add(MessageBoxText(box))
+                                     box.Close()
+                                 End Sub)
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 108)}, messages)
+        Assert.Equal("1 DAY 45.0|-1 DAY 45.0", CStr(m_Root.Scalar(session, "SELECT group_concat(NumberOfPrinted || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TicketCode = 'DAY' AND OperationType = 0")))
+        Assert.Equal("2 DAY 45.0", CStr(m_Root.Scalar(session, "SELECT group_concat(TransactionCode || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 8")))
     End Sub
 
     <Fact>
