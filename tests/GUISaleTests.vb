@@ -476,6 +476,31 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AnEarlierTransactionIsCancelledWholeButNotTheCurrentOne()
+        Dim opened As Integer = 0
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                            PrintTheQueue(sale)
+                            ' The header of the current transaction (row 3) opens nothing; that of the first (row 0)
+                            ' opens the cancel, confirmed with its payment.
+                            For Each row As Integer In {3, 0}
+                                sale.ActiveControl = sale.TDBGridSale
+                                sale.TDBGridSale.Row = row
+                                sale.TapeProcess("CancelTransaction")
+                            Next
+                        End Sub, Sub(form)
+                                     opened += 1
+                                     DirectCast(form, frmCancelTransaction).cmdOk.PerformClick()
+                                 End Sub)
+        Assert.Equal(1, opened)
+        ' The second transaction takes back the day pass and refunds its payment.
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal("8 DAY 45.0|3  -45.0", CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TransactionCode = 2 AND OperationType <> 6")))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()

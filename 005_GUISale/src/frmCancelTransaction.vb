@@ -138,6 +138,8 @@ Friend Class frmCancelTransaction
                 MGUISale.CancelAllTransactionFromDB(TransactionCode)
             End If
         End If
+        ' Mono closes no disabled window, so the form is enabled again to be closed.
+        Me.Enabled = True
         Me.Close()
     End Sub
 End Class
