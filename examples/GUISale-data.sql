@@ -18,7 +18,7 @@ INSERT INTO CashierRight (CompanyCode, Cashier_Code, RightCode)
         ('SSCashDeskModelConfigurationUpd'), ('SSCashDeskConfigurationUpd'), ('SSUserConfigurationUpd'), ('SSChangeAccountDate'),
         ('SSRBalance'), ('SSRHistoryBook'), ('SGDStock'), ('SSPriceGroup'), ('SSSaleToContractCustomer'));
 INSERT INTO TaxRate VALUES ('1', 'T1', '2000-01-01 00:00:00', 20);
-INSERT INTO Unit VALUES ('1', 'DAY', 'Day', 0, 1);
+INSERT INTO Unit VALUES ('1', 'DAY', 'Day', 2, 1);
 INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable, Duplicate, CDuplicate,
     Support_CompanyCode, Support_Code, CSupport_CompanyCode, CSupport_Code)
     VALUES ('1', 'DAY', 1, 1, 'Day pass', 'DAY', 'T1', 0, 1, 0, 0, '1', 'TKT', '1', 'TKT');

@@ -501,6 +501,35 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheDetailsOfALineAndTheLinkTicketsOfATicketAreShown()
+        ' DAY goes with the insurance INS (mandatory, 3.00).
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, PriceMode, Printable) VALUES ('1', 'INS', 1, 1, 'Insurance', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'INS', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 3, NULL);" &
+            "INSERT INTO LinkTicket VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'INS', 1, 0, 0, 1, 0, 0)")
+        Dim detail As String = Nothing
+        Dim links As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.ActiveControl = sale.TDBGridSale
+                            sale.TDBGridSale.Row = 1
+                            sale.TapeProcess("Detail")
+                            sale.ActiveControl = sale.txtTicketCode
+                            sale.txtTicketCode.Text = "DAY"
+                            sale.TapeProcess("LinkTicket")
+                        End Sub, Sub(form)
+                                     detail = DirectCast(form, frmDetail).txtDetail.Text
+                                     form.Close()
+                                 End Sub, Sub(form)
+                                     Dim list As DataGridView = DirectCast(form, frmDetailLinkTicket).List
+                                     links = String.Join("|", list.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+                                     form.Close()
+                                 End Sub)
+        Assert.Contains("Day pass (DAY1)", detail)
+        Assert.Contains("48.00 EUR", detail)
+        Assert.Contains("INS1", links)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
