@@ -20,6 +20,7 @@ Public Class GUISaleTests
 
     Private Shared ReadOnly CloseBox As Action(Of Form) = Sub(box) box.Close()
     Private Shared ReadOnly AnswerNo As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick()
+    Private Shared ReadOnly AnswerYes As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Yes").PerformClick()
 
     ''' <summary>
     ''' Signs in through frmConnect as a cashier types it. A message box that follows is closed and a
@@ -527,6 +528,35 @@ Public Class GUISaleTests
         Assert.Contains("Day pass (DAY1)", detail)
         Assert.Contains("48.00 EUR", detail)
         Assert.Contains("INS1", links)
+    End Sub
+
+    <Fact>
+    Public Sub TheContractCustomerOfAnEarlierTransactionIsChangedButNotThatOfTheCurrentOne()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0), ('1', 'HD', 'Hostel', 1, 0, 0, 0)")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.GComboContractCustomer.BoundText = "HC"
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                            PrintTheQueue(sale)
+                            ' The header of the current transaction (row 3) is refused; that of the first (row 0)
+                            ' goes to the hostel, confirmed.
+                            For Each row As Integer In {3, 0}
+                                sale.ActiveControl = sale.TDBGridSale
+                                sale.TDBGridSale.Row = row
+                                sale.TapeProcess("ContractCustomer")
+                            Next
+                        End Sub, Sub(box)
+                                     messages.Add(MessageBoxText(box))
+                                     box.Close()
+                                 End Sub, Sub(form)
+                                     DirectCast(form, frmChange).GComboCC.Text = "HD"
+                                     DirectCast(form, frmChange).cmdOk.PerformClick()
+                                 End Sub, AnswerYes)
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 90)}, messages)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal("HD", m_Root.Scalar(session, "SELECT DISTINCT ContractCustomerCode FROM SOperation WHERE TransactionCode = 1"))
     End Sub
 
     <Fact>

@@ -53,9 +53,9 @@ Friend Class frmChange
         Dim NewPG As New GBasic.GBString
         Dim ret As Short
         FOK = True
-        ' Starts at Ok so that the price-group question and the save still run when the first
+        ' Starts at Yes so that the price-group question and the save still run when the first
         ' question is skipped.
-        ret = MsgBoxResult.Ok
+        ret = MsgBoxResult.Yes
         NewCC.Value = Me.GComboCC.Text
         NewVoucher.Value = Me.GMaskVoucher.Text
         NewPG.Value = Me.GComboPG.Text
@@ -66,10 +66,10 @@ Friend Class frmChange
                 ret = GMessageBox.Question(GGlobal.MMessage.FindMessage(49, ELabel.EMessageValid), GGlobal.ApplicationTitle + " - " + GGlobal.MMessage.FindMessage(49, ELabel.ETitleValid), MsgBoxStyle.OkOnly)
             End If
 
-            If ret = MsgBoxResult.Ok And NewPG.Value <> "" Then
+            If ret = MsgBoxResult.Yes And NewPG.Value <> "" Then
                 ret = GMessageBox.Question(GGlobal.MMessage.FindMessage(49, ELabel.EMessageValidPG), GGlobal.ApplicationTitle + " - " + GGlobal.MMessage.FindMessage(49, ELabel.ETitleValid), MsgBoxStyle.OkOnly)
             End If
-            If ret = MsgBoxResult.Ok Then
+            If ret = MsgBoxResult.Yes Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 FOK = GSaleGSLGlobal_definst.GSL.ChangeContractCustomer(TransactionCode, NewCC, NewVoucher, NewPG, GGlobal.SConfig.Folder, GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMadj, GGlobal.UI.CashDesk.KeepPermissionData.Value)
                 ' The caller reads this flag. It is set only when the save succeeded and a price
