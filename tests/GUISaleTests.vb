@@ -560,6 +560,26 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheExtraInformationOfALineIsEditedAfterTheSale()
+        ' DAY asks the skier's level from a list.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 5, '1', 'LEVELS', 0, 1);" &
+            "INSERT INTO InfoListItem VALUES ('1', 'LEVELS', 'A', 'Beginner'), ('1', 'LEVELS', 'B', 'Expert');" &
+            "INSERT INTO LinkMoreInfo VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'LVL', 1, 0, NULL, NULL, 0, 99, 0)")
+        Dim choose As Func(Of String, Action(Of Form)) = Function(level) Sub(info)
+                                                                             DirectCast(info, frmMoreInfo).lstMoreInfo.SelectedValue = level
+                                                                             DirectCast(info, frmMoreInfo).cmdOk.PerformClick()
+                                                                         End Sub
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.ActiveControl = sale.TDBGridSale
+                            sale.TDBGridSale.Row = 1
+                            sale.TapeProcess("MoreInfo")
+                        End Sub, choose("A"), choose("B"))
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal("B", CStr(m_Root.Scalar(session, "SELECT group_concat(Info) FROM SSaleMoreInfo WHERE Code = 'LVL'")))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
