@@ -580,6 +580,25 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub APaymentTakesTheExtraInformationOfItsType()
+        ' A cash payment asks the till drawer, from a list.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'DRW', 'Drawer', 5, '1', 'DRAWERS', 0, 1);" &
+            "INSERT INTO InfoListItem VALUES ('1', 'DRAWERS', '6', 'Left'), ('1', 'DRAWERS', '7', 'Right');" &
+            "INSERT INTO PaymentTypeMoreInfo VALUES ('1', 'CASH', 1, '1', 'DRW', 0)")
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                        End Sub, Sub(info)
+                                     Dim form As frmPaymentMoreInfo = DirectCast(info, frmPaymentMoreInfo)
+                                     form.lstMoreInfo.SelectedValue = "7"
+                                     form.cmdOK.PerformClick()
+                                 End Sub)
+        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+        Assert.Equal("DRW 7", CStr(m_Root.Scalar(session, "SELECT Code || ' ' || Info FROM SPaymentMoreInfo")))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
