@@ -599,6 +599,43 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheReceiptOfAnEarlierTransactionIsPrintedByThePrintTaskButNotThatOfTheCurrentOne()
+        ' The receipts of company 1 are printed on the ticket support (printer 1, of type 1) with the format RECEIPT.
+        m_Root.Execute("DB/GData.MDB", "UPDATE Company SET ReceiptSupport_Code = 'TKT';" &
+            "INSERT INTO CompanyPrintingFormat VALUES ('1', 'R', 0, 1, 'RECEIPT');" &
+            "INSERT INTO PrintingFormat VALUES ('1', 'RECEIPT');" &
+            "INSERT INTO PrintingFormatLine VALUES ('1', 'RECEIPT', 1, 'Receipt')")
+        Dim messages As New List(Of String)
+        ' The print task of part 002, running beside the till.
+        Dim task As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+        Try
+            OnTheSaleScreen(Sub(sale)
+                                Sell(sale, "DAY")
+                                sale.TapeProcess("Payment")
+                                sale.cmdAdd.PerformClick()
+                                Dim limit As Date = Now.AddSeconds(20)
+                                While Not sale.txtTicketCode.Enabled AndAlso Now < limit
+                                    Application.DoEvents()
+                                End While
+                                ' The header of the current transaction (row 3) is refused; that of the first (row 0)
+                                ' is printed, confirmed.
+                                For Each row As Integer In {3, 0}
+                                    sale.ActiveControl = sale.TDBGridSale
+                                    sale.TDBGridSale.Row = row
+                                    sale.TapeProcess("Receipt")
+                                Next
+                            End Sub, Sub(box)
+                                         messages.Add(MessageBoxText(box))
+                                         box.Close()
+                                     End Sub, AnswerYes)
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 62)}, messages)
+        Assert.Contains(Directory.GetFiles(m_Root.Combine("DEVICE", "PRINTER1", "OUT")), Function(f) File.ReadAllText(f).Contains("Receipt"))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
