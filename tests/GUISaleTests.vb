@@ -636,6 +636,45 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ADuplicateOfAPrintedTicketIsPrintedByThePrintTask()
+        ' AA may print duplicates on demand, on the ticket support with the format DUP (printer 1, of type 1).
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSDuplicateOnDemand');" &
+            "UPDATE Company SET DuplicateSupport_Code = 'TKT';" &
+            "INSERT INTO CompanyPrintingFormat VALUES ('1', 'D', 0, 1, 'DUP');" &
+            "INSERT INTO PrintingFormat VALUES ('1', 'DUP');" &
+            "INSERT INTO PrintingFormatLine VALUES ('1', 'DUP', 1, 'Duplicate {Ticket}')")
+        Dim range As String = Nothing
+        Dim task As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+        Try
+            OnTheSaleScreen(Sub(sale)
+                                sale.mskQuantity.Text = "2"
+                                Sell(sale, "DAY")
+                                sale.TapeProcess("Payment")
+                                sale.cmdAdd.PerformClick()
+                                Dim limit As Date = Now.AddSeconds(20)
+                                While Not sale.txtTicketCode.Enabled AndAlso Now < limit
+                                    Application.DoEvents()
+                                End While
+                                sale.ActiveControl = sale.TDBGridSale
+                                sale.TDBGridSale.Row = 1
+                                sale.TapeProcess("Duplicate")
+                            End Sub, Sub(form)
+                                         Dim duplicate As frmDuplicate = DirectCast(form, frmDuplicate)
+                                         range = duplicate.gnumFirstTicket.Text & "-" & duplicate.gnumLastTicket.Text
+                                         ' The second ticket only.
+                                         duplicate.gnumFirstTicket.Text = duplicate.gnumLastTicket.Text
+                                         duplicate.cmdOK.PerformClick()
+                                     End Sub)
+        Finally
+            task.Kill()
+        End Try
+        ' The range offered is the line's two tickets; one duplicate, of the second, is printed.
+        Assert.Equal("1-2", range)
+        Dim duplicates As String() = Directory.GetFiles(m_Root.Combine("DEVICE", "PRINTER1", "OUT")).Select(Function(f) File.ReadAllText(f)).Where(Function(text) text.Contains("Duplicate")).ToArray()
+        Assert.Contains("No 2", duplicates.Single())
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
