@@ -146,11 +146,21 @@ Public Class GUISaleTests
             request = GTSKPrinting.DMain.FindRequest()
         End While
         sale.tmrSale.Enabled = True
-        Dim limit As Date = Now.AddSeconds(10)
+        FollowTheQueue(sale)
+    End Sub
+
+    ''' <summary>The till follows its print queue until the screen is free again.</summary>
+    Private Shared Sub FollowTheQueue(ByVal sale As frmSale)
+        Dim limit As Date = Now.AddSeconds(20)
         While Not sale.txtTicketCode.Enabled AndAlso Now < limit
             Application.DoEvents()
         End While
     End Sub
+
+    ''' <summary>The print task of part 002 started beside the till, as the till starts it (mode auto).</summary>
+    Private Shared Function StartPrintTask() As Process
+        Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+    End Function
 
     ''' <summary>A key pressed on the sale screen.</summary>
     Private Shared Sub Press(ByVal sale As frmSale, ByVal key As Keys)
@@ -606,17 +616,13 @@ Public Class GUISaleTests
             "INSERT INTO PrintingFormat VALUES ('1', 'RECEIPT');" &
             "INSERT INTO PrintingFormatLine VALUES ('1', 'RECEIPT', 1, 'Receipt')")
         Dim messages As New List(Of String)
-        ' The print task of part 002, running beside the till.
-        Dim task As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+        Dim task As Process = StartPrintTask()
         Try
             OnTheSaleScreen(Sub(sale)
                                 Sell(sale, "DAY")
                                 sale.TapeProcess("Payment")
                                 sale.cmdAdd.PerformClick()
-                                Dim limit As Date = Now.AddSeconds(20)
-                                While Not sale.txtTicketCode.Enabled AndAlso Now < limit
-                                    Application.DoEvents()
-                                End While
+                                FollowTheQueue(sale)
                                 ' The header of the current transaction (row 3) is refused; that of the first (row 0)
                                 ' is printed, confirmed.
                                 For Each row As Integer In {3, 0}
@@ -644,17 +650,14 @@ Public Class GUISaleTests
             "INSERT INTO PrintingFormat VALUES ('1', 'DUP');" &
             "INSERT INTO PrintingFormatLine VALUES ('1', 'DUP', 1, 'Duplicate {Ticket}')")
         Dim range As String = Nothing
-        Dim task As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+        Dim task As Process = StartPrintTask()
         Try
             OnTheSaleScreen(Sub(sale)
                                 sale.mskQuantity.Text = "2"
                                 Sell(sale, "DAY")
                                 sale.TapeProcess("Payment")
                                 sale.cmdAdd.PerformClick()
-                                Dim limit As Date = Now.AddSeconds(20)
-                                While Not sale.txtTicketCode.Enabled AndAlso Now < limit
-                                    Application.DoEvents()
-                                End While
+                                FollowTheQueue(sale)
                                 sale.ActiveControl = sale.TDBGridSale
                                 sale.TDBGridSale.Row = 1
                                 sale.TapeProcess("Duplicate")
