@@ -5,6 +5,8 @@ Imports EUISaleMode = GUISale.GDeclaration.EUISaleMode
 Public Class GUISaleTests
     Private ReadOnly m_Root As New TestRoot()
     Private ReadOnly m_Today As String = Date.Today.ToString("yyyyMMdd")
+    ''' <summary>The session of the day that AA opens at PV on the desk C1.</summary>
+    Private ReadOnly m_Session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
 
     Public Sub New()
         m_Root.Execute("DB/GData.MDB", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GUISale-data.sql")))
@@ -129,10 +131,10 @@ Public Class GUISaleTests
         Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
     End Function
 
-    '''
+    ''' <summary>
     ''' The print task (part 002) prints what the till has queued, and the till follows its queue until
     ''' the screen is free again.
-    '''
+    ''' </summary>
     Private Shared Sub PrintTheQueue(ByVal sale As frmSale)
         GTSKPrinting.DMain.TskStartMode = GDevice.GTskPrinting.StartModeEnum.automatic
         GTSKPrinting.DMain._printers.Clear()
@@ -167,6 +169,27 @@ Public Class GUISaleTests
         sale.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sale, {New KeyEventArgs(key)})
     End Sub
 
+    ''' <summary>An answer that notes the text of a message box and closes it.</summary>
+    Private Shared Function Noting(ByVal messages As List(Of String)) As Action(Of Form)
+        Return Sub(box)
+                   messages.Add(MessageBoxText(box))
+                   box.Close()
+               End Sub
+    End Function
+
+    ''' <summary>A row of the sale grid chosen by the cashier.</summary>
+    Private Shared Sub ChooseRow(ByVal sale As frmSale, ByVal row As Integer)
+        sale.ActiveControl = sale.TDBGridSale
+        sale.TDBGridSale.Row = row
+    End Sub
+
+    ''' <summary>A ticket sold, then paid in cash (the amount due), which closes the transaction.</summary>
+    Private Shared Sub SellAndPay(ByVal sale As frmSale, ByVal code As String)
+        Sell(sale, code)
+        sale.TapeProcess("Payment")
+        sale.cmdAdd.PerformClick()
+    End Sub
+
     ''' <summary>A ticket typed in by its code, then Add.</summary>
     Private Shared Sub Sell(ByVal sale As frmSale, ByVal code As String)
         sale.ActiveControl = sale.txtTicketCode ' as the cashier types it
@@ -181,23 +204,20 @@ Public Class GUISaleTests
                 Sell(sale, "DAY")
                 Sell(sale, "DAY")
                 ' The second line, not printed yet, is chosen in the grid and deleted.
-                sale.ActiveControl = sale.TDBGridSale
-                sale.TDBGridSale.Row = 2
+                ChooseRow(sale, 2)
                 sale.cmdDelete.PerformClick()
                 ' The first one is taken back and added again for two.
-                sale.ActiveControl = sale.TDBGridSale
-                sale.TDBGridSale.Row = 1
+                ChooseRow(sale, 1)
                 sale.cmdModify.PerformClick()
                 sale.mskQuantity.Text = "2"
                 sale.cmdAdd.PerformClick()
                 sale.TapeProcess("Payment")
                 sale.cmdAdd.PerformClick()
             End Sub, CloseBox, CloseBox, CloseBox)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         ' The header, two day passes at 90.00, the cash payment, and the header of the next transaction.
-        Assert.Equal(4L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SOperation"))
-        Assert.Equal(90.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = 'DAY' AND TransactionCode = 1"))
-        Assert.Equal(90.0, m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE OperationType = 2"))
+        Assert.Equal(4L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation"))
+        Assert.Equal(90.0, m_Root.Scalar(m_Session, "SELECT Amount FROM SOperation WHERE TicketCode = 'DAY' AND TransactionCode = 1"))
+        Assert.Equal(90.0, m_Root.Scalar(m_Session, "SELECT Amount FROM SOperation WHERE OperationType = 2"))
         ' One request a ticket.
         Dim requests As String() = Directory.GetFiles(m_Root.Combine("PRINT", "WAIT"))
         Assert.Equal(2, requests.Length)
@@ -209,16 +229,13 @@ Public Class GUISaleTests
     Public Sub StopPrintingTakesBackTheQueuedTicketAndMarksItsLine()
         ' The question is answered Yes, the reason asked next is left empty.
         OnTheSaleScreen(Sub(sale)
-                            Sell(sale, "DAY")
-                            sale.TapeProcess("Payment")
-                            sale.cmdAdd.PerformClick()
+                            SellAndPay(sale, "DAY")
                             sale.tmrSale.Enabled = False
                             sale.TapeProcess("StopPrint")
                         End Sub, Sub(box) box.AcceptButton.PerformClick(), Sub(box) box.AcceptButton.PerformClick())
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         Assert.Empty(Directory.GetFiles(m_Root.Combine("PRINT", "WAIT")))
-        Assert.EndsWith("Day pass *", CStr(m_Root.Scalar(session, "SELECT Label FROM SOperation WHERE TicketCode = 'DAY'")))
-        Assert.Equal(1L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SError"))
+        Assert.EndsWith("Day pass *", CStr(m_Root.Scalar(m_Session, "SELECT Label FROM SOperation WHERE TicketCode = 'DAY'")))
+        Assert.Equal(1L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SError"))
     End Sub
 
     <Fact>
@@ -227,10 +244,7 @@ Public Class GUISaleTests
             "INSERT INTO TicketPrintingFormat VALUES ('1', 'SEA', 1, '', '', 0, 0, '1', 'DAYPASS');" &
             "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'CC', 'Hotel', 1, 1, 0, 0)")
         Dim messages As New List(Of String)
-        Dim note As Action(Of Form) = Sub(box)
-                                          messages.Add(MessageBoxText(box))
-                                          box.Close()
-                                      End Sub
+        Dim note As Action(Of Form) = Noting(messages)
         OnTheSaleScreen(Sub(sale)
                             Sell(sale, "WEK")
                             Sell(sale, "SEA")
@@ -239,7 +253,7 @@ Public Class GUISaleTests
                             Sell(sale, "DAY")
                         End Sub, note, note, note, note)
         Assert.Equal({"WEK1 " & GGlobal.MMessage.FindMessage(12, 41), "SEA1 " & GGlobal.MMessage.FindMessage(12, 56), GGlobal.MMessage.FindMessage(12, 24)}, messages)
-        Assert.Equal(1L, m_Root.Scalar(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB"), "SELECT COUNT(*) FROM SOperation"))
+        Assert.Equal(1L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation"))
     End Sub
 
     <Fact>
@@ -259,8 +273,7 @@ Public Class GUISaleTests
                                 sale.cmdAdd.PerformClick()
                             Next
                         End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal({12.5, 30.0, 20.0}, {"FRE", "UNI", "DAY"}.Select(Function(code) CDbl(m_Root.Scalar(session, "SELECT Amount FROM SOperation WHERE TicketCode = '" & code & "'"))))
+        Assert.Equal({12.5, 30.0, 20.0}, {"FRE", "UNI", "DAY"}.Select(Function(code) CDbl(m_Root.Scalar(m_Session, "SELECT Amount FROM SOperation WHERE TicketCode = '" & code & "'"))))
     End Sub
 
     <Fact>
@@ -295,11 +308,10 @@ Public Class GUISaleTests
                             DirectCast(info, frmMoreInfo).lstMoreInfo.SelectedValue = "B"
                             DirectCast(info, frmMoreInfo).cmdOk.PerformClick()
                         End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
         Assert.Equal(2, offered.Count)
-        Assert.Equal(60.0, m_Root.Scalar(session, "SELECT SUM(Amount) FROM SOperation WHERE TicketCode IN ('DAY', 'INS', 'LUN')"))
-        Assert.Equal("KEY", m_Root.Scalar(session, "SELECT SupportCode FROM SSaleSupport"))
-        Assert.Equal("B", m_Root.Scalar(session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'LVL'"))
+        Assert.Equal(60.0, m_Root.Scalar(m_Session, "SELECT SUM(Amount) FROM SOperation WHERE TicketCode IN ('DAY', 'INS', 'LUN')"))
+        Assert.Equal("KEY", m_Root.Scalar(m_Session, "SELECT SupportCode FROM SSaleSupport"))
+        Assert.Equal("B", m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'LVL'"))
     End Sub
 
     <Fact>
@@ -325,14 +337,10 @@ Public Class GUISaleTests
                             messages.Add(MessageBoxText(question))
                             AnswerNo(question)
                         End Sub,
-                        Sub(box)
-                            messages.Add(MessageBoxText(box))
-                            box.Close()
-                        End Sub)
+                        Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(1, 12), GGlobal.MMessage.FindMessage(12, frmSale.EMsgBox.EMBStartValidityDateSup)}, messages)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal(1L, m_Root.Scalar(session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
-        Assert.Equal({"2", "90", "True", tomorrow.ToString("yyyy-MM-dd")}, {"Quantity", "Amount", "Deposit", "date(StartValidityDate)"}.Select(Function(column) CStr(m_Root.Scalar(session, "SELECT " & column & " FROM SOperation WHERE TicketCode = 'DAY'"))))
+        Assert.Equal(1L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
+        Assert.Equal({"2", "90", "True", tomorrow.ToString("yyyy-MM-dd")}, {"Quantity", "Amount", "Deposit", "date(StartValidityDate)"}.Select(Function(column) CStr(m_Root.Scalar(m_Session, "SELECT " & column & " FROM SOperation WHERE TicketCode = 'DAY'"))))
     End Sub
 
     <Fact>
@@ -349,14 +357,10 @@ Public Class GUISaleTests
                             sale.TapeProcess("CopyAllVoucherIntoSale")
                             sale.TapeProcess("Payment")
                             sale.cmdAdd.PerformClick()
-                        End Sub, Sub(box)
-                                     messages.Add(MessageBoxText(box))
-                                     box.Close()
-                                 End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+                        End Sub, Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(12, 52)}, messages)
         ' The voucher, the sale copied from it, its payment, and the header of the next transaction.
-        Assert.Equal("4 DAY 45.0|0 DAY 45.0|2  45.0|6  0.0", String.Join("|", {2, 3, 4, 5}.Select(Function(ref) CStr(m_Root.Scalar(session, "SELECT OperationType || ' ' || TicketCode || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref)))))
+        Assert.Equal("4 DAY 45.0|0 DAY 45.0|2  45.0|6  0.0", String.Join("|", {2, 3, 4, 5}.Select(Function(ref) CStr(m_Root.Scalar(m_Session, "SELECT OperationType || ' ' || TicketCode || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref)))))
     End Sub
 
     <Fact>
@@ -385,15 +389,13 @@ Public Class GUISaleTests
                             sale.cboTicket.SelectedIndex = sale.cboTicket.FindString("Day pass")
                             sale.cmdAdd.PerformClick()
                         End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal({"DIS 2 80.0", "PUB 1 45.0", "PUB 1 45.0"}, {2, 3, 4}.Select(Function(ref) CStr(m_Root.Scalar(session, "SELECT PriceGroupCode || ' ' || Quantity || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref))))
+        Assert.Equal({"DIS 2 80.0", "PUB 1 45.0", "PUB 1 45.0"}, {2, 3, 4}.Select(Function(ref) CStr(m_Root.Scalar(m_Session, "SELECT PriceGroupCode || ' ' || Quantity || ' ' || Amount FROM SOperation WHERE InternalRef = " & ref))))
     End Sub
 
     <Fact>
     Public Sub EscStepsBackThroughTheCustomerTheEntryTheLinesAndThePaymentsAndQuitIsRefused()
         m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0)")
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Dim lines As Func(Of String) = Function() CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation"))
+        Dim lines As Func(Of String) = Function() CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation"))
         OnTheSaleScreen(Sub(sale)
                             ' At the header, Esc drops the contract customer.
                             sale.GComboContractCustomer.BoundText = "HC"
@@ -447,8 +449,7 @@ Public Class GUISaleTests
                             Assert.Equal(10.0, UpgradeSupport.GB.StringToDouble(sale.mskAmountRePay.Text))
                             sale.cmdAdd.PerformClick()
                         End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal("2 CARD 40.0|2 CASH 60.0|3 CASH -10.0|6  0.0", CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE InternalRef > 3")))
+        Assert.Equal("2 CARD 40.0|2 CASH 60.0|3 CASH -10.0|6  0.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE InternalRef > 3")))
     End Sub
 
     <Fact>
@@ -456,49 +457,38 @@ Public Class GUISaleTests
         ' Ten minutes to cancel a line.
         Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
         File.WriteAllText(settings, File.ReadAllText(settings).Replace("CancelTime=00:00:00", "CancelTime=00:10:00"))
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Dim soldAt As Action(Of Date) = Sub(time) m_Root.Execute(session, "UPDATE SOperation SET OperationDate = '" & time.ToString("yyyy-MM-dd HH:mm:ss") & "' WHERE InternalRef = 2")
+        Dim soldAt As Action(Of Date) = Sub(time) m_Root.Execute(m_Session, "UPDATE SOperation SET OperationDate = '" & time.ToString("yyyy-MM-dd HH:mm:ss") & "' WHERE InternalRef = 2")
         Dim messages As New List(Of String)
         OnTheSaleScreen(Sub(sale)
                             ' A day pass sold, paid and printed; the next transaction begins with another.
-                            Sell(sale, "DAY")
-                            sale.TapeProcess("Payment")
-                            sale.cmdAdd.PerformClick()
+                            SellAndPay(sale, "DAY")
                             PrintTheQueue(sale)
                             Sell(sale, "DAY")
                             ' The first pass, chosen in the grid: an hour old it is refused, just sold it is cancelled.
                             For Each time As Date In {Now.AddHours(-1), Now}
                                 soldAt(time)
-                                sale.ActiveControl = sale.TDBGridSale
-                                sale.TDBGridSale.Row = 1
+                                ChooseRow(sale, 1)
                                 sale.TapeProcess("Cancel")
                             Next
                             ' The cancel line itself can't be cancelled.
-                            sale.ActiveControl = sale.TDBGridSale
-                            sale.TDBGridSale.Row = 5
+                            ChooseRow(sale, 5)
                             sale.TapeProcess("Cancel")
-                        End Sub, Sub(box)
-                                     messages.Add(MessageBoxText(box))
-                                     box.Close()
-                                 End Sub)
+                        End Sub, Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(1, 108)}, messages)
-        Assert.Equal("1 DAY 45.0|-1 DAY 45.0", CStr(m_Root.Scalar(session, "SELECT group_concat(NumberOfPrinted || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TicketCode = 'DAY' AND OperationType = 0")))
-        Assert.Equal("2 DAY 45.0", CStr(m_Root.Scalar(session, "SELECT group_concat(TransactionCode || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 8")))
+        Assert.Equal("1 DAY 45.0|-1 DAY 45.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(NumberOfPrinted || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TicketCode = 'DAY' AND OperationType = 0")))
+        Assert.Equal("2 DAY 45.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(TransactionCode || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 8")))
     End Sub
 
     <Fact>
     Public Sub AnEarlierTransactionIsCancelledWholeButNotTheCurrentOne()
         Dim opened As Integer = 0
         OnTheSaleScreen(Sub(sale)
-                            Sell(sale, "DAY")
-                            sale.TapeProcess("Payment")
-                            sale.cmdAdd.PerformClick()
+                            SellAndPay(sale, "DAY")
                             PrintTheQueue(sale)
                             ' The header of the current transaction (row 3) opens nothing; that of the first (row 0)
                             ' opens the cancel, confirmed with its payment.
                             For Each row As Integer In {3, 0}
-                                sale.ActiveControl = sale.TDBGridSale
-                                sale.TDBGridSale.Row = row
+                                ChooseRow(sale, row)
                                 sale.TapeProcess("CancelTransaction")
                             Next
                         End Sub, Sub(form)
@@ -507,8 +497,7 @@ Public Class GUISaleTests
                                  End Sub)
         Assert.Equal(1, opened)
         ' The second transaction takes back the day pass and refunds its payment.
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal("8 DAY 45.0|3  -45.0", CStr(m_Root.Scalar(session, "SELECT group_concat(OperationType || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TransactionCode = 2 AND OperationType <> 6")))
+        Assert.Equal("8 DAY 45.0|3  -45.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TransactionCode = 2 AND OperationType <> 6")))
     End Sub
 
     <Fact>
@@ -521,8 +510,7 @@ Public Class GUISaleTests
         Dim links As String = Nothing
         OnTheSaleScreen(Sub(sale)
                             Sell(sale, "DAY")
-                            sale.ActiveControl = sale.TDBGridSale
-                            sale.TDBGridSale.Row = 1
+                            ChooseRow(sale, 1)
                             sale.TapeProcess("Detail")
                             sale.ActiveControl = sale.txtTicketCode
                             sale.txtTicketCode.Text = "DAY"
@@ -546,27 +534,20 @@ Public Class GUISaleTests
         Dim messages As New List(Of String)
         OnTheSaleScreen(Sub(sale)
                             sale.GComboContractCustomer.BoundText = "HC"
-                            Sell(sale, "DAY")
-                            sale.TapeProcess("Payment")
-                            sale.cmdAdd.PerformClick()
+                            SellAndPay(sale, "DAY")
                             PrintTheQueue(sale)
                             ' The header of the current transaction (row 3) is refused; that of the first (row 0)
                             ' goes to the hostel, confirmed.
                             For Each row As Integer In {3, 0}
-                                sale.ActiveControl = sale.TDBGridSale
-                                sale.TDBGridSale.Row = row
+                                ChooseRow(sale, row)
                                 sale.TapeProcess("ContractCustomer")
                             Next
-                        End Sub, Sub(box)
-                                     messages.Add(MessageBoxText(box))
-                                     box.Close()
-                                 End Sub, Sub(form)
+                        End Sub, Noting(messages), Sub(form)
                                      DirectCast(form, frmChange).GComboCC.Text = "HD"
                                      DirectCast(form, frmChange).cmdOk.PerformClick()
                                  End Sub, AnswerYes)
         Assert.Equal({GGlobal.MMessage.FindMessage(1, 90)}, messages)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal("HD", m_Root.Scalar(session, "SELECT DISTINCT ContractCustomerCode FROM SOperation WHERE TransactionCode = 1"))
+        Assert.Equal("HD", m_Root.Scalar(m_Session, "SELECT DISTINCT ContractCustomerCode FROM SOperation WHERE TransactionCode = 1"))
     End Sub
 
     <Fact>
@@ -581,12 +562,10 @@ Public Class GUISaleTests
                                                                          End Sub
         OnTheSaleScreen(Sub(sale)
                             Sell(sale, "DAY")
-                            sale.ActiveControl = sale.TDBGridSale
-                            sale.TDBGridSale.Row = 1
+                            ChooseRow(sale, 1)
                             sale.TapeProcess("MoreInfo")
                         End Sub, choose("A"), choose("B"))
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal("B", CStr(m_Root.Scalar(session, "SELECT group_concat(Info) FROM SSaleMoreInfo WHERE Code = 'LVL'")))
+        Assert.Equal("B", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(Info) FROM SSaleMoreInfo WHERE Code = 'LVL'")))
     End Sub
 
     <Fact>
@@ -596,16 +575,13 @@ Public Class GUISaleTests
             "INSERT INTO InfoListItem VALUES ('1', 'DRAWERS', '6', 'Left'), ('1', 'DRAWERS', '7', 'Right');" &
             "INSERT INTO PaymentTypeMoreInfo VALUES ('1', 'CASH', 1, '1', 'DRW', 0)")
         OnTheSaleScreen(Sub(sale)
-                            Sell(sale, "DAY")
-                            sale.TapeProcess("Payment")
-                            sale.cmdAdd.PerformClick()
+                            SellAndPay(sale, "DAY")
                         End Sub, Sub(info)
                                      Dim form As frmPaymentMoreInfo = DirectCast(info, frmPaymentMoreInfo)
                                      form.lstMoreInfo.SelectedValue = "7"
                                      form.cmdOK.PerformClick()
                                  End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
-        Assert.Equal("DRW 7", CStr(m_Root.Scalar(session, "SELECT Code || ' ' || Info FROM SPaymentMoreInfo")))
+        Assert.Equal("DRW 7", CStr(m_Root.Scalar(m_Session, "SELECT Code || ' ' || Info FROM SPaymentMoreInfo")))
     End Sub
 
     <Fact>
@@ -619,21 +595,15 @@ Public Class GUISaleTests
         Dim task As Process = StartPrintTask()
         Try
             OnTheSaleScreen(Sub(sale)
-                                Sell(sale, "DAY")
-                                sale.TapeProcess("Payment")
-                                sale.cmdAdd.PerformClick()
+                                SellAndPay(sale, "DAY")
                                 FollowTheQueue(sale)
                                 ' The header of the current transaction (row 3) is refused; that of the first (row 0)
                                 ' is printed, confirmed.
                                 For Each row As Integer In {3, 0}
-                                    sale.ActiveControl = sale.TDBGridSale
-                                    sale.TDBGridSale.Row = row
+                                    ChooseRow(sale, row)
                                     sale.TapeProcess("Receipt")
                                 Next
-                            End Sub, Sub(box)
-                                         messages.Add(MessageBoxText(box))
-                                         box.Close()
-                                     End Sub, AnswerYes)
+                            End Sub, Noting(messages), AnswerYes)
         Finally
             task.Kill()
         End Try
@@ -654,12 +624,9 @@ Public Class GUISaleTests
         Try
             OnTheSaleScreen(Sub(sale)
                                 sale.mskQuantity.Text = "2"
-                                Sell(sale, "DAY")
-                                sale.TapeProcess("Payment")
-                                sale.cmdAdd.PerformClick()
+                                SellAndPay(sale, "DAY")
                                 FollowTheQueue(sale)
-                                sale.ActiveControl = sale.TDBGridSale
-                                sale.TDBGridSale.Row = 1
+                                ChooseRow(sale, 1)
                                 sale.TapeProcess("Duplicate")
                             End Sub, Sub(form)
                                          Dim duplicate As frmDuplicate = DirectCast(form, frmDuplicate)

@@ -92,7 +92,8 @@ Public Class GECombo
             Return If(entry Is Nothing, "", entry.Number)
         End Get
         Set(ByVal value As String)
-            If IndexOf(value) = SelectedIndex AndAlso SelectedIndex >= 0 AndAlso Not m_Initializing Then RaiseEvent Change(Me, EventArgs.Empty) Else SelectedIndex = IndexOf(value)
+            Dim index As Integer = IndexOf(value)
+            If index = SelectedIndex AndAlso index >= 0 AndAlso Not m_Initializing Then RaiseEvent Change(Me, EventArgs.Empty) Else SelectedIndex = index
         End Set
     End Property
 
