@@ -375,6 +375,7 @@ Public Class GUISaleTests
                             Press(sale, Keys.F2)
                             Press(sale, Keys.F1)
                             Press(sale, Keys.F1)
+                            IO.File.WriteAllText("/tmp/f1.txt", sale.txtTicketCode.Text & "|" & sale.cmdAdd.Enabled & "|" & sale.lblTicketPrice.Text & "|" & sale.cmdF(112).Text & "|" & GGlobal.MTape.Tapes.Count)
                             sale.cmdAdd.PerformClick()
                             sale.TapeProcess("GrpStd")
                             ' The on-screen keys shown, and F1 clicked with the mouse (the keys are off while the
@@ -477,6 +478,26 @@ Public Class GUISaleTests
         Assert.Equal({GGlobal.MMessage.FindMessage(1, 108)}, messages)
         Assert.Equal("1 DAY 45.0|-1 DAY 45.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(NumberOfPrinted || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE TicketCode = 'DAY' AND OperationType = 0")))
         Assert.Equal("2 DAY 45.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(TransactionCode || ' ' || TicketCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 8")))
+    End Sub
+
+    <Fact>
+    Public Sub TheCancelOperationTypeTakesBackATicketWithTheDetailsOfItsSaleAndRefusesAnUnknownCashDesk()
+        Dim messages As New List(Of String)
+        Dim details As Func(Of String, Action(Of Form)) = Function(desk) Sub(form)
+                                                                             Dim cancel As frmCancel = DirectCast(form, frmCancel)
+                                                                             cancel.txtNumFirstTicket.Text = "7"
+                                                                             cancel.mskCashDesk.Text = desk
+                                                                             cancel.mskUser.Text = "AA"
+                                                                             cancel.cmdOK.PerformClick()
+                                                                         End Sub
+        OnTheSaleScreen(Sub(sale)
+                            ' No line chosen: the Cancel key turns the screen to the cancel operation type.
+                            sale.ActiveControl = sale.txtTicketCode
+                            sale.TapeProcess("Cancel")
+                            Sell(sale, "DAY")
+                        End Sub, details("ZZ"), Noting(messages), details("C1"))
+        Assert.Equal({GGlobal.MMessage.FindMessage(37, 11)}, messages)
+        Assert.Equal("8 DAY 7 C1 AA", CStr(m_Root.Scalar(m_Session, "SELECT OperationType || ' ' || TicketCode || ' ' || NumFirstTicket || ' ' || CashDeskCode || ' ' || UserCode FROM SOperation WHERE OperationType <> 6")))
     End Sub
 
     <Fact>
@@ -612,6 +633,49 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheInvoiceOfAnEarlierTransactionNamesTheCustomerTypedButThatOfTheCurrentOneIsRefused()
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            For Each row As Integer In {3, 0}
+                                ChooseRow(sale, row)
+                                sale.TapeProcess("Invoicing")
+                            Next
+                        End Sub, Noting(messages), AnswerYes, Sub(form)
+                                                                  Dim customer As frmCustomerCapture = DirectCast(form, frmCustomerCapture)
+                                                                  customer.mskName.Text = "Hotel du Lac"
+                                                                  customer.cmdOK.PerformClick()
+                                                              End Sub)
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 93)}, messages)
+        Dim invoice As String = File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT")).Single())
+        Assert.Contains("Hotel du Lac", invoice)
+        Assert.Contains("DAY", invoice)
+    End Sub
+
+    <Fact>
+    Public Sub AFunctionKeyIsGivenATicketInTheConfigurationAndSellsIt()
+        OnTheSaleScreen(Sub(sale)
+                            sale.mnuCashDeskConfig_Click(Nothing, Nothing)
+                            Press(sale, Keys.F1)
+                            sale.cmdAdd.PerformClick()
+                        End Sub, Sub(form)
+                                     Dim config As frmConfig = DirectCast(form, frmConfig)
+                                     config.SSTabConfig.SelectedTab = config._SSTabConfig_TabPage1
+                                     config.cmdF(Keys.F1).PerformClick()
+                                 End Sub, Sub(form)
+                                              DirectCast(form, frmListTicket).GComboTicket.BoundText = "DAY1"
+                                              DirectCast(form, frmListTicket).cmdOK.PerformClick()
+                                          End Sub, Sub(form) DirectCast(form, frmConfig).cmdSave.PerformClick(),
+                        Sub(form)
+                            DirectCast(form, frmSaveConfig).optCashDesk.Checked = True
+                            DirectCast(form, frmSaveConfig).cmdOK.PerformClick()
+                        End Sub)
+        ' The screen keeps its price group through the configuration.
+        Assert.Equal("PUB", m_Root.Scalar(m_Session, "SELECT PriceGroupCode FROM SOperation WHERE TicketCode = 'DAY'"))
+    End Sub
+
+    <Fact>
     Public Sub ADuplicateOfAPrintedTicketIsPrintedByThePrintTask()
         ' AA may print duplicates on demand, on the ticket support with the format DUP (printer 1, of type 1).
         m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSDuplicateOnDemand');" &
@@ -620,6 +684,7 @@ Public Class GUISaleTests
             "INSERT INTO PrintingFormat VALUES ('1', 'DUP');" &
             "INSERT INTO PrintingFormatLine VALUES ('1', 'DUP', 1, 'Duplicate {Ticket}')")
         Dim range As String = Nothing
+        Dim outside As Boolean = True
         Dim task As Process = StartPrintTask()
         Try
             OnTheSaleScreen(Sub(sale)
@@ -631,6 +696,10 @@ Public Class GUISaleTests
                             End Sub, Sub(form)
                                          Dim duplicate As frmDuplicate = DirectCast(form, frmDuplicate)
                                          range = duplicate.gnumFirstTicket.Text & "-" & duplicate.gnumLastTicket.Text
+                                         ' A range past the line's tickets can't be printed.
+                                         duplicate.gnumLastTicket.Text = "3"
+                                         outside = duplicate.cmdOK.Enabled
+                                         duplicate.gnumLastTicket.Text = "2"
                                          ' The second ticket only.
                                          duplicate.gnumFirstTicket.Text = duplicate.gnumLastTicket.Text
                                          duplicate.cmdOK.PerformClick()
@@ -640,6 +709,7 @@ Public Class GUISaleTests
         End Try
         ' The range offered is the line's two tickets; one duplicate, of the second, is printed.
         Assert.Equal("1-2", range)
+        Assert.False(outside)
         Dim duplicates As String() = Directory.GetFiles(m_Root.Combine("DEVICE", "PRINTER1", "OUT")).Select(Function(f) File.ReadAllText(f)).Where(Function(text) text.Contains("Duplicate")).ToArray()
         Assert.Contains("No 2", duplicates.Single())
     End Sub

@@ -51,6 +51,8 @@ Public Module GDeclaration
         ESOPaperTicket = 28
         ESOSaleForFree = 29
         ESOCheckOut = 30
+        ''' <summary>A transfer of evidence, after which the till takes only negative payments.</summary>
+        EOTransfertEvidence = 31
 
         ' Sale (0).
         EONone = EOPSale
@@ -111,7 +113,6 @@ Public Module GDeclaration
         EOReservation = EOPStar
         EOStart = EOPStar
         EOStopCashDesk = EOPStar
-        EOTransfertEvidence = EOPStar
         EInvoice = EOPStar
         DAdjustment = EOPStar
         ESFreetimeInit = EOPStar
