@@ -287,7 +287,7 @@ Public Class GUISaleTests
             "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'KEY', 'Card', 0);" &
             "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'KEY', 0, 1, 0);" &
             "INSERT INTO TicketSupport VALUES ('1', 'DAY', 1, 'PUB', 0, '1', 'KEY');" &
-            "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 5, '1', 'LEVELS', 0, 1);" &
+            "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 0, '1', 'LEVELS', 0, 1);" &
             "INSERT INTO InfoListItem VALUES ('1', 'LEVELS', 'A', 'Beginner'), ('1', 'LEVELS', 'B', 'Expert');" &
             "INSERT INTO LinkMoreInfo VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'LVL', 1, 0, NULL, NULL, 0, 99, 0)")
         Dim offered As New List(Of String)
@@ -297,7 +297,14 @@ Public Class GUISaleTests
                             sale.txtTicketCode.Text = "DAY"
                             sale.TapeProcess("CTRLENTER")
                         End Sub,
-                        Sub(links) DirectCast(links, frmLinkTicket).cmdOk.PerformClick(),
+                        Sub(links)
+                            ' Three lunches typed where one is offered: AA may not raise the quantity.
+                            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = DirectCast(links, frmLinkTicket).TDBGridLinkTicket
+                            grid.CurrentCell = grid.Rows(0).Cells(2)
+                            grid.BeginEdit(True)
+                            grid.EditingControl.Text = "3"
+                            DirectCast(links, frmLinkTicket).cmdOk.PerformClick()
+                        End Sub,
                         Sub(supports)
                             Dim list As ListBox = DirectCast(supports, frmSupport).lstSupport
                             offered.AddRange(list.Items.Cast(Of Object).Select(Function(item) list.GetItemText(item)))
@@ -550,31 +557,40 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub TheContractCustomerOfAnEarlierTransactionIsChangedButNotThatOfTheCurrentOne()
-        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0), ('1', 'HD', 'Hostel', 1, 0, 0, 0)")
+    Public Sub TheContractCustomerVoucherAndPriceGroupOfAnEarlierTransactionAreChangedButNotThoseOfTheCurrentOne()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0), ('1', 'HD', 'Hostel', 1, 0, 0, 0);" &
+            "INSERT INTO PriceGroup VALUES ('1', 'GRP', 'Groups', 0, 1, 0, '', '', '1', 'SEASON');" &
+            "INSERT INTO Price VALUES ('1', 'GRP', '1', 'DAY', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 30, NULL)")
         Dim messages As New List(Of String)
         OnTheSaleScreen(Sub(sale)
                             sale.GComboContractCustomer.BoundText = "HC"
-                            SellAndPay(sale, "DAY")
+                            ' Paid on account: the price group may be changed afterwards.
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cboPaymentType.SelectedIndex = sale.cboPaymentType.FindString("On account")
+                            sale.cmdAdd.PerformClick()
                             PrintTheQueue(sale)
                             ' The header of the current transaction (row 3) is refused; that of the first (row 0)
-                            ' goes to the hostel, confirmed.
+                            ' goes to the hostel, with a voucher and the group price, confirmed.
                             For Each row As Integer In {3, 0}
                                 ChooseRow(sale, row)
                                 sale.TapeProcess("ContractCustomer")
                             Next
                         End Sub, Noting(messages), Sub(form)
-                                     DirectCast(form, frmChange).GComboCC.Text = "HD"
-                                     DirectCast(form, frmChange).cmdOk.PerformClick()
-                                 End Sub, AnswerYes)
+                                                       Dim change As frmChange = DirectCast(form, frmChange)
+                                                       change.GComboCC.Text = "HD"
+                                                       change.GMaskVoucher.Text = "V9"
+                                                       change.GComboPG.Text = "GRP"
+                                                       change.cmdOk.PerformClick()
+                                                   End Sub, AnswerYes, AnswerYes)
         Assert.Equal({GGlobal.MMessage.FindMessage(1, 90)}, messages)
-        Assert.Equal("HD", m_Root.Scalar(m_Session, "SELECT DISTINCT ContractCustomerCode FROM SOperation WHERE TransactionCode = 1"))
+        Assert.Equal("HD V9 GRP 30.0", m_Root.Scalar(m_Session, "SELECT ContractCustomerCode || ' ' || Voucher || ' ' || PriceGroupCode || ' ' || Amount FROM SOperation WHERE TransactionCode = 1 AND TicketCode = 'DAY'"))
     End Sub
 
     <Fact>
     Public Sub TheExtraInformationOfALineIsEditedAfterTheSale()
         ' DAY asks the skier's level from a list.
-        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 5, '1', 'LEVELS', 0, 1);" &
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 0, '1', 'LEVELS', 0, 1);" &
             "INSERT INTO InfoListItem VALUES ('1', 'LEVELS', 'A', 'Beginner'), ('1', 'LEVELS', 'B', 'Expert');" &
             "INSERT INTO LinkMoreInfo VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'LVL', 1, 0, NULL, NULL, 0, 99, 0)")
         Dim choose As Func(Of String, Action(Of Form)) = Function(level) Sub(info)
@@ -592,7 +608,7 @@ Public Class GUISaleTests
     <Fact>
     Public Sub APaymentTakesTheExtraInformationOfItsType()
         ' A cash payment asks the till drawer, from a list.
-        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'DRW', 'Drawer', 5, '1', 'DRAWERS', 0, 1);" &
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'DRW', 'Drawer', 0, '1', 'DRAWERS', 0, 1);" &
             "INSERT INTO InfoListItem VALUES ('1', 'DRAWERS', '6', 'Left'), ('1', 'DRAWERS', '7', 'Right');" &
             "INSERT INTO PaymentTypeMoreInfo VALUES ('1', 'CASH', 1, '1', 'DRW', 0)")
         OnTheSaleScreen(Sub(sale)

@@ -122,22 +122,25 @@ Public Module GDeclaration
         ECTSale = 3
     End Enum
 
-    ''' <summary>The kinds of a more info (an extra piece of information asked at the sale).</summary>
+    ''' <summary>
+    ''' The kinds of a more info (an extra piece of information asked at the sale). Each kind is also
+    ''' named by the category that the till lets the cashier fill in at the sale and at a payment.
+    ''' </summary>
     Public Enum EMoreInfoType
         EMITtext = 0
         StringSingleLine = 0
+        EMITLicenceCategory = 0
         EMITdate = 1
+        EMITActivityCategory = 1
         EMIPhoto = 2
         eMoreInfoPicture = 2
+        EMITContract = 2
         ''' <summary>A period of a calendar, chosen from those starting on the day of validity.</summary>
         ESession = 3
         Period = 3
+        EMITCustomer = 3
         StringMultiLine = 4
-        EMITLicenceCategory = 5
-        EMITActivityCategory = 6
-        EMITContract = 7
-        EMITCustomer = 8
-        EMITCommercialCategory = 9
+        EMITCommercialCategory = 4
     End Enum
 
     ''' <summary>The domains of the sale till's message file that tell about data.</summary>
