@@ -731,6 +731,33 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheCashDeskStopsOnTheDateTypedWithinTheSeasonOnceNoTransactionIsOpenAndSendsItsSession()
+        ' The desk sends each closed session (bit 2 of its authorization).
+        m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET AutoSendShift = 1, Authorization = 2")
+        Dim messages As New List(Of String)
+        Dim yesterday As Date = Date.Today.AddDays(-1)
+        Dim typed As Func(Of Date, Action(Of Form)) = Function(day) Sub(form)
+                                                                        DirectCast(form, frmStopCashDesk).mskDate.Text = day.ToString("d")
+                                                                        DirectCast(form, frmStopCashDesk).cmdOK.PerformClick()
+                                                                    End Sub
+        OnTheSaleScreen(Sub(sale)
+                            ' A transaction open: the stop asks nothing and the screen stays.
+                            Sell(sale, "DAY")
+                            sale.mnuCashDeskStop_Click(Nothing, Nothing)
+                            Assert.True(sale.Visible)
+                            sale.TapeProcess("Payment")
+                            sale.cmdAdd.PerformClick()
+                            PrintTheQueue(sale)
+                            sale.mnuCashDeskStop_Click(Nothing, Nothing)
+                        End Sub, typed(New Date(2100, 1, 1)), Noting(messages), typed(yesterday), AnswerYes, Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(48, 7), GGlobal.MMessage.FindMessage(12, 31)}, messages)
+        Assert.Equal(yesterday.ToString("yyyy-MM-dd"), CStr(m_Root.Scalar("DB/GSale.MDB", "SELECT date(AccountingDate) FROM SCashState")))
+        Dim sent As String = m_Root.Combine("LOG", "GuiTransmission.txt")
+        Assert.True(TestRoot.WaitFor(Function() File.Exists(sent), 10))
+        Assert.StartsWith("Company:1 ShowError Auto:#CASH,Send,Network," & yesterday.ToString("yyyyMMdd") & "-", File.ReadAllText(sent))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
