@@ -508,6 +508,34 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ASupervisorWithTheCancelRightLetsACashierWithoutItCancel()
+        ' AA may not cancel; BB is no supervisor, CC is.
+        m_Root.Execute("DB/GData.MDB", "DELETE FROM CashierRight WHERE RightCode = 'SSCancel';" &
+            "INSERT INTO Cashier VALUES ('1', 'BB', 'Clerk', 'B', 'B', 0), ('1', 'CC', 'Chief', 'C', 'C', 0);" &
+            "INSERT INTO CashierRight VALUES ('1', 'CC', 'SSCancel')")
+        Dim messages As New List(Of String)
+        Dim signIn As Func(Of String, String, Action(Of Form)) = Function(user, password) Sub(form)
+                                                                                             DirectCast(form, frmConnectSuper).mskUserCode.Text = user
+                                                                                             DirectCast(form, frmConnectSuper).mskPassword.Text = password
+                                                                                             DirectCast(form, frmConnectSuper).cmdOK.PerformClick()
+                                                                                         End Sub
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            Sell(sale, "DAY")
+                            ' The first pass, refused, then taken back once the supervisor has signed in.
+                            For Each supervisor As Boolean In {False, True}
+                                If supervisor Then sale.mnuConnectSuper.PerformClick()
+                                ChooseRow(sale, 1)
+                                sale.TapeProcess("Cancel")
+                            Next
+                        End Sub, signIn("BB", "B"), Noting(messages), signIn("CC", "X"), Noting(messages), signIn("CC", "C"))
+        Assert.Equal(2, messages.Count)
+        Assert.Equal(GGlobal.MMessage.FindMessage(77, 4), messages(0))
+        Assert.Equal(1L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE OperationType = 8"))
+    End Sub
+
+    <Fact>
     Public Sub AnEarlierTransactionIsCancelledWholeButNotTheCurrentOne()
         Dim opened As Integer = 0
         OnTheSaleScreen(Sub(sale)
