@@ -786,6 +786,30 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub EachReportOfTheSessionIsWrittenOutAndAnEmptyBookSaysSo()
+        Dim messages As New List(Of String)
+        Dim balance As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            Sell(sale, "DAY")
+                            sale.mnuReportBalance_Click(Nothing, Nothing)
+                            For Each report As MenuItem In {sale.mnuReportSaleBook, sale.mnuReportCancelBook, sale.mnuReportListPayment, sale.mnuReportListTerm, sale.mnuReportTermBook, sale.mnuReportPosition, sale.mnuReportFreeBook, sale.mnuReportRecycledKeycard}
+                                report.PerformClick()
+                            Next
+                        End Sub, Sub(form)
+                                     balance = DirectCast(form, frmBalance).LblValueBalance.Text
+                                     form.Close()
+                                 End Sub, Noting(messages), Noting(messages), Noting(messages), Noting(messages), Noting(messages))
+        ' Two passes sold, one paid.
+        Assert.Equal(UpgradeSupport.GD.MainCurrency.FormatCurr(-45), balance)
+        Assert.Equal({20, 18, 36, 46, 53}.Select(Function(number) GGlobal.MMessage.FindMessage(12, number)), messages)
+        Dim reports As String() = Directory.GetFiles(m_Root.Combine("REPORT")).Select(Function(f) Path.GetFileName(f).Split("_"c)(0)).OrderBy(Function(name) name).ToArray()
+        Assert.Equal({"SCashState", "SListPayment", "SSaleBook"}, reports)
+        Assert.Contains("Total: " & UpgradeSupport.GD.MainCurrency.FormatCurr(90), File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT"), "SSaleBook*").Single()))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
