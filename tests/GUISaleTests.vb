@@ -810,6 +810,30 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheHistoryBookCoversTheRangeChosenAndThePaperReportsAreWrittenOut()
+        Dim proposed As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            For Each pass As Integer In {1, 2, 3}
+                                SellAndPay(sale, "DAY")
+                                PrintTheQueue(sale)
+                            Next
+                            sale.mnuReportHistoryBook_Click(Nothing, Nothing)
+                            sale.mnuReportStockPrinted_Click(Nothing, Nothing)
+                            sale.mnuReportStockSendCashState_Click(Nothing, Nothing)
+                        End Sub, Sub(form)
+                                     Dim range As frmHistoryBook = DirectCast(form, frmHistoryBook)
+                                     proposed = range.GNumFirstTrans.Text & "-" & range.GNumLastTrans.Text
+                                     range.GNumFirstTrans.Text = "2"
+                                     range.cmdShow.PerformClick()
+                                 End Sub)
+        ' The transactions closed are offered; the book covers the second and third.
+        Assert.Equal("1-3", proposed)
+        Dim book As String = File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT"), "SHistoryBook*").Single())
+        Assert.Equal({"2", "2", "3", "3"}, book.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(line) Text.RegularExpressions.Regex.IsMatch(line, "^\d+ ")).Select(Function(line) line.Split(" "c)(0)))
+        Assert.Equal(2, Directory.GetFiles(m_Root.Combine("REPORT"), "SStock*").Length)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
