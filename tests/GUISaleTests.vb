@@ -759,6 +759,37 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ASaleTakesItsArticlesOutOfTheStockAndTheServersWindowReconnectsTheStockServer()
+        ' A day pass takes a cap out of the stock CAPS; AA keeps the stock.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSTK')")
+        m_Root.Execute("DB/GStock.MDB", "INSERT INTO Stock VALUES ('1', 'CAPS', 'Caps', '1', 'CAP', 10);" &
+            "INSERT INTO ArticleTicket VALUES ('1', 'DAY', 1, 'CAP', 1);" &
+            "INSERT INTO PreferedStock (Stock_CompanyCode, Stock_Code, CompanyCode) VALUES ('1', 'CAPS', '1')")
+        Dim stock As String = m_Root.Combine("DB", "GStock.MDB")
+        Dim states As New List(Of String)
+        Dim noteStockServer As Action(Of frmServers) = Sub(servers) states.Add(servers.listViewServers.Items.Cast(Of ListViewItem)().Single(Function(item) item.Text = "Stock server").SubItems(1).Text)
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            ' The stock server lost, then back.
+                            File.Move(stock, stock & ".away")
+                            sale.mnuServers.PerformClick()
+                        End Sub, Sub(form)
+                                     Dim servers As frmServers = DirectCast(form, frmServers)
+                                     servers.listViewServers.Items.Cast(Of ListViewItem)().Single(Function(item) item.Text = "Stock server").Selected = True
+                                     noteStockServer(servers)
+                                     servers.cmdReconnect.PerformClick()
+                                     noteStockServer(servers)
+                                     File.Move(stock & ".away", stock)
+                                     servers.cmdReconnect.PerformClick()
+                                     noteStockServer(servers)
+                                     servers.cmdClose.PerformClick()
+                                 End Sub)
+        Assert.Equal({3, 3, 2}.Select(Function(number) GGlobal.MMessage.FindMessage(18, number)), states)
+        Assert.Equal(9L, m_Root.Scalar("DB/GStock.MDB", "SELECT Quantity FROM Stock"))
+        Assert.True(CBool(m_Root.Scalar(m_Session, "SELECT IsAlreadyStored FROM SOperation WHERE TicketCode = 'DAY'")))
+    End Sub
+
+    <Fact>
     Public Sub TheCashDeskStopsOnTheDateTypedWithinTheSeasonOnceNoTransactionIsOpenAndSendsItsSession()
         ' The desk sends each closed session (bit 2 of its authorization).
         m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET AutoSendShift = 1, Authorization = 2")
