@@ -461,6 +461,32 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub APaymentTypeInForeignCurrencyAsksWhichOneAndTakesItsAmountAtTheRate()
+        ' Francs and dollars are taken by the foreign currency payment type FX.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO TCurrency VALUES ('1', 'CHF', 'Franc', 'CHF', '#,##0.00', 0, 0.01, 0.01, 0.05, 0, 0, 1), ('1', 'USD', 'Dollar', 'USD', '#,##0.00', 0, 0.01, 0.01, 0.05, 0, 0, 1);" &
+            "INSERT INTO ExchangeRate VALUES ('EUR', 'CHF', 0.9), ('EUR', 'USD', 1.1);" &
+            "INSERT INTO PaymentType (CompanyCode, Code, Label, Cash, PrincipalCurrency, SelectCurrency, Tape, Sale, DisplayOrder) VALUES ('1', 'FX', 'Foreign', 1, 0, 1, 0, 1, 3)")
+        Dim offered As New List(Of String)
+        Dim due As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            sale.cboPaymentType.SelectedIndex = sale.cboPaymentType.FindString("Foreign")
+                            due = sale.mskAmountPay.Text
+                            sale.cmdAdd.PerformClick()
+                        End Sub, Sub(form)
+                                     Dim currency As frmCurrency = DirectCast(form, frmCurrency)
+                                     offered.AddRange(currency.lstCurrency.Items.Cast(Of Object).Select(Function(item) currency.lstCurrency.GetItemText(item)))
+                                     currency.lstCurrency.SelectedValue = "USD"
+                                     currency.cmdOK.PerformClick()
+                                 End Sub, Sub(form) DirectCast(form, frmCurrency).cmdCancel.PerformClick())
+        Assert.Equal({"Dollar", "Franc"}, offered)
+        ' 45.00 EUR is 49.50 USD.
+        Assert.Equal(49.5, UpgradeSupport.GB.StringToDouble(due))
+        Assert.Equal("FX USD 45.0 49.5", m_Root.Scalar(m_Session, "SELECT PaymentTypeCode || ' ' || CurrencyCode || ' ' || Amount || ' ' || CurrencyAmount FROM SOperation WHERE OperationType = 2"))
+    End Sub
+
+    <Fact>
     Public Sub ACancelLineTakesBackAPrintedLineOfAnEarlierTransactionOnlyWithinTheCancelTime()
         ' Ten minutes to cancel a line.
         Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
