@@ -816,6 +816,37 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ThePaperUsedIsEnteredWithinThePointOfSalesAllotmentAndComparedWithWhatWasPrinted()
+        ' The tickets print on the paper PAP, numbered; the point of sale holds its numbers 1 to 1000.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Paper VALUES ('1', 'PAP', 'Ticket paper', 0, 1);" &
+            "UPDATE PrintSupport SET Paper_CompanyCode = '1', Paper_Code = 'PAP' WHERE Support_Code = 'TKT';" &
+            "INSERT INTO CashDeskModelPaper VALUES ('1', 'PV', 'PAP', 1, 1000, 1000)")
+        Dim messages As New List(Of String)
+        Dim control As String = Nothing
+        Dim used As Func(Of String, String, Action(Of Form)) = Function(first, last) Sub(form)
+                                                                                       Dim stock As frmStock = DirectCast(form, frmStock)
+                                                                                       If CStr(stock.List.Columns(0).Value) = "" Then stock.CmdNew.PerformClick()
+                                                                                       stock.List.Columns(1).Value = first
+                                                                                       stock.List.Columns(2).Value = last
+                                                                                       stock.List.Columns(4).Value = ""
+                                                                                       stock.cmdOK.PerformClick()
+                                                                                   End Sub
+        OnTheSaleScreen(Sub(sale)
+                            sale.mskQuantity.Text = "2"
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            sale.mnuStock_Click(Nothing, Nothing)
+                        End Sub, used("995", "1010"), Noting(messages), used("1", "3"), Sub(form)
+                                                                                          control = DirectCast(form, frmControlStock).txtDisplay.Text
+                                                                                          DirectCast(form, frmControlStock).cmdIgnore.PerformClick()
+                                                                                      End Sub)
+        ' Past the allotment is refused; three used for two printed leaves one lost.
+        Assert.Equal({GGlobal.MMessage.FindMessage(46, 16) & " (Ticket paper)"}, messages)
+        Assert.Equal("PAP 1 3 3", m_Root.Scalar(m_Session, "SELECT PaperCode || ' ' || StartNum || ' ' || EndNum || ' ' || Quantity FROM SStock"))
+        Assert.Matches("PAP +Ticket paper +3 +2 +0 +1", control)
+    End Sub
+
+    <Fact>
     Public Sub TheCashDeskStopsOnTheDateTypedWithinTheSeasonOnceNoTransactionIsOpenAndSendsItsSession()
         ' The desk sends each closed session (bit 2 of its authorization).
         m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET AutoSendShift = 1, Authorization = 2")
