@@ -847,6 +847,30 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ASupplyOfPaperToTheCashDeskIsEnteredWithinItsAllotmentAndReported()
+        ' The point of sale is geographic and keeps its own stock of the paper PAPS, numbers 1 to 500.
+        m_Root.Execute("DB/GData.MDB", "UPDATE CashDeskModel SET Geographic = 1;" &
+            "INSERT INTO Paper VALUES ('1', 'PAPS', 'Desk paper', 1, 1);" &
+            "UPDATE PrintSupport SET Paper_CompanyCode = '1', Paper_Code = 'PAPS' WHERE Support_Code = 'TKT';" &
+            "INSERT INTO CashDeskModelPaper VALUES ('1', 'PV', 'PAPS', 1, 500, 500)")
+        OnTheSaleScreen(Sub(sale)
+                            Assert.True(sale.mnuAppro.Enabled)
+                            sale.mnuAppro_Click(Nothing, Nothing)
+                            sale.mnuReportStockSendCashState_Click(Nothing, Nothing)
+                        End Sub, Sub(form)
+                                     Dim stock As frmStock = DirectCast(form, frmStock)
+                                     stock.CmndAddPap.PerformClick()
+                                     stock.TDBStock.Columns(1).Value = "101"
+                                     stock.TDBStock.Columns(2).Value = "200"
+                                     stock.cmdOK.PerformClick()
+                                 End Sub)
+        Dim local As String = m_Root.Combine("LocalDB", "S1", "GUISale.MDB")
+        Assert.Equal("PAPS 101 200 100", m_Root.Scalar(local, "SELECT PaperCode || ' ' || StartNum || ' ' || EndNum || ' ' || Quantity FROM SPaperOperation"))
+        Assert.Equal(100L, m_Root.Scalar(m_Session, "SELECT Quantity FROM SPaperManagement"))
+        Assert.Matches("PAPS +101 +200 +100", File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT"), "SStockSendOnDesk*").Single()))
+    End Sub
+
+    <Fact>
     Public Sub TheCashDeskStopsOnTheDateTypedWithinTheSeasonOnceNoTransactionIsOpenAndSendsItsSession()
         ' The desk sends each closed session (bit 2 of its authorization).
         m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET AutoSendShift = 1, Authorization = 2")

@@ -464,6 +464,8 @@ Friend Class frmStock
 
             ' Supply mode keeps only the supply tab. Usage mode removes that tab below.
             SSTabPaper.TabPages.Remove(_SSTabPaper_TabPage0)
+            ' Mono leaves the remaining page hidden when the selected one is removed.
+            _SSTabPaper_TabPage1.Show()
             Call LoadComboPaper()
             Call LoadStock()
 

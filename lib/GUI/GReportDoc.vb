@@ -214,11 +214,13 @@ Public Class GReportDoc
         Return "@p" & (Values.Count - 1)
     End Function
 
-    ''' <summary>The value of a parameter: a number, True or False, or else its text; Nothing when it is not given.</summary>
+    ''' <summary>The value of a parameter: a whole number, a number, True or False, or else its text; Nothing when it is not given.</summary>
     Private Function ParameterValue(ByVal Name As String) As Object
         For Each parameter As String In m_Parameters.Values
             Dim fields() As String = parameter.Split(";"c)
             If fields.Length > 1 AndAlso String.Equals(fields(0), Name, StringComparison.OrdinalIgnoreCase) Then
+                Dim whole As Long
+                If Long.TryParse(fields(1), Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture, whole) Then Return whole
                 Dim number As Double
                 If Double.TryParse(fields(1), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, number) Then Return number
                 If fields(1).Equals("TRUE", StringComparison.OrdinalIgnoreCase) Then Return True
