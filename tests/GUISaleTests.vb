@@ -871,6 +871,21 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheDeskCounterFollowsThePrintedTicketsAndACounterBehindTheStationsIsTakenForACopy()
+        OnTheSaleScreen(Sub(sale)
+                            sale.mskQuantity.Text = "2"
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            ' Two tickets printed: the station and the desk agree.
+                            Assert.Equal(3, GGlobal.SCashDesk.NumTicket)
+                            Assert.True(GGlobal.SCashDesk.CheckAgainstPiracy())
+                            ' The station has printed further than this desk's counter: the desk's data is an old copy.
+                            UpgradeSupport.GB.LastTicketProducedStore(10)
+                            Assert.False(GGlobal.SCashDesk.CheckAgainstPiracy())
+                        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TheCashDeskStopsOnTheDateTypedWithinTheSeasonOnceNoTransactionIsOpenAndSendsItsSession()
         ' The desk sends each closed session (bit 2 of its authorization).
         m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET AutoSendShift = 1, Authorization = 2")
@@ -892,6 +907,8 @@ Public Class GUISaleTests
                         End Sub, typed(New Date(2100, 1, 1)), Noting(messages), typed(yesterday), AnswerYes, Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(48, 7), GGlobal.MMessage.FindMessage(12, 31)}, messages)
         Assert.Equal(yesterday.ToString("yyyy-MM-dd"), CStr(m_Root.Scalar("DB/GSale.MDB", "SELECT date(AccountingDate) FROM SCashState")))
+        ' The supervision file of the session tells its turnover.
+        Assert.Contains("Turnover=45", File.ReadAllText(Directory.GetFiles(m_Root.Combine("Supervision")).Single()))
         Dim sent As String = m_Root.Combine("LOG", "GuiTransmission.txt")
         Assert.True(TestRoot.WaitFor(Function() File.Exists(sent), 10))
         Assert.StartsWith("Company:1 ShowError Auto:#CASH,Send,Network," & yesterday.ToString("yyyyMMdd") & "-", File.ReadAllText(sent))
