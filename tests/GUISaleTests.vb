@@ -886,6 +886,27 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AutoPrintSellsAndPrintsASaleFileDroppedInItsWaitingFolderAndWritesBackItsTicketNumbers()
+        Dim wait As String = m_Root.Combine("AutoPrint", "Wait")
+        Directory.CreateDirectory(wait)
+        File.WriteAllText(Path.Combine(wait, "ORDER1.TXT"), String.Join(vbLf, "[Head]", "AutoPrintType=1", "Culture=en-US",
+            "[Sale_Operation1]", "SCashState_InternalRef=X", "InternalRef=1", "OperationType=0", "TicketCode=DAY", "TicketMinUnit=1", "Usage=1", "TicketLabel=Day pass", "PriceGroupCode=PUB",
+            "Quantity=1", "TicketPrice=45", "Amount=45", "CurrencyAmount=45", "StartValidityDate=" & Date.Today.ToString("MM/dd/yyyy"), "EndValidityDate=" & Date.Today.ToString("MM/dd/yyyy"),
+            "[Payment_Operation1]", "OperationType=2", "PaymentTypeCode=CASH", "Amount=45", "CurrencyAmount=45"))
+        Dim out As String = m_Root.Combine("AutoPrint", "Out")
+        Dim task As Process = StartPrintTask()
+        Try
+            ' One file, as the orders to encash are printed.
+            OnTheSaleScreen(Sub(sale) GGlobal.SMAutoPrint.Run(True, 1, "", ""))
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("0 DAY 45.0 1|2 CASH 45.0 0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || TicketCode || PaymentTypeCode || ' ' || Amount || ' ' || NumberOfPrinted, '|') FROM SOperation WHERE OperationType <> 6")))
+        Assert.Empty(Directory.GetFiles(wait))
+        Assert.Contains("NumFirstTicket=1" & vbLf & "RealNumberOfPrinted=1" & vbLf & "[Payment_Operation1]", File.ReadAllText(Path.Combine(out, "ORDER1.TXT")).Replace(vbCr, ""))
+    End Sub
+
+    <Fact>
     Public Sub TheCashDeskStopsOnTheDateTypedWithinTheSeasonOnceNoTransactionIsOpenAndSendsItsSession()
         ' The desk sends each closed session (bit 2 of its authorization).
         m_Root.Execute("DB/GData.MDB", "UPDATE CashDesk SET AutoSendShift = 1, Authorization = 2")
