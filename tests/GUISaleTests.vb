@@ -746,6 +746,32 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ASettingSavedForTheCashierIsReadBackOnTheNextStartUntilReset()
+        Dim own As String = m_Root.Combine("LocalIni", "S1", "GUISale", "1", "User", "AA.ini")
+        Dim shown As New List(Of Boolean)
+        ' The turnover shown, saved for AA alone.
+        OnTheSaleScreen(Sub(sale)
+                            sale.mnuCashDeskConfig_Click(Nothing, Nothing)
+                            shown.Add(sale.fraCA.Visible)
+                        End Sub, Sub(form)
+                                     DirectCast(form, frmConfig).chkCA.Checked = True
+                                     DirectCast(form, frmConfig).cmdSave.PerformClick()
+                                 End Sub, Sub(form)
+                                              DirectCast(form, frmSaveConfig).optUser.Checked = True
+                                              DirectCast(form, frmSaveConfig).cmdOK.PerformClick()
+                                          End Sub)
+        Assert.True(File.Exists(own))
+        ' Next start: AA's file is read; the reset takes it away.
+        OnTheSaleScreen(Sub(sale)
+                            shown.Add(sale.fraCA.Visible)
+                            sale.mnuCashDeskConfig_Click(Nothing, Nothing)
+                            shown.Add(sale.fraCA.Visible)
+                        End Sub, Sub(form) DirectCast(form, frmConfig).cmdDelete.PerformClick(), AnswerYes)
+        Assert.Equal({True, True, False}, shown)
+        Assert.False(File.Exists(own))
+    End Sub
+
+    <Fact>
     Public Sub ADuplicateOfAPrintedTicketIsPrintedByThePrintTask()
         ' AA may print duplicates on demand, on the ticket support with the format DUP (printer 1, of type 1).
         m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSDuplicateOnDemand');" &
