@@ -15,6 +15,7 @@ Public Class GUISaleTests
     ''' <summary>The engines and settings of the till started as Sub main starts them, in a mode.</summary>
     Private Shared Function StartTill(ByVal mode As EUISaleMode) As Boolean
         UpgradeSupport.InitUpgradeSupport()
+        GGlobal.MTape = New GMTape() ' a new process starts with no function keys
         GGlobal.UI = New GGUISale()
         GGlobal.UI.CurrentMode = mode
         Return GGlobal.UI.Init(True)
@@ -382,7 +383,6 @@ Public Class GUISaleTests
                             Press(sale, Keys.F2)
                             Press(sale, Keys.F1)
                             Press(sale, Keys.F1)
-                            IO.File.WriteAllText("/tmp/f1.txt", sale.txtTicketCode.Text & "|" & sale.cmdAdd.Enabled & "|" & sale.lblTicketPrice.Text & "|" & sale.cmdF(112).Text & "|" & GGlobal.MTape.Tapes.Count)
                             sale.cmdAdd.PerformClick()
                             sale.TapeProcess("GrpStd")
                             ' The on-screen keys shown, and F1 clicked with the mouse (the keys are off while the
@@ -769,6 +769,26 @@ Public Class GUISaleTests
                         End Sub, Sub(form) DirectCast(form, frmConfig).cmdDelete.PerformClick(), AnswerYes)
         Assert.Equal({True, True, False}, shown)
         Assert.False(File.Exists(own))
+    End Sub
+
+    <Fact>
+    Public Sub TheHelpTheAboutBoxAndTheCalculatorOpenFromTheSaleScreen()
+        Dim messages As New List(Of String)
+        Dim calculator As Boolean
+        OnTheSaleScreen(Sub(sale)
+                            sale.mnuHelpDoc_Click(Nothing, Nothing)
+                            sale.mnuAbout_Click(Nothing, Nothing)
+                            ' The calculator is at hand while paying.
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("Payment")
+                            Dim shown As Integer = Application.OpenForms.Cast(Of Form)().Count(Function(f) f.Visible)
+                            sale.TapeProcess("Calc")
+                            calculator = Application.OpenForms.Cast(Of Form)().Count(Function(f) f.Visible) = shown + 1
+                            GUI.GCalculate.Hide() ' as the sale screen does when it closes
+                        End Sub, Noting(messages), Noting(messages))
+        Assert.EndsWith("GUISale.chm", messages(0))
+        Assert.Contains(GGPLApplication_definst.GetApplicationTitle(GPLApplication.ApplicationEnum.Sale), messages(1))
+        Assert.True(calculator)
     End Sub
 
     <Fact>

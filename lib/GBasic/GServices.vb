@@ -6,8 +6,8 @@ Public Interface IServerManager
 End Interface
 
 ''' <summary>
-''' The help of a program: a help file (GHelpPath\name.chm) and its topics. Displaying opens the
-''' file with the program this computer has for it.
+''' The help of a program: a help file (GHelpPath\name.chm) and its topics. No help viewer is here:
+''' displaying one is a plain stand-in that names the help file and the topic in a message.
 ''' </summary>
 Public Class GMHelp
     Public Property FileName As String = ""
@@ -17,10 +17,6 @@ Public Class GMHelp
     End Sub
 
     Public Sub DisplayTopic(ByVal Owner As Integer, ByVal Topic As String)
-        If Not File.Exists(FileName) Then
-            MsgBox("Help file not found: " & FileName & If(Topic = "", "", " (" & Topic & ")"), MsgBoxStyle.Exclamation)
-            Return
-        End If
-        Process.Start(FileName)
+        MsgBox(FileName & If(Topic = "", "", vbCrLf & Topic), MsgBoxStyle.Information)
     End Sub
 End Class
