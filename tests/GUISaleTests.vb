@@ -746,6 +746,28 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AFunctionOfTheTillIsMovedToAFreeKeyInTheConfiguration()
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.mnuCashDeskConfig_Click(Nothing, Nothing)
+                            ' Ctrl+A now reprints the receipt: the current transaction's is refused.
+                            ChooseRow(sale, 0)
+                            Press(sale, Keys.Control Or Keys.A)
+                        End Sub, Sub(form)
+                                     Dim config As frmConfig = DirectCast(form, frmConfig)
+                                     config.lstTapeOther.SelectedIndex = config.lstTapeOther.FindString(GGlobal.MMessage.FindMessage(EUISaleDomain.EUISDListTapeOther, 8))
+                                     config.cboNewTape.SelectedIndex = config.cboNewTape.FindString("CTRL+A")
+                                     config.cboNewTape.GetType().GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(config.cboNewTape, {EventArgs.Empty})
+                                     config.cmdSave.PerformClick()
+                                 End Sub, Sub(form)
+                                              DirectCast(form, frmSaveConfig).optCashDesk.Checked = True
+                                              DirectCast(form, frmSaveConfig).cmdOK.PerformClick()
+                                          End Sub, Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 62)}, messages)
+        Assert.Contains("Receipt=(2,65)", File.ReadAllText(m_Root.Combine("LocalIni", "S1", "GUISale", "1", "GUISale.ini")))
+    End Sub
+
+    <Fact>
     Public Sub ASettingSavedForTheCashierIsReadBackOnTheNextStartUntilReset()
         Dim own As String = m_Root.Combine("LocalIni", "S1", "GUISale", "1", "User", "AA.ini")
         Dim shown As New List(Of Boolean)
