@@ -1051,6 +1051,144 @@ Public Class GUISaleTests
         Assert.Equal(2, Directory.GetFiles(m_Root.Combine("REPORT"), "SStock*").Length)
     End Sub
 
+    ''' <summary>The search window of that kind that the menu opened.</summary>
+    Private Shared Function Opened(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().Single()
+    End Function
+
+    ''' <summary>The InternalRef of the row the sale grid is on.</summary>
+    Private Shared Function RowRef(ByVal sale As frmSale) As Integer
+        Return CInt(sale.TDBGridSale.Columns(0).CellValue(sale.TDBGridSale.Row))
+    End Function
+
+    ''' <summary>Three transactions of a day pass each, paid and printed (tickets 1 to 3, lines 2, 5 and 8).</summary>
+    Private Shared Sub ThreeSales(ByVal sale As frmSale)
+        For Each pass As Integer In {1, 2, 3}
+            SellAndPay(sale, "DAY")
+            PrintTheQueue(sale)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchByTicketNumberMovesTheGridToTheLineOfThatTicket()
+        Dim found As New List(Of Integer)
+        OnTheSaleScreen(Sub(sale)
+                            ThreeSales(sale)
+                            sale.mnuSearchNumTicket_Click(Nothing, Nothing)
+                            Dim search As frmSearchTicketNumber = Opened(Of frmSearchTicketNumber)()
+                            ' A ticket sold, one never sold and a word: only the first moves the grid.
+                            For Each typed As String In {"2", "9", "two"}
+                                search.CmbValue.Text = typed
+                                search.CmdSearch.PerformClick()
+                                found.Add(RowRef(sale))
+                            Next
+                        End Sub)
+        Assert.Equal({5, 5, 5}, found)
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchByTransactionOrAmountStepsThroughTheTransactionsFound()
+        Dim found As New List(Of Integer)
+        Dim nextShown As Boolean = True
+        OnTheSaleScreen(Sub(sale)
+                            ThreeSales(sale)
+                            sale.mnuSearchTransaction_Click(Nothing, Nothing)
+                            Dim search As frmSearchTransaction = Opened(Of frmSearchTransaction)()
+                            search.GNumSearch.Text = "3"
+                            search.cmdSearch.PerformClick()
+                            found.Add(RowRef(sale))
+                            ' The three transactions of 45.00, one after the other.
+                            search.GNumSearch.Text = ""
+                            search.GnumAmount.Text = "45"
+                            search.cmdSearch.PerformClick()
+                            found.Add(RowRef(sale))
+                            search.cmdNext.PerformClick()
+                            found.Add(RowRef(sale))
+                            search.cmdNext.PerformClick()
+                            found.Add(RowRef(sale))
+                            nextShown = search.cmdNext.Enabled
+                            ' Nothing typed: nothing to search.
+                            search.GnumAmount.Text = ""
+                            Assert.False(search.cmdSearch.Enabled)
+                        End Sub)
+        Assert.Equal({7, 1, 4, 7}, found)
+        Assert.False(nextShown)
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchByExtraInformationFindsTheLinesWithThatValue()
+        ' DAY asks the skier's level from a list.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 0, '1', 'LEVELS', 0, 1);" &
+            "INSERT INTO InfoListItem VALUES ('1', 'LEVELS', 'A', 'Beginner'), ('1', 'LEVELS', 'B', 'Expert');" &
+            "INSERT INTO LinkMoreInfo VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'LVL', 1, 0, NULL, NULL, 0, 99, 0)")
+        Dim level As Func(Of String, Action(Of Form)) = Function(code) Sub(info)
+                                                                            DirectCast(info, frmMoreInfo).lstMoreInfo.SelectedValue = code
+                                                                            DirectCast(info, frmMoreInfo).cmdOk.PerformClick()
+                                                                        End Sub
+        Dim found As Integer
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            Sell(sale, "DAY")
+                            sale.mnuSearchMoreInfo_Click(Nothing, Nothing)
+                            Dim search As frmSearchMoreInfo = Opened(Of frmSearchMoreInfo)()
+                            search.GComboMoreInfo.Text = "LVL"
+                            search.CmbValue.Text = "B"
+                            search.CmdSearch.PerformClick()
+                            found = RowRef(sale)
+                        End Sub, level("A"), level("B"))
+        ' The second pass, the expert's.
+        Assert.Equal(3, found)
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchByContractCustomerAndVoucherFindsTheirLines()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0)")
+        Dim found As New List(Of Integer)
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            sale.GComboContractCustomer.BoundText = "HC"
+                            sale.mskVoucher.Text = "V9"
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            sale.mnuSearchContractCustomer_Click(Nothing, Nothing)
+                            Dim search As frmSearchCustomer = Opened(Of frmSearchCustomer)()
+                            ' The hotel's transaction, by its code, then by its voucher alone.
+                            For Each typed As String() In {({"HC", ""}), ({"", "V9"})}
+                                ChooseRow(sale, 0)
+                                search.GComboCustomer.Text = typed(0)
+                                search.CmbVoucher.Text = typed(1)
+                                search.CmdSearch.PerformClick()
+                                found.Add(RowRef(sale))
+                            Next
+                        End Sub)
+        Assert.Equal({4, 4}, found)
+    End Sub
+
+    <Fact>
+    Public Sub TheSearchByPaymentFindsThePaymentsOfThatTypeAndAmount()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO PaymentType (CompanyCode, Code, Label, Cash, PrincipalCurrency, SelectCurrency, Tape, Sale, DisplayOrder) VALUES ('1', 'CARD', 'Bank card', 0, 1, 0, 66, 1, 3)")
+        Dim found As New List(Of Integer)
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            Sell(sale, "DAY")
+                            Press(sale, Keys.Shift Or Keys.B)
+                            sale.cmdAdd.PerformClick()
+                            PrintTheQueue(sale)
+                            sale.mnuSearchPayment_Click(Nothing, Nothing)
+                            Dim search As frmSearchPayment = Opened(Of frmSearchPayment)()
+                            ' The card payment of 45.00; no card payment of 10.00 leaves the grid where it is.
+                            For Each amount As String In {"45", "10"}
+                                search.GComboPayment.Text = "CARD"
+                                search.GnumAmount.Text = amount
+                                search.CmdSearch.PerformClick()
+                                found.Add(RowRef(sale))
+                            Next
+                        End Sub)
+        Assert.Equal({6, 6}, found)
+    End Sub
+
     <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
