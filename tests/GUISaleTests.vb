@@ -1116,7 +1116,7 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub TheSearchByExtraInformationFindsTheLinesWithThatValue()
+    Public Sub TheSearchesByExtraInformationAndByVoucherFindTheLinesWithThatValue()
         ' DAY asks the skier's level from a list.
         m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'LVL', 'Level', 0, '1', 'LEVELS', 0, 1);" &
             "INSERT INTO InfoListItem VALUES ('1', 'LEVELS', 'A', 'Beginner'), ('1', 'LEVELS', 'B', 'Expert');" &
@@ -1125,7 +1125,7 @@ Public Class GUISaleTests
                                                                             DirectCast(info, frmMoreInfo).lstMoreInfo.SelectedValue = code
                                                                             DirectCast(info, frmMoreInfo).cmdOk.PerformClick()
                                                                         End Sub
-        Dim found As Integer
+        Dim found As New List(Of Integer)
         OnTheSaleScreen(Sub(sale)
                             Sell(sale, "DAY")
                             Sell(sale, "DAY")
@@ -1134,10 +1134,18 @@ Public Class GUISaleTests
                             search.GComboMoreInfo.Text = "LVL"
                             search.CmbValue.Text = "B"
                             search.CmdSearch.PerformClick()
-                            found = RowRef(sale)
+                            found.Add(RowRef(sale))
+                            ' The search by voucher looks through the same information.
+                            ChooseRow(sale, 0)
+                            sale.mnuSearchVoucher.PerformClick()
+                            Dim byVoucher As frmSearchVoucher = Opened(Of frmSearchVoucher)()
+                            byVoucher.GComboMoreInfo.Text = "LVL"
+                            byVoucher.CmbValue.Text = "B"
+                            byVoucher.CmdSearch.PerformClick()
+                            found.Add(RowRef(sale))
                         End Sub, level("A"), level("B"))
         ' The second pass, the expert's.
-        Assert.Equal(3, found)
+        Assert.Equal({3, 3}, found)
     End Sub
 
     <Fact>

@@ -182,6 +182,7 @@ Partial Friend Class frmSale
         Me.mnuSearchPayment = New System.Windows.Forms.MenuItem
         Me.mnuSearchTransaction = New System.Windows.Forms.MenuItem
         Me.mnuSearchClient = New System.Windows.Forms.MenuItem
+        Me.mnuSearchVoucher = New System.Windows.Forms.MenuItem
         Me.mnuSupport = New System.Windows.Forms.MenuItem
         Me.mnuViewSupport = New System.Windows.Forms.MenuItem
         Me.mnuRecycleSupport = New System.Windows.Forms.MenuItem
@@ -2437,7 +2438,7 @@ Partial Friend Class frmSale
         'mnuSearch
         '
         Me.mnuSearch.Index = 3
-        Me.mnuSearch.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuSearchNumTicket, Me.mnuSearchMoreInfo, Me.mnuSearchContractCustomer, Me.mnuSearchPayment, Me.mnuSearchTransaction, Me.mnuSearchClient})
+        Me.mnuSearch.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuSearchNumTicket, Me.mnuSearchMoreInfo, Me.mnuSearchContractCustomer, Me.mnuSearchPayment, Me.mnuSearchTransaction, Me.mnuSearchClient, Me.mnuSearchVoucher})
         Me.mnuSearch.Text = "Recherche"
         '
         'mnuSearchNumTicket
@@ -2469,6 +2470,10 @@ Partial Friend Class frmSale
         '
         Me.mnuSearchClient.Index = 5
         Me.mnuSearchClient.Text = "Par client"
+        '
+        'mnuSearchVoucher
+        '
+        Me.mnuSearchVoucher.Index = 6
         '
         'mnuSupport
         '

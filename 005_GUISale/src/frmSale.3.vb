@@ -68,6 +68,7 @@ Partial Friend Class frmSale
     Public WithEvents mnuSearchContractCustomer As System.Windows.Forms.MenuItem
     Public WithEvents mnuSearchPayment As System.Windows.Forms.MenuItem
     Public WithEvents mnuSearchTransaction As System.Windows.Forms.MenuItem
+    Public WithEvents mnuSearchVoucher As System.Windows.Forms.MenuItem
     Public WithEvents mnuSearch As System.Windows.Forms.MenuItem
     Public WithEvents mnuStock As System.Windows.Forms.MenuItem
 #End Region

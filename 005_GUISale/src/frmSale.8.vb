@@ -212,6 +212,7 @@ OkEnd:
         mnuSearchContractCustomer.Text = GGlobal.MMessage.FindMessage(1, 71)
         mnuSearchClient.Text = GGlobal.MMessage.FindMessage(1, 112)
         mnuSearchTransaction.Text = GGlobal.MMessage.FindMessage(1, 114)
+        mnuSearchVoucher.Text = GGlobal.MMessage.FindMessage(1, 72)
 
         mnuHelp.Text = GGlobal.MMessage.FindMessage(1, 24)
         mnuHelpDoc.Text = GGlobal.MMessage.FindMessage(1, 79)

@@ -225,6 +225,10 @@ Partial Friend Class frmSale
         frmSearchTransaction.ShowMe()
     End Sub
 
+    Public Sub mnuSearchVoucher_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSearchVoucher.Click
+        Call (New frmSearchVoucher).Show()
+    End Sub
+
     Public Sub mnuStock_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuStock.Click
         ShowPaperConso(False)
         UpdateGrid(False)
