@@ -1197,6 +1197,52 @@ Public Class GUISaleTests
         Assert.Equal({6, 6}, found)
     End Sub
 
+    ''' <summary>An answer that finds a client in the client window by what is typed and chooses him.</summary>
+    Private Shared Function ChoosingClient(ByVal typed As String) As Action(Of Form)
+        Return Sub(window)
+                   Dim all As List(Of Control) = AllControls(window)
+                   all.OfType(Of TextBox)().First(Function(box) Not box.ReadOnly).Text = typed
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "Search").PerformClick()
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+               End Sub
+    End Function
+
+    Private Shared Function AllControls(ByVal parent As Control) As List(Of Control)
+        Dim found As New List(Of Control)
+        For Each child As Control In parent.Controls
+            found.Add(child)
+            found.AddRange(AllControls(child))
+        Next
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub AClientChosenInTheClientWindowGoesOnTheSaleAndIsFoundByTheSearchByClient()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement')")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Town, Valid, NPAI) VALUES ('1', 'DUP', 'Jean', 'Dupont', 'Lyon', 1, 0), ('1', 'MAR', 'Anne', 'Martin', 'Nice', 1, 0)")
+        Dim messages As New List(Of String)
+        Dim found As Integer
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            sale.cmdFidelity.PerformClick()
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            sale.mnuSearchClient_Click(Nothing, Nothing)
+                            Dim search As frmSearchClient = Opened(Of frmSearchClient)()
+                            ChooseRow(sale, 0)
+                            ' No client chosen, then Dupont.
+                            search.cmdClient.PerformClick()
+                            search.cmdClient.PerformClick()
+                            search.CmdSearch.PerformClick()
+                            found = RowRef(sale)
+                        End Sub, ChoosingClient("Dupont"), Sub(window) window.CancelButton.PerformClick(), Noting(messages), ChoosingClient("Dupont"))
+        Assert.Equal({GGlobal.MMessage.FindMessage(67, 7)}, messages)
+        Assert.Equal("DUP DUP", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(ClientCode, ' ') FROM SOperation WHERE TransactionCode = 2 AND OperationType <> 6")))
+        ' The second transaction's header.
+        Assert.Equal(4, found)
+    End Sub
+
     <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
