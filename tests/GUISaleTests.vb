@@ -1244,6 +1244,31 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheInvoiceOfATransactionWithTwoClientsIsMadeOutToTheOneChosen()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement')")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Address1, Town, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', '1 rue Haute', 'Lyon', 1, 0), ('1', '010000002', 'Anne', 'Martin', '2 rue Basse', 'Nice', 1, 0)")
+        Dim offered As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            ' Two passes for Dupont's group, the second of them Martin's (as the lines of an order can be).
+                            sale.cmdFidelity.PerformClick()
+                            Sell(sale, "DAY")
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            m_Root.Execute(m_Session, "UPDATE SOperation SET ClientCode = '010000002' WHERE InternalRef = 3")
+                            ChooseRow(sale, 0)
+                            sale.TapeProcess("Invoicing")
+                        End Sub, ChoosingClient("Dupont"), AnswerYes, Sub(form)
+                                                                          Dim choice As frmChoiceClient = DirectCast(form, frmChoiceClient)
+                                                                          offered.AddRange(choice.ListClient.Items.Cast(Of Object).Select(Function(item) choice.ListClient.GetItemText(item)))
+                                                                          choice.ListClient.SelectedIndex = offered.FindIndex(Function(text) text.Contains("Martin"))
+                                                                          choice.cmdOK.PerformClick()
+                                                                      End Sub)
+        Assert.Equal(2, offered.Count)
+        ' Client codes are nine characters, as the till makes them; the invoice goes to Martin's address.
+        Assert.Contains("FCCAdress1: 2 rue Basse", File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT")).Single()))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
