@@ -1269,6 +1269,40 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AWaitingOrderTakenIntoTheSaleIsChangedThereAndSavedBack()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SCRMOrderManagement'); UPDATE CashDesk SET ""Order"" = 1")
+        Dim today As String = Date.Today.ToString("yyyy-MM-dd")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0);" &
+            "INSERT INTO ClientOrder VALUES ('1', 'O1', 0, '010000001', '', '', '', '" & today & "', 90);" &
+            "INSERT INTO SOOrder (WorkTable, CompanyCode, OrderCompanyCode, Order_Code, InternalRef, MainInternalRef, InsertNum, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketLabel, Quantity, LinkQuantity, NumberOfUnit, MainCurrencyCode, TicketPrice, Amount, TaxRate, PriceGroupCode, ClientCompanyCode, Client_Code, StartValidityDate, EndValidityDate, Deposit)" &
+            " VALUES (0, '1', '1', 'O1', 1, 0, 1, '1', 'DAY', 1, 1, 'Day pass', 2, 1, 1, 'EUR', 45, 90, 20, 'PUB', '1', '010000001', '" & today & "', '" & today & "', 0)")
+        Dim shown As Boolean
+        Dim taken As String = Nothing
+        Dim listedAgain As Boolean
+        OnTheSaleScreen(Sub(sale)
+                            shown = sale.cmdOrder.Visible
+                            sale.cmdOrder.PerformClick()
+                            taken = CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Quantity || ' ' || OrderCode || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
+                            ' One more pass, and the order is done: it goes back to the order, whose list opens again.
+                            SellAndPay(sale, "DAY")
+                        End Sub, Sub(form) DirectCast(form, frmMainOrder).cmdOrder.PerformClick(),
+                        Sub(list)
+                            Dim all As List(Of Control) = AllControls(list)
+                            all.OfType(Of TextBox)().First().Text = "O1"
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Find").PerformClick()
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Take into the sale").PerformClick()
+                        End Sub, Sub(list)
+                                     listedAgain = True
+                                     list.Close()
+                                 End Sub)
+        Assert.True(shown)
+        Assert.Equal("DAY 2 O1 010000001", taken)
+        Assert.Equal("DAY 2|DAY 1", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT group_concat(TicketCode || ' ' || Quantity, '|') FROM SOOrder WHERE Order_Code = 'O1'")))
+        Assert.Equal(135.0, m_Root.Scalar("DB/GGCLient.MDB", "SELECT TotalAmount FROM ClientOrder"))
+        Assert.True(listedAgain)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
