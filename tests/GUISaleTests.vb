@@ -1270,12 +1270,7 @@ Public Class GUISaleTests
 
     <Fact>
     Public Sub AWaitingOrderTakenIntoTheSaleIsChangedThereAndSavedBack()
-        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SCRMOrderManagement'); UPDATE CashDesk SET ""Order"" = 1")
-        Dim today As String = Date.Today.ToString("yyyy-MM-dd")
-        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0);" &
-            "INSERT INTO ClientOrder VALUES ('1', 'O1', 0, '010000001', '', '', '', '" & today & "', 90);" &
-            "INSERT INTO SOOrder (WorkTable, CompanyCode, OrderCompanyCode, Order_Code, InternalRef, MainInternalRef, InsertNum, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketLabel, Quantity, LinkQuantity, NumberOfUnit, MainCurrencyCode, TicketPrice, Amount, TaxRate, PriceGroupCode, ClientCompanyCode, Client_Code, StartValidityDate, EndValidityDate, Deposit)" &
-            " VALUES (0, '1', '1', 'O1', 1, 0, 1, '1', 'DAY', 1, 1, 'Day pass', 2, 1, 1, 'EUR', 45, 90, 20, 'PUB', '1', '010000001', '" & today & "', '" & today & "', 0)")
+        AnOrder(0)
         Dim shown As Boolean
         Dim taken As String = Nothing
         Dim listedAgain As Boolean
@@ -1304,13 +1299,7 @@ Public Class GUISaleTests
 
     <Fact>
     Public Sub AWaitingOrderTickedIsPrintedByAutoPrintAndBecomesPrinted()
-        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SCRMOrderManagement'); UPDATE CashDesk SET ""Order"" = 1")
-        Dim today As String = Date.Today.ToString("yyyy-MM-dd")
-        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0);" &
-            "INSERT INTO Config (CompanyCode, OrderCreditPaymentType, OCreditPayment_CompanyCode) VALUES ('1', 'TERM', '1');" &
-            "INSERT INTO ClientOrder VALUES ('1', 'O1', 0, '010000001', '', '', '', '" & today & "', 90);" &
-            "INSERT INTO SOOrder (WorkTable, CompanyCode, OrderCompanyCode, Order_Code, InternalRef, MainInternalRef, InsertNum, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketLabel, Quantity, LinkQuantity, NumberOfUnit, MainCurrencyCode, TicketPrice, Amount, TaxRate, PriceGroupCode, ClientCompanyCode, Client_Code, StartValidityDate, EndValidityDate, Deposit)" &
-            " VALUES (0, '1', '1', 'O1', 1, 0, 1, '1', 'DAY', 1, 1, 'Day pass', 2, 1, 1, 'EUR', 45, 90, 20, 'PUB', '1', '010000001', '" & today & "', '" & today & "', 0)")
+        AnOrder(0)
         Dim seen As New List(Of String)
         ' While auto print works its window is on top; the order list that opens again is closed.
         Dim closingTheList As Action(Of Form) = Sub(f)
@@ -1333,6 +1322,38 @@ Public Class GUISaleTests
         ' Sold on the order's credit payment type and printed; the order is now a printed one, with its ticket numbers.
         Assert.Equal("0 DAY 2 2|2 TERM 90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || TicketCode || PaymentTypeCode || ' ' || CASE OperationType WHEN 0 THEN Quantity || ' ' || NumberOfPrinted ELSE Amount END, '|') FROM SOperation WHERE OrderCode = 'O1' AND OperationType <> 6")))
         Assert.Equal("1 1", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT O.WorkTable || ' ' || L.NumFirstTicket FROM ClientOrder O, SOOrder L WHERE L.Order_Code = O.Code")))
+    End Sub
+
+    ''' <summary>Dupont's order O1 of two day passes (90.00), in a work table (0 waiting, 1 printed); orders are paid on account.</summary>
+    Private Sub AnOrder(ByVal workTable As Integer)
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SCRMOrderManagement'); UPDATE CashDesk SET ""Order"" = 1")
+        Dim today As String = Date.Today.ToString("yyyy-MM-dd")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0);" &
+            "INSERT INTO Config (CompanyCode, OrderCreditPaymentType, OCreditPayment_CompanyCode) VALUES ('1', 'TERM', '1');" &
+            "INSERT INTO ClientOrder VALUES ('1', 'O1', " & workTable & ", '010000001', '', '', '', '" & today & "', 90);" &
+            "INSERT INTO SOOrder (WorkTable, CompanyCode, OrderCompanyCode, Order_Code, InternalRef, MainInternalRef, InsertNum, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketLabel, Quantity, LinkQuantity, NumberOfUnit, MainCurrencyCode, TicketPrice, Amount, TaxRate, PriceGroupCode, ClientCompanyCode, Client_Code, StartValidityDate, EndValidityDate, Deposit)" &
+            " VALUES (" & workTable & ", '1', '1', 'O1', 1, 0, 1, '1', 'DAY', 1, 1, 'Day pass', 2, 1, 1, 'EUR', 45, 90, 20, 'PUB', '1', '010000001', '" & today & "', '" & today & "', 0)")
+    End Sub
+
+    <Fact>
+    Public Sub APrintedOrderIsCancelledOnceConfirmed()
+        AnOrder(1)
+        Dim listedAgain As Boolean
+        Dim closingTheList As Action(Of Form) = Sub(f)
+                                                     If TypeOf f Is frmAutoPrint Then Return
+                                                     listedAgain = True
+                                                     f.Close()
+                                                 End Sub
+        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
+                        New Action(Of Form)() {Sub(form) DirectCast(form, frmMainOrder).cmdOrder.PerformClick(),
+                         Sub(list)
+                             AllControls(list).OfType(Of ListView)().Single().Items(0).Checked = True
+                             AllControls(list).OfType(Of Button)().Single(Function(b) b.Text = "Cancel orders").PerformClick()
+                         End Sub, AnswerYes}.Concat(Enumerable.Repeat(closingTheList, 60)).ToArray())
+        ' The passes taken back and the payment on account refunded; the order is a cancelled one.
+        Assert.Equal("8 DAY 90.0|3 TERM -90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || TicketCode || PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE OrderCode = 'O1' AND OperationType <> 6")))
+        Assert.Equal(2L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM ClientOrder"))
+        Assert.True(listedAgain)
     End Sub
 
     <Fact>
