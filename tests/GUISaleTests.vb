@@ -1357,6 +1357,28 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AWaitingPaymentOrderIsEncashedOnceConfirmed()
+        AnOrder(1)
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO PaymentOrder VALUES ('1', 'P1', 0, '010000001', '', '1', 'CASH', '1', 'EUR', 90, 90, 0, '" & Date.Today.ToString("yyyy-MM-dd") & "')")
+        Dim listedAgain As Boolean
+        Dim closingTheList As Action(Of Form) = Sub(f)
+                                                     If TypeOf f Is frmAutoPrint Then Return
+                                                     listedAgain = True
+                                                     f.Close()
+                                                 End Sub
+        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
+                        New Action(Of Form)() {Sub(form) DirectCast(form, frmMainOrder).cmdPayment.PerformClick(),
+                         Sub(list)
+                             AllControls(list).OfType(Of ListView)().Single().Items(0).Checked = True
+                             AllControls(list).OfType(Of Button)().Single(Function(b) b.Text = "Encash").PerformClick()
+                         End Sub, AnswerYes}.Concat(Enumerable.Repeat(closingTheList, 60)).ToArray())
+        ' The cash paid comes in and the account is credited back; the payment order is an encashed one.
+        Assert.Equal("TERM -90.0|CASH 90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 2")))
+        Assert.Equal(1L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM PaymentOrder"))
+        Assert.True(listedAgain)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
