@@ -1379,6 +1379,16 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheFollowUpOfTheClientChosenIsWrittenOut()
+        AnOrder(0)
+        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
+                        Sub(form) DirectCast(form, frmMainOrder).cmdFollowUp.PerformClick(), ChoosingClient("Dupont"))
+        Dim followUp As String = File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT"), "CClientFollowup*").Single())
+        Assert.Contains("FClient: 010000001 Jean Dupont", followUp)
+        Assert.Matches("O1 +0 +010000001", followUp)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
