@@ -1389,6 +1389,22 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheClientOfTheSaleIsOpenedFromTheOpenClientKey()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement')")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Town, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 'Lyon', 1, 0)")
+        Dim shown As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdFidelity.PerformClick()
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("OpenCurrentClient")
+                        End Sub, ChoosingClient("Dupont"), Sub(window)
+                                                               shown = String.Join(" ", AllControls(window).OfType(Of TextBox)().Where(Function(box) box.ReadOnly).Select(Function(box) box.Text))
+                                                               window.CancelButton.PerformClick()
+                                                           End Sub)
+        Assert.Equal("010000001", shown)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
