@@ -1405,6 +1405,33 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ACardHandedToTheClientAddsItsDepositToTheSale()
+        ' The company charges the ticket CARDDEP (5.00) as the deposit of a card.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SCRMCMUpdateLoyalty');" &
+            "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, PriceMode, Printable) VALUES ('1', 'CARDDEP', 1, 1, 'Card deposit', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'CARDDEP', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 5, NULL)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0);" &
+            "INSERT INTO Config (CompanyCode, CautionTicketCode) VALUES ('1', 'CARDDEP1')") ' code and usage
+        ' The till lets the clients be updated.
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Sale]" & vbLf, "[Sale]" & vbLf & "AllowUpdateClient=1" & vbLf))
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(),
+                        Sub(window)
+                            Dim all As List(Of Control) = AllControls(window)
+                            all.OfType(Of TextBox)().First(Function(box) Not box.ReadOnly).Text = "Dupont"
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Search").PerformClick()
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "New card").PerformClick()
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                        End Sub, Sub(card)
+                                     AllControls(card).OfType(Of TextBox)().Single().Text = "K1"
+                                     AllControls(card).OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                 End Sub)
+        ' The deposit is sold to the client, and his card is no longer unpaid.
+        Assert.Equal("CARDDEP 5.0 010000001", m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
+        Assert.Equal("K1 0", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT NumBadge || ' ' || UnpaidCard FROM BadgeHisto")))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
