@@ -1432,6 +1432,18 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheClientWindowSaysSoWhenTheClientServerNoLongerAnswers()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement')")
+        Dim clients As String = m_Root.Combine("DB", "GGCLient.MDB")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            File.Move(clients, clients & ".away")
+                            sale.cmdFidelity.PerformClick()
+                        End Sub, Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(72, 4)}, messages)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
