@@ -1297,28 +1297,40 @@ Public Class GUISaleTests
         Assert.True(listedAgain)
     End Sub
 
+    ''' <summary>
+    ''' From the orders button: a choice of the orders menu, then in the list that opens its first
+    ''' row ticked and a button clicked, and the answers that follow. Auto print is then left to
+    ''' work, and the list, when it opens again, closed. True when it opened again.
+    ''' </summary>
+    Private Function ActingOnTheOrders(ByVal choice As Func(Of frmMainOrder, Button), ByVal action As String, ByVal ParamArray confirmations() As Action(Of Form)) As Boolean
+        Dim listedAgain As Boolean
+        Dim listKind As Type = Nothing
+        Dim closingTheList As Action(Of Form) = Sub(f)
+                                                     If TypeOf f Is frmAutoPrint Then Return
+                                                     listedAgain = f.GetType() Is listKind
+                                                     f.Close()
+                                                 End Sub
+        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
+                        New Action(Of Form)() {Sub(form) choice(DirectCast(form, frmMainOrder)).PerformClick(),
+                         Sub(list)
+                             listKind = list.GetType()
+                             AllControls(list).OfType(Of ListView)().Single().Items(0).Checked = True
+                             AllControls(list).OfType(Of Button)().Single(Function(b) b.Text = action).PerformClick()
+                         End Sub}.Concat(confirmations).Concat(Enumerable.Repeat(closingTheList, 60)).ToArray())
+        Return listedAgain
+    End Function
+
     <Fact>
     Public Sub AWaitingOrderTickedIsPrintedByAutoPrintAndBecomesPrinted()
         AnOrder(0)
-        Dim seen As New List(Of String)
-        ' While auto print works its window is on top; the order list that opens again is closed.
-        Dim closingTheList As Action(Of Form) = Sub(f)
-                                                     seen.Add(f.GetType().Name & " " & If(f.GetType().Name = "MessageBoxForm", MessageBoxText(f), f.Text))
-                                                     If Not TypeOf f Is frmAutoPrint Then f.Close()
-                                                 End Sub
+        Dim listedAgain As Boolean
         Dim task As Process = StartPrintTask()
         Try
-            OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
-                            New Action(Of Form)() {Sub(form) DirectCast(form, frmMainOrder).cmdOrder.PerformClick(),
-                             Sub(list)
-                                 Dim orders As ListView = AllControls(list).OfType(Of ListView)().Single()
-                                 orders.Items(0).Checked = True
-                                 AllControls(list).OfType(Of Button)().Single(Function(b) b.Text = "Print").PerformClick()
-                             End Sub}.Concat(Enumerable.Repeat(closingTheList, 60)).ToArray())
+            listedAgain = ActingOnTheOrders(Function(menu) menu.cmdOrder, "Print")
         Finally
             task.Kill()
         End Try
-        Assert.Contains("frmOrderList", seen.Last())
+        Assert.True(listedAgain)
         ' Sold on the order's credit payment type and printed; the order is now a printed one, with its ticket numbers.
         Assert.Equal("0 DAY 2 2|2 TERM 90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || TicketCode || PaymentTypeCode || ' ' || CASE OperationType WHEN 0 THEN Quantity || ' ' || NumberOfPrinted ELSE Amount END, '|') FROM SOperation WHERE OrderCode = 'O1' AND OperationType <> 6")))
         Assert.Equal("1 1", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT O.WorkTable || ' ' || L.NumFirstTicket FROM ClientOrder O, SOOrder L WHERE L.Order_Code = O.Code")))
@@ -1338,18 +1350,7 @@ Public Class GUISaleTests
     <Fact>
     Public Sub APrintedOrderIsCancelledOnceConfirmed()
         AnOrder(1)
-        Dim listedAgain As Boolean
-        Dim closingTheList As Action(Of Form) = Sub(f)
-                                                     If TypeOf f Is frmAutoPrint Then Return
-                                                     listedAgain = True
-                                                     f.Close()
-                                                 End Sub
-        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
-                        New Action(Of Form)() {Sub(form) DirectCast(form, frmMainOrder).cmdOrder.PerformClick(),
-                         Sub(list)
-                             AllControls(list).OfType(Of ListView)().Single().Items(0).Checked = True
-                             AllControls(list).OfType(Of Button)().Single(Function(b) b.Text = "Cancel orders").PerformClick()
-                         End Sub, AnswerYes}.Concat(Enumerable.Repeat(closingTheList, 60)).ToArray())
+        Dim listedAgain As Boolean = ActingOnTheOrders(Function(menu) menu.cmdOrder, "Cancel orders", AnswerYes)
         ' The passes taken back and the payment on account refunded; the order is a cancelled one.
         Assert.Equal("8 DAY 90.0|3 TERM -90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || TicketCode || PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE OrderCode = 'O1' AND OperationType <> 6")))
         Assert.Equal(2L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM ClientOrder"))
@@ -1360,18 +1361,7 @@ Public Class GUISaleTests
     Public Sub AWaitingPaymentOrderIsEncashedOnceConfirmed()
         AnOrder(1)
         m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO PaymentOrder VALUES ('1', 'P1', 0, '010000001', '', '1', 'CASH', '1', 'EUR', 90, 90, 0, '" & Date.Today.ToString("yyyy-MM-dd") & "')")
-        Dim listedAgain As Boolean
-        Dim closingTheList As Action(Of Form) = Sub(f)
-                                                     If TypeOf f Is frmAutoPrint Then Return
-                                                     listedAgain = True
-                                                     f.Close()
-                                                 End Sub
-        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
-                        New Action(Of Form)() {Sub(form) DirectCast(form, frmMainOrder).cmdPayment.PerformClick(),
-                         Sub(list)
-                             AllControls(list).OfType(Of ListView)().Single().Items(0).Checked = True
-                             AllControls(list).OfType(Of Button)().Single(Function(b) b.Text = "Encash").PerformClick()
-                         End Sub, AnswerYes}.Concat(Enumerable.Repeat(closingTheList, 60)).ToArray())
+        Dim listedAgain As Boolean = ActingOnTheOrders(Function(menu) menu.cmdPayment, "Encash", AnswerYes)
         ' The cash paid comes in and the account is credited back; the payment order is an encashed one.
         Assert.Equal("TERM -90.0|CASH 90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 2")))
         Assert.Equal(1L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM PaymentOrder"))
