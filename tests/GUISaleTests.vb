@@ -7,6 +7,8 @@ Public Class GUISaleTests
     Private ReadOnly m_Today As String = Date.Today.ToString("yyyyMMdd")
     ''' <summary>The session of the day that AA opens at PV on the desk C1.</summary>
     Private ReadOnly m_Session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+    ''' <summary>The tests of the loyalty card begin behind the company's option: the till starts with it allowed.</summary>
+    Private m_LoyaltyCardAllowed As Boolean
 
     Public Sub New()
         m_Root.Execute("DB/GData.MDB", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GUISale-data.sql")))
@@ -112,6 +114,7 @@ Public Class GUISaleTests
     ''' </summary>
     Private Function OnTheSaleScreen(ByVal steps As Action(Of frmSale), ByVal ParamArray answers() As Action(Of Form)) As Integer
         Assert.True(StartTill(EUISaleMode.EUISMSale))
+        If m_LoyaltyCardAllowed Then GGlobal.SMClient.IsLoyaltyCardAllowed = True
         Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
         Dim sale As frmSale = frmSale.DefInstance
         Try
@@ -1431,6 +1434,59 @@ Public Class GUISaleTests
                             sale.cmdFidelity.PerformClick()
                         End Sub, Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(72, 4)}, messages)
+    End Sub
+
+    ''' <summary>
+    ''' Dupont's keycards, K1 valid under the loyalty contract LOY (whose privileged price group MEM
+    ''' sells the day pass at 40.00), K2 blocked and K3 expired; the till behind the company's
+    ''' loyalty-card option (the check that lets the card systems serve the cashier).
+    ''' </summary>
+    Private Sub Badges()
+        m_LoyaltyCardAllowed = True
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement');" &
+            "INSERT INTO Contract VALUES ('1', 'LOY', 'Members', 'MEM', '');" &
+            "INSERT INTO PriceGroup VALUES ('1', 'MEM', 'Members', 0, 1, 1, '', '', '1', 'SEASON');" &
+            "INSERT INTO Price VALUES ('1', 'MEM', '1', 'DAY', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 40, NULL)")
+        m_Root.Execute("DB/GGCardSystem.MDB", "INSERT INTO CardSystem VALUES ('1', 2, 'Keycard', 2, '', '', 0, '')")
+        m_Root.Execute("DB/GCard.MDB", "INSERT INTO CardComponent VALUES (2, 'GLoyaltyCard.GGLoyaltyCard')")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0);" &
+            "INSERT INTO Config (CompanyCode, WarnIfNotValid, NVCClientSelection) VALUES ('1', 1, 0);" &
+            "INSERT INTO BadgeHisto (CompanyCode, NumBadge, Client_Code, CardSystemCode, CardType, ContractCode, EndValidityDate, Valid, UnpaidCard) VALUES" &
+            " ('1', 'K1', '010000001', 2, 2, 'LOY', NULL, 1, 0), ('1', 'K2', '010000001', 2, 2, 'LOY', NULL, 0, 0), ('1', 'K3', '010000001', 2, 2, 'LOY', '2001-01-01 00:00:00', 1, 0)")
+    End Sub
+
+    ''' <summary>The keycard window, answered with a badge number.</summary>
+    Private Shared Function Reading(ByVal badge As String) As Action(Of Form)
+        Return Sub(card)
+                   AllControls(card).OfType(Of TextBox)().Single().Text = badge
+                   AllControls(card).OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub TheClientOfABadgeIsShownAndHisLoyaltyCardSellsInItsPrivilegedPriceGroup()
+        Badges()
+        OnTheSaleScreen(Sub(sale)
+                            sale.TapeProcess("DisplayClient")
+                            Sell(sale, "DAY")
+                        End Sub, Reading("K1"), Sub(window) AllControls(window).OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick())
+        Assert.Equal("MEM 40.0 010000001", m_Root.Scalar(m_Session, "SELECT PriceGroupCode || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
+        ' The pass carries the card's number.
+        Assert.Equal("K1", m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'LCARD'"))
+    End Sub
+
+    <Fact>
+    Public Sub ABadgeIdentifiesItsClientSilentlyButAnUnknownBlockedOrExpiredOneDoesNot()
+        Badges()
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            For Each badge As String In {"K9", "K2", "K3", "K1"}
+                                sale.TapeProcess("OpenClient")
+                            Next
+                            Sell(sale, "DAY")
+                        End Sub, Reading("K9"), Reading("K2"), Noting(messages), Reading("K3"), Noting(messages), Reading("K1"))
+        Assert.Equal({GGlobal.MMessage.FindMessage(72, 1), GGlobal.MMessage.FindMessage(72, 2) & "   (" & New GBasic.GBDate With {.Value = #1/1/2001#}.DateFormatString() & ")"}, messages)
+        Assert.Equal("MEM 010000001", m_Root.Scalar(m_Session, "SELECT PriceGroupCode || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
     End Sub
 
     <Fact>

@@ -357,11 +357,14 @@ CREATE TABLE ContractCustomer (
     SaleCalendar_Code TEXT
 );
 
--- Card contracts.
+-- Loyalty card contracts: the price group a card privileges, the ticket a new card carries; the
+-- price groups a card opens to the sale are its rows in ContractPriceGroup.
 CREATE TABLE Contract (
     CompanyCode TEXT,
     Code TEXT,
-    PrivilegedPriceGroup TEXT
+    Label TEXT,
+    PrivilegedPriceGroup TEXT,
+    CardTicket_Code TEXT
 );
 
 CREATE TABLE ContractPriceGroup (
