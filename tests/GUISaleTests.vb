@@ -1490,6 +1490,37 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheExtraInformationThatTheClientServerFillsFromTheClientIsTakenFromTheClientOfTheSale()
+        ' DAY asks the skier's town, which the client server fills from the client's.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement');" &
+            "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, ProcessType, Visible) VALUES ('1', 'TWN', 'Town', 0, 0, 1);" &
+            "INSERT INTO LinkMoreInfo VALUES ('1', 'DAY', 1, 'PUB', 1, '1', 'TWN', 1, 0, NULL, NULL, 0, 99, 0)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Town, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 'Lyon', 1, 0);" &
+            "INSERT INTO MoreInfoAutorised VALUES ('1', 'TWN', 6)")
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdFidelity.PerformClick()
+                            Sell(sale, "DAY")
+                        End Sub, ChoosingClient("Dupont"))
+        Assert.Equal("Lyon", m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'TWN'"))
+    End Sub
+
+    <Fact>
+    Public Sub TheClientOfAnOpenTransactionIsBackWhenTheTillStartsAgainButNotInTheNextTransaction()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement')")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0)")
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdFidelity.PerformClick()
+                            Sell(sale, "DAY")
+                        End Sub, ChoosingClient("Dupont"))
+        OnTheSaleScreen(Sub(sale)
+                            SellAndPay(sale, "DAY")
+                            PrintTheQueue(sale)
+                            Sell(sale, "DAY")
+                        End Sub)
+        Assert.Equal("1 010000001|1 010000001|2 ", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(TransactionCode || ' ' || ClientCode, '|') FROM SOperation WHERE OperationType = 0")))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
