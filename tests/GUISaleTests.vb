@@ -1339,6 +1339,21 @@ Public Class GUISaleTests
         Assert.Equal("1 1", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT O.WorkTable || ' ' || L.NumFirstTicket FROM ClientOrder O, SOOrder L WHERE L.Order_Code = O.Code")))
     End Sub
 
+    <Fact>
+    Public Sub APrintedOrderPrintedAgainStaysPrinted()
+        AnOrder(1)
+        Dim listedAgain As Boolean
+        Dim task As Process = StartPrintTask()
+        Try
+            listedAgain = ActingOnTheOrders(Function(menu) menu.cmdOrder, "Print again")
+        Finally
+            task.Kill()
+        End Try
+        Assert.True(listedAgain)
+        Assert.Equal("DAY 2 2", CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Quantity || ' ' || NumberOfPrinted FROM SOperation WHERE OrderCode = 'O1' AND OperationType = 0")))
+        Assert.Equal(1L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM ClientOrder"))
+    End Sub
+
     ''' <summary>Dupont's order O1 of two day passes (90.00), in a work table (0 waiting, 1 printed); orders are paid on account.</summary>
     Private Sub AnOrder(ByVal workTable As Integer)
         m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SCRMOrderManagement'); UPDATE CashDesk SET ""Order"" = 1")
@@ -1368,6 +1383,17 @@ Public Class GUISaleTests
         ' The cash paid comes in and the account is credited back; the payment order is an encashed one.
         Assert.Equal("TERM -90.0|CASH 90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 2")))
         Assert.Equal(1L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM PaymentOrder"))
+        Assert.True(listedAgain)
+    End Sub
+
+    <Fact>
+    Public Sub AnEncashedPaymentOrderIsCancelledOnceConfirmed()
+        AnOrder(1)
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO PaymentOrder VALUES ('1', 'P1', 1, '010000001', '', '1', 'CASH', '1', 'EUR', 90, 90, 0, '" & Date.Today.ToString("yyyy-MM-dd") & "')")
+        Dim listedAgain As Boolean = ActingOnTheOrders(Function(menu) menu.cmdPayment, "Cancel encashment", AnswerYes)
+        ' The cash goes back out and the account is debited again; the payment order is a cancelled one.
+        Assert.Equal("TERM 90.0|CASH -90.0", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(PaymentTypeCode || ' ' || Amount, '|') FROM SOperation WHERE OperationType = 2")))
+        Assert.Equal(2L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT WorkTable FROM PaymentOrder"))
         Assert.True(listedAgain)
     End Sub
 
@@ -1476,17 +1502,28 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub ABadgeIdentifiesItsClientSilentlyButAnUnknownBlockedOrExpiredOneDoesNot()
+    Public Sub ABadgeIdentifiesItsClientSilentlyButAnUnknownBlockedOrExpiredOneOrAnotherContractCustomersDoesNot()
         Badges()
+        ' Martin's card K4; he is a client of the hostel.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HD', 'Hostel', 1, 0, 0, 0)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI, ContractCustomer_CompanyCode, ContractCustomer_Code) VALUES ('1', '010000002', 'Anne', 'Martin', 1, 0, '1', 'HD');" &
+            "INSERT INTO BadgeHisto (CompanyCode, NumBadge, Client_Code, CardSystemCode, CardType, ContractCode, Valid, UnpaidCard) VALUES ('1', 'K4', '010000002', 2, 2, 'LOY', 1, 0)")
+        ' The till lets the client change within a transaction.
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Sale]" & vbLf, "[Sale]" & vbLf & "Change=1" & vbLf))
         Dim messages As New List(Of String)
         OnTheSaleScreen(Sub(sale)
-                            For Each badge As String In {"K9", "K2", "K3", "K1"}
+                            For Each badge As String In {"K9", "K2", "K3"}
                                 sale.TapeProcess("OpenClient")
                             Next
+                            ' Once a line is sold outside the hostel's contract, Martin's card is refused; Dupont's is not.
                             Sell(sale, "DAY")
-                        End Sub, Reading("K9"), Reading("K2"), Noting(messages), Reading("K3"), Noting(messages), Reading("K1"))
+                            sale.TapeProcess("OpenClient")
+                            sale.TapeProcess("OpenClient")
+                            Sell(sale, "DAY")
+                        End Sub, Reading("K9"), Reading("K2"), Noting(messages), Reading("K3"), Noting(messages), Reading("K4"), Reading("K1"))
         Assert.Equal({GGlobal.MMessage.FindMessage(72, 1), GGlobal.MMessage.FindMessage(72, 2) & "   (" & New GBasic.GBDate With {.Value = #1/1/2001#}.DateFormatString() & ")"}, messages)
-        Assert.Equal("MEM 010000001", m_Root.Scalar(m_Session, "SELECT PriceGroupCode || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
+        Assert.Equal("PUB  |MEM  010000001", m_Root.Scalar(m_Session, "SELECT group_concat(PriceGroupCode || ' ' || ContractCustomerCode || ' ' || ClientCode, '|') FROM SOperation WHERE OperationType = 0"))
     End Sub
 
     <Fact>
