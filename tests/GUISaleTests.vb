@@ -1300,6 +1300,21 @@ Public Class GUISaleTests
         Assert.True(listedAgain)
     End Sub
 
+    <Fact>
+    Public Sub TheOrderOfAnOpenTransactionIsBackWhenTheTillStartsAgainAndTakesTheSale()
+        AnOrder(0)
+        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
+                        Sub(form) DirectCast(form, frmMainOrder).cmdOrder.PerformClick(),
+                        Sub(list)
+                            Dim all As List(Of Control) = AllControls(list)
+                            all.OfType(Of TextBox)().First().Text = "O1"
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Find").PerformClick()
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Take into the sale").PerformClick()
+                        End Sub)
+        OnTheSaleScreen(Sub(sale) SellAndPay(sale, "DAY"), CloseBox)
+        Assert.Equal("DAY 2|DAY 1", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT group_concat(TicketCode || ' ' || Quantity, '|') FROM SOOrder WHERE Order_Code = 'O1'")))
+    End Sub
+
     ''' <summary>
     ''' From the orders button: a choice of the orders menu, then in the list that opens its first
     ''' row ticked and a button clicked, and the answers that follow. Auto print is then left to
