@@ -1,6 +1,7 @@
 ' Stand-ins for the customer display and the payment terminal of the sale screen: no such device
 ' is here. Each works on its folder, named by the device's Param as a printer's is
-' (GLocalPath\DEVICE\<name>): the display writes the two lines it shows to DISPLAY.TXT; the
+' (GLocalPath\DEVICE\<name>): the display adds each screen it shows to DISPLAY.TXT as a line
+' "<label> | <amount>" (a blank line when cleared), the last line being what it shows now; the
 ' terminal accepts a positive amount and writes each debit to OUT\.
 
 ''' <summary>A customer display of two lines.</summary>
@@ -24,11 +25,11 @@ Public Class DisplayDevice
     End Function
 
     Public Overrides Sub Display(ByVal Label As String, ByVal Amount As String)
-        File.WriteAllLines(ScreenFile, {Label, Amount})
+        File.AppendAllText(ScreenFile, Label & " | " & Amount & vbCrLf)
     End Sub
 
     Public Overrides Sub Clear()
-        File.WriteAllText(ScreenFile, "")
+        File.AppendAllText(ScreenFile, vbCrLf)
     End Sub
 End Class
 
