@@ -1517,6 +1517,26 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ABadgeReadByTheContactlessReaderOfTheKeycardPrinterShowsItsClient()
+        Badges()
+        ' The keycard system is the contactless one, read by printer 1's external token zone, where K1 lies.
+        m_Root.Execute("DB/GGCardSystem.MDB", "UPDATE CardSystem SET Code = 3")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'TKT', 0, 1, 3)")
+        Directory.CreateDirectory(m_Root.Combine("DEVICE", "PRINTER1", "IN"))
+        File.WriteAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), "K1")
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale)
+                                sale.TapeProcess("DisplayClient")
+                                Sell(sale, "DAY")
+                            End Sub, Sub(window) AllControls(window).OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick())
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("MEM 010000001", m_Root.Scalar(m_Session, "SELECT PriceGroupCode || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
+    End Sub
+
+    <Fact>
     Public Sub ABadgeIdentifiesItsClientSilentlyButAnUnknownBlockedOrExpiredOneOrAnotherContractCustomersDoesNot()
         Badges()
         ' Martin's card K4; he is a client of the hostel.
