@@ -1517,6 +1517,19 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub WithOneOperationByClientTheBadgesClientAndPriceGroupGoAfterOneLine()
+        Badges()
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Sale]" & vbLf, "[Sale]" & vbLf & "NumOperationByClient=1" & vbLf))
+        OnTheSaleScreen(Sub(sale)
+                            sale.TapeProcess("OpenClient")
+                            Sell(sale, "DAY")
+                            Sell(sale, "DAY")
+                        End Sub, Reading("K1"))
+        Assert.Equal("MEM 010000001|PUB ", m_Root.Scalar(m_Session, "SELECT group_concat(PriceGroupCode || ' ' || ClientCode, '|') FROM SOperation WHERE OperationType = 0"))
+    End Sub
+
+    <Fact>
     Public Sub ABadgeReadByTheContactlessReaderOfTheKeycardPrinterShowsItsClient()
         Badges()
         ' The keycard system is the contactless one, read by printer 1's external token zone, where K1 lies.
