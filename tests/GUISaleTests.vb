@@ -7,17 +7,21 @@ Public Class GUISaleTests
     Private ReadOnly m_Today As String = Date.Today.ToString("yyyyMMdd")
     ''' <summary>The session of the day that AA opens at PV on the desk C1.</summary>
     Private ReadOnly m_Session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+    ''' <summary>The command the till is started with on the sale screen (sale when empty).</summary>
+    Private m_Command As String = ""
 
     Public Sub New()
         m_Root.Execute("DB/GData.MDB", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GUISale-data.sql")))
     End Sub
 
     ''' <summary>The engines and settings of the till started as Sub main starts them, in a mode.</summary>
-    Private Shared Function StartTill(ByVal mode As EUISaleMode) As Boolean
+    Private Shared Function StartTill(ByVal mode As EUISaleMode, Optional ByVal command As String = "") As Boolean
         UpgradeSupport.InitUpgradeSupport()
         GGlobal.MTape = New GMTape() ' a new process starts with no function keys
         GGlobal.UI = New GGUISale()
         GGlobal.UI.CurrentMode = mode
+        GGlobal.UI.Rental = command.EndsWith("rental") ' directrental, queryrental
+        GGlobal.UI.SQuery = command = "queryrental"
         Return GGlobal.UI.Init(True)
     End Function
 
@@ -111,7 +115,7 @@ Public Class GUISaleTests
     ''' Returns the number of answers taken.
     ''' </summary>
     Private Function OnTheSaleScreen(ByVal steps As Action(Of frmSale), ByVal ParamArray answers() As Action(Of Form)) As Integer
-        Assert.True(StartTill(EUISaleMode.EUISMSale))
+        Assert.True(StartTill(EUISaleMode.EUISMSale, m_Command))
         Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
         Dim sale As frmSale = frmSale.DefInstance
         Try
@@ -1431,6 +1435,45 @@ Public Class GUISaleTests
                             sale.cmdFidelity.PerformClick()
                         End Sub, Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(72, 4)}, messages)
+    End Sub
+
+    ''' <summary>
+    ''' The rental of the till: AA may rent and manage the clients, the client server's card system
+    ''' is the rental one (4), Dupont is a client, and the support RENT of the station codes the
+    ''' rental badges on printer 1 (a Pistonero CF).
+    ''' </summary>
+    Private Sub RentalData(Optional ByVal cardSystem As String = "4")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SRental');" &
+            "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'RENT', 'Rental badge', 0);" &
+            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'RENT', 3, 1, 5)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Config (CompanyCode, CardSystemCode) VALUES ('1', '" & cardSystem & "');" &
+            "INSERT INTO Client (CompanyCode, Code, Name, SurName, Address1, Town, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', '1 rue Haute', 'Lyon', 1, 0)")
+    End Sub
+
+    <Fact>
+    Public Sub TheTillStartedForRentalInQueryOrDirectModeOpensTheRentalWindowFromTheClientButton()
+        RentalData()
+        Dim opened As New List(Of String)
+        For Each command As String In {"queryrental", "directrental"}
+            m_Command = command
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Sub(window)
+                                                                          opened.Add(window.Text)
+                                                                          window.Close()
+                                                                      End Sub)
+        Next
+        Assert.Equal({"Rental", "Rental"}, opened)
+    End Sub
+
+    <Fact>
+    Public Sub TheTillStartedForRentalKeepsTheClientWindowWhenTheCardSystemIsNotTheRentalOne()
+        RentalData("1")
+        m_Command = "queryrental"
+        Dim opened As String = Nothing
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Sub(window)
+                                                                      opened = window.GetType().FullName
+                                                                      window.Close()
+                                                                  End Sub)
+        Assert.Equal("GWGClient.frmClient", opened)
     End Sub
 
     <Fact>
