@@ -1445,9 +1445,51 @@ Public Class GUISaleTests
     Private Sub RentalData(Optional ByVal cardSystem As String = "4")
         m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SRental');" &
             "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'RENT', 'Rental badge', 0);" &
-            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'RENT', 3, 1, 5)")
+            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'RENT', 3, 1, 5);" &
+            "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable) VALUES ('1', 'SKI', 1, 10, 'Skis', 'DAY', 'T1', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'SKI', 1, 1, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 10, NULL), ('1', 'PUB', '1', 'SKI', 1, 2, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 18, NULL), ('1', 'PUB', '1', 'SKI', 1, 3, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 25, NULL)")
         m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Config (CompanyCode, CardSystemCode) VALUES ('1', '" & cardSystem & "');" &
             "INSERT INTO Client (CompanyCode, Code, Name, SurName, Address1, Town, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', '1 rue Haute', 'Lyon', 1, 0)")
+    End Sub
+
+    ''' <summary>The till of a rental run: started for rental, it codes the badges as it goes (Print AuFilDeLEau), on the badge SN1 in the reader of printer 1.</summary>
+    Private Sub ARentalTill()
+        RentalData()
+        m_Command = "directrental"
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Print]" & vbLf, "[Print]" & vbLf & "AuFilDeLEau=1" & vbLf))
+        Directory.CreateDirectory(m_Root.Combine("DEVICE", "PRINTER1", "IN"))
+        File.WriteAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), "SN1")
+    End Sub
+
+    ''' <summary>An answer that rents Dupont an article with skis for some days in the rental window.</summary>
+    Private Shared Function Renting(ByVal article As String, ByVal days As String) As Action(Of Form)
+        Return Sub(window)
+                   Dim all As List(Of Control) = AllControls(window)
+                   Dim boxes As List(Of TextBox) = all.OfType(Of TextBox)().ToList() ' client, badge, article, ticket, days, guarantee
+                   boxes(0).Text = "010000001"
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "&Find").PerformClick()
+                   boxes(2).Text = article
+                   boxes(3).Text = "SKI"
+                   boxes(4).Text = days
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "&Add").PerformClick()
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub ARentalIsCodedOnANewBadgeSavedAndSoldAtItsEstimate()
+        ARentalTill()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Renting("S170", "2"), Sub(support) support.AcceptButton.PerformClick())
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("010000001 SN1 S170 18.0 1 0", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ClientCode || ' ' || BadgeNumber || ' ' || ArticleCode || ' ' || EstimatePrice || ' ' || EstimatePayed || ' ' || State FROM Rental")))
+        Assert.StartsWith("SN1" & vbLf & "S170;SKI;", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+        Assert.Equal("SKI 18.0 010000001", CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0")))
+        Assert.Equal("SN1", CStr(m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'CTNUM'")))
     End Sub
 
     <Fact>

@@ -20,6 +20,15 @@ Public Class GGenericCollection(Of T)
         End Get
     End Property
 
+    ''' <summary>The item of a key; a key not there raises an error, as in Visual Basic.</summary>
+    Default Public ReadOnly Property Item(ByVal Key As String) As T
+        Get
+            Dim index As Integer = IndexOfKey(Key)
+            If index < 0 Then Throw New ArgumentException("Argument 'Index' is not a valid value")
+            Return m_Items(index)
+        End Get
+    End Property
+
     ''' <summary>Adds an item; a key already there raises an error, as in Visual Basic.</summary>
     Public Sub Add(ByVal Value As T, Optional ByVal Key As String = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal After As Object = Nothing)
         If Key IsNot Nothing AndAlso IndexOfKey(Key) >= 0 Then Throw New ArgumentException("This key is already associated with an element of this collection")
