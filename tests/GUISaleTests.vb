@@ -1440,12 +1440,12 @@ Public Class GUISaleTests
     ''' <summary>
     ''' The rental of the till: AA may rent and manage the clients, the client server's card system
     ''' is the rental one (4), Dupont is a client, and the support RENT of the station codes the
-    ''' rental badges on printer 1 (a Pistonero CF).
+    ''' rental badges on printer 1 (a Pistonero CF), whose reader (Onit contactless) is the support RENTR.
     ''' </summary>
     Private Sub RentalData(Optional ByVal cardSystem As String = "4")
         m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SRental');" &
-            "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'RENT', 'Rental badge', 0);" &
-            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'RENT', 3, 1, 5);" &
+            "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'RENT', 'Rental badge', 0), ('1', 'RENTR', 'Rental reader', 0);" &
+            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'RENT', 3, 1, 5), ('STATION1', '1', 'RENTR', 3, 1, 4);" &
             "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable) VALUES ('1', 'SKI', 1, 10, 'Skis', 'DAY', 'T1', 0, 0);" &
             "INSERT INTO Price VALUES ('1', 'PUB', '1', 'SKI', 1, 1, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 10, NULL), ('1', 'PUB', '1', 'SKI', 1, 2, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 18, NULL), ('1', 'PUB', '1', 'SKI', 1, 3, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 25, NULL)")
         m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Config (CompanyCode, CardSystemCode) VALUES ('1', '" & cardSystem & "');" &
@@ -1490,6 +1490,71 @@ Public Class GUISaleTests
         Assert.StartsWith("SN1" & vbLf & "S170;SKI;", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
         Assert.Equal("SKI 18.0 010000001", CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0")))
         Assert.Equal("SN1", CStr(m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'CTNUM'")))
+    End Sub
+
+    ''' <summary>
+    ''' Dupont's skis S170, rented two days ago for two days (18.00, paid) on the badge SN1, which
+    ''' holds them.
+    ''' </summary>
+    Private Sub SkisOut()
+        Dim start As String = Date.Today.AddDays(-2).ToString("yyyy-MM-dd")
+        m_Root.Execute("DB/GGRental.MDB", "INSERT INTO Rental (InternalRef, CompanyCode, ClientCode, BadgeNumber, ArticleCode, TicketCode, TicketMinUnit, TicketLabel, PackagePriceGroup, StartDate, EstimateEndDate, EstimatePrice, RealPrice, EstimatePayed, RealPayed, Calculate, State)" &
+            " VALUES ('R1', '1', '010000001', 'SN1', 'S170', 'SKI', 1, 'Skis', 'PUB', '" & start & " 09:00:00', '" & Date.Today.AddDays(-1).ToString("yyyy-MM-dd") & " 23:59:59', 18, 0, 1, 0, 0, 0)")
+        File.WriteAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), "SN1" & vbLf & "S170;SKI;" & start)
+    End Sub
+
+    ''' <summary>An answer that reads the badge in the rental window's Return, does a choice on its articles, then OK.</summary>
+    Private Shared Function Returning(ByVal choice As Action(Of ListView, List(Of Button))) As Action(Of Form)
+        Return Sub(window)
+                   Dim all As List(Of Control) = AllControls(window)
+                   Dim buttons As List(Of Button) = all.OfType(Of Button)().ToList()
+                   all.OfType(Of RadioButton)().Single(Function(b) b.Text = "Re&turn").Checked = True
+                   buttons.Single(Function(b) b.Text = "Read &badge").PerformClick()
+                   choice(all.OfType(Of ListView)().Single(), buttons)
+                   buttons.Single(Function(b) b.Text = "OK").PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub ARentalGivenBackIsClosedAndItsDaysBeyondTheEstimateSold()
+        ARentalTill()
+        SkisOut()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Returning(Sub(list, buttons)
+                                                                                 End Sub))
+        Finally
+            task.Kill()
+        End Try
+        ' Three days at 25.00, of which 18.00 paid.
+        Assert.Equal("S170 25.0 1 1", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ArticleCode || ' ' || RealPrice || ' ' || RealPayed || ' ' || State FROM RentalHisto")))
+        Assert.Equal(0L, m_Root.Scalar("DB/GGRental.MDB", "SELECT COUNT(*) FROM Rental"))
+        Assert.Equal("SKI 1 7.0 010000001", CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Quantity || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0")))
+        Assert.Equal("SN1", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")).Trim())
+    End Sub
+
+    <Fact>
+    Public Sub ARentalExchangedGoesOnWithTheNewArticleAndTheOldOneMovesToTheHistory()
+        ARentalTill()
+        SkisOut()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Returning(Sub(list, buttons)
+                                                                                 list.Items(0).Selected = True
+                                                                                 buttons.Single(Function(b) b.Text = "E&xchange...").PerformClick()
+                                                                             End Sub),
+                            Sub(input)
+                                AllControls(input).OfType(Of TextBox)().First().Text = "S180"
+                                input.AcceptButton.PerformClick()
+                            End Sub)
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("S170 S180", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ArticleCode || ' ' || NewExchangeCode FROM RentalHisto")))
+        Assert.Equal("S180 S170 SN1 0", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ArticleCode || ' ' || OldExchangeCode || ' ' || BadgeNumber || ' ' || State FROM Rental")))
+        Assert.StartsWith("SN1" & vbLf & "S180;SKI;", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+        ' The estimate paid covers the exchange: nothing is sold.
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE OperationType = 0"))
     End Sub
 
     <Fact>
