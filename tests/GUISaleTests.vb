@@ -1462,8 +1462,8 @@ Public Class GUISaleTests
         File.WriteAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), "SN1")
     End Sub
 
-    ''' <summary>An answer that rents Dupont an article with skis for some days in the rental window.</summary>
-    Private Shared Function Renting(ByVal article As String, ByVal days As String) As Action(Of Form)
+    ''' <summary>An answer that rents Dupont an article with skis for some days in the rental window, for a guarantee in cash when one is given.</summary>
+    Private Shared Function Renting(ByVal article As String, ByVal days As String, Optional ByVal guarantee As String = "") As Action(Of Form)
         Return Sub(window)
                    Dim all As List(Of Control) = AllControls(window)
                    Dim boxes As List(Of TextBox) = all.OfType(Of TextBox)().ToList() ' client, badge, article, ticket, days, guarantee
@@ -1472,6 +1472,11 @@ Public Class GUISaleTests
                    boxes(2).Text = article
                    boxes(3).Text = "SKI"
                    boxes(4).Text = days
+                   If guarantee <> "" Then
+                       Dim types As ComboBox = all.OfType(Of ComboBox)().Last()
+                       types.SelectedIndex = types.FindStringExact("Cash")
+                       boxes(5).Text = guarantee
+                   End If
                    all.OfType(Of Button)().Single(Function(b) b.Text = "&Add").PerformClick()
                    all.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
                End Sub
@@ -1555,6 +1560,60 @@ Public Class GUISaleTests
         Assert.StartsWith("SN1" & vbLf & "S180;SKI;", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
         ' The estimate paid covers the exchange: nothing is sold.
         Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE OperationType = 0"))
+    End Sub
+
+    <Fact>
+    Public Sub ARentalIsNeitherCodedNorSavedWhenTheTillDoesNotPrintAsItGoes()
+        ARentalTill()
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("AuFilDeLEau=1", "AuFilDeLEau=0"))
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Renting("S170", "2"))
+        Assert.Equal(0L, m_Root.Scalar("DB/GGRental.MDB", "SELECT COUNT(*) FROM Rental"))
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE OperationType = 0"))
+        Assert.Equal("SN1", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+    End Sub
+
+    <Fact>
+    Public Sub TheTillStartedForRentalKeepsTheClientWindowWhenTheRentalServerDoesNotAnswer()
+        RentalData()
+        m_Command = "directrental"
+        File.Move(m_Root.Combine("DB", "GGRental.MDB"), m_Root.Combine("DB", "GGRental.MDB.away"))
+        Dim opened As String = Nothing
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Sub(window)
+                                                                      opened = window.GetType().FullName
+                                                                      window.Close()
+                                                                  End Sub)
+        Assert.Equal("GWGClient.frmClient", opened)
+    End Sub
+
+    <Fact>
+    Public Sub TheInvoiceOfARentalTransactionNamesTheClientAndHisGuarantee()
+        ARentalTill()
+        Dim reopened As Boolean
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale)
+                                sale.cmdFidelity.PerformClick()
+                                sale.TapeProcess("Payment")
+                                sale.cmdAdd.PerformClick()
+                                ' The transaction done, the rental window opens again.
+                                Dim limit As Date = Now.AddSeconds(20)
+                                While Not reopened AndAlso Now < limit
+                                    Application.DoEvents()
+                                End While
+                                ChooseRow(sale, 0)
+                                sale.TapeProcess("Invoicing")
+                            End Sub, Renting("S170", "2", "50"), Sub(support) support.AcceptButton.PerformClick(), Sub(window)
+                                                                                                                      reopened = window.Text = "Rental"
+                                                                                                                      window.Close()
+                                                                                                                  End Sub, AnswerYes)
+        Finally
+            task.Kill()
+        End Try
+        Assert.True(reopened)
+        Dim invoice As String = File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT")).Single())
+        Assert.Contains("FClientName: Jean Dupont", invoice)
+        Assert.Contains("FGComment: " & GGlobal.MMessage.FindMessage(60, 0) & " Cash 50.00 EUR", invoice)
     End Sub
 
     <Fact>
