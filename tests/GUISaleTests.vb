@@ -9,17 +9,21 @@ Public Class GUISaleTests
     Private ReadOnly m_Session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
     ''' <summary>The tests of the loyalty card begin behind the company's option: the till starts with it allowed.</summary>
     Private m_LoyaltyCardAllowed As Boolean
+    ''' <summary>The command the till is started with on the sale screen (sale when empty).</summary>
+    Private m_Command As String = ""
 
     Public Sub New()
         m_Root.Execute("DB/GData.MDB", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GUISale-data.sql")))
     End Sub
 
     ''' <summary>The engines and settings of the till started as Sub main starts them, in a mode.</summary>
-    Private Shared Function StartTill(ByVal mode As EUISaleMode) As Boolean
+    Private Shared Function StartTill(ByVal mode As EUISaleMode, Optional ByVal command As String = "") As Boolean
         UpgradeSupport.InitUpgradeSupport()
         GGlobal.MTape = New GMTape() ' a new process starts with no function keys
         GGlobal.UI = New GGUISale()
         GGlobal.UI.CurrentMode = mode
+        GGlobal.UI.Rental = command.EndsWith("rental") ' directrental, queryrental
+        GGlobal.UI.SQuery = command = "queryrental"
         Return GGlobal.UI.Init(True)
     End Function
 
@@ -113,7 +117,7 @@ Public Class GUISaleTests
     ''' Returns the number of answers taken.
     ''' </summary>
     Private Function OnTheSaleScreen(ByVal steps As Action(Of frmSale), ByVal ParamArray answers() As Action(Of Form)) As Integer
-        Assert.True(StartTill(EUISaleMode.EUISMSale))
+        Assert.True(StartTill(EUISaleMode.EUISMSale, m_Command))
         If m_LoyaltyCardAllowed Then GGlobal.SMClient.IsLoyaltyCardAllowed = True
         Assert.Equal(DialogResult.OK, SignIn("PV", "", "AA", ""))
         Dim sale As frmSale = frmSale.DefInstance
@@ -1603,6 +1607,211 @@ Public Class GUISaleTests
                             Sell(sale, "DAY")
                         End Sub)
         Assert.Equal("1 010000001|1 010000001|2 ", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(TransactionCode || ' ' || ClientCode, '|') FROM SOperation WHERE OperationType = 0")))
+    End Sub
+
+    ''' <summary>
+    ''' The rental of the till: AA may rent and manage the clients, the client server's card system
+    ''' is the rental one (4), Dupont is a client, and the support RENT of the station codes the
+    ''' rental badges on printer 1 (a Pistonero CF), whose reader (Onit contactless) is the support RENTR.
+    ''' </summary>
+    Private Sub RentalData(Optional ByVal cardSystem As String = "4")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SCRMClientManagement'), ('1', 'AA', 'SRental');" &
+            "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'RENT', 'Rental badge', 0), ('1', 'RENTR', 'Rental reader', 0);" &
+            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'RENT', 3, 1, 5), ('STATION1', '1', 'RENTR', 3, 1, 4);" &
+            "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable) VALUES ('1', 'SKI', 1, 10, 'Skis', 'DAY', 'T1', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'SKI', 1, 1, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 10, NULL), ('1', 'PUB', '1', 'SKI', 1, 2, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 18, NULL), ('1', 'PUB', '1', 'SKI', 1, 3, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 25, NULL)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Config (CompanyCode, CardSystemCode) VALUES ('1', '" & cardSystem & "');" &
+            "INSERT INTO Client (CompanyCode, Code, Name, SurName, Address1, Town, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', '1 rue Haute', 'Lyon', 1, 0)")
+    End Sub
+
+    ''' <summary>The till of a rental run: started for rental, it codes the badges as it goes (Print AuFilDeLEau), on the badge SN1 in the reader of printer 1.</summary>
+    Private Sub ARentalTill()
+        RentalData()
+        m_Command = "directrental"
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Print]" & vbLf, "[Print]" & vbLf & "AuFilDeLEau=1" & vbLf))
+        Directory.CreateDirectory(m_Root.Combine("DEVICE", "PRINTER1", "IN"))
+        File.WriteAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), "SN1")
+    End Sub
+
+    ''' <summary>An answer that rents Dupont an article with skis for some days in the rental window, for a guarantee in cash when one is given.</summary>
+    Private Shared Function Renting(ByVal article As String, ByVal days As String, Optional ByVal guarantee As String = "") As Action(Of Form)
+        Return Sub(window)
+                   Dim all As List(Of Control) = AllControls(window)
+                   Dim boxes As List(Of TextBox) = all.OfType(Of TextBox)().ToList() ' client, badge, article, ticket, days, guarantee
+                   boxes(0).Text = "010000001"
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "&Find").PerformClick()
+                   boxes(2).Text = article
+                   boxes(3).Text = "SKI"
+                   boxes(4).Text = days
+                   If guarantee <> "" Then
+                       Dim types As ComboBox = all.OfType(Of ComboBox)().Last()
+                       types.SelectedIndex = types.FindStringExact("Cash")
+                       boxes(5).Text = guarantee
+                   End If
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "&Add").PerformClick()
+                   all.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub ARentalIsCodedOnANewBadgeSavedAndSoldAtItsEstimate()
+        ARentalTill()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Renting("S170", "2"), Sub(support) support.AcceptButton.PerformClick())
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("010000001 SN1 S170 18.0 1 0", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ClientCode || ' ' || BadgeNumber || ' ' || ArticleCode || ' ' || EstimatePrice || ' ' || EstimatePayed || ' ' || State FROM Rental")))
+        Assert.StartsWith("SN1" & vbLf & "S170;SKI;", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+        Assert.Equal("SKI 18.0 010000001", CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0")))
+        Assert.Equal("SN1", CStr(m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'CTNUM'")))
+    End Sub
+
+    ''' <summary>
+    ''' Dupont's skis S170, rented two days ago for two days (18.00, paid) on the badge SN1, which
+    ''' holds them.
+    ''' </summary>
+    Private Sub SkisOut()
+        Dim start As String = Date.Today.AddDays(-2).ToString("yyyy-MM-dd")
+        m_Root.Execute("DB/GGRental.MDB", "INSERT INTO Rental (InternalRef, CompanyCode, ClientCode, BadgeNumber, ArticleCode, TicketCode, TicketMinUnit, TicketLabel, PackagePriceGroup, StartDate, EstimateEndDate, EstimatePrice, RealPrice, EstimatePayed, RealPayed, Calculate, State)" &
+            " VALUES ('R1', '1', '010000001', 'SN1', 'S170', 'SKI', 1, 'Skis', 'PUB', '" & start & " 09:00:00', '" & Date.Today.AddDays(-1).ToString("yyyy-MM-dd") & " 23:59:59', 18, 0, 1, 0, 0, 0)")
+        File.WriteAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), "SN1" & vbLf & "S170;SKI;" & start)
+    End Sub
+
+    ''' <summary>An answer that reads the badge in the rental window's Return, does a choice on its articles, then OK.</summary>
+    Private Shared Function Returning(ByVal choice As Action(Of ListView, List(Of Button))) As Action(Of Form)
+        Return Sub(window)
+                   Dim all As List(Of Control) = AllControls(window)
+                   Dim buttons As List(Of Button) = all.OfType(Of Button)().ToList()
+                   all.OfType(Of RadioButton)().Single(Function(b) b.Text = "Re&turn").Checked = True
+                   buttons.Single(Function(b) b.Text = "Read &badge").PerformClick()
+                   choice(all.OfType(Of ListView)().Single(), buttons)
+                   buttons.Single(Function(b) b.Text = "OK").PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub ARentalGivenBackIsClosedAndItsDaysBeyondTheEstimateSold()
+        ARentalTill()
+        SkisOut()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Returning(Sub(list, buttons)
+                                                                                 End Sub))
+        Finally
+            task.Kill()
+        End Try
+        ' Three days at 25.00, of which 18.00 paid.
+        Assert.Equal("S170 25.0 1 1", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ArticleCode || ' ' || RealPrice || ' ' || RealPayed || ' ' || State FROM RentalHisto")))
+        Assert.Equal(0L, m_Root.Scalar("DB/GGRental.MDB", "SELECT COUNT(*) FROM Rental"))
+        Assert.Equal("SKI 1 7.0 010000001", CStr(m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Quantity || ' ' || Amount || ' ' || ClientCode FROM SOperation WHERE OperationType = 0")))
+        Assert.Equal("SN1", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")).Trim())
+    End Sub
+
+    <Fact>
+    Public Sub ARentalExchangedGoesOnWithTheNewArticleAndTheOldOneMovesToTheHistory()
+        ARentalTill()
+        SkisOut()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Returning(Sub(list, buttons)
+                                                                                 list.Items(0).Selected = True
+                                                                                 buttons.Single(Function(b) b.Text = "E&xchange...").PerformClick()
+                                                                             End Sub),
+                            Sub(input)
+                                AllControls(input).OfType(Of TextBox)().First().Text = "S180"
+                                input.AcceptButton.PerformClick()
+                            End Sub)
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("S170 S180", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ArticleCode || ' ' || NewExchangeCode FROM RentalHisto")))
+        Assert.Equal("S180 S170 SN1 0", CStr(m_Root.Scalar("DB/GGRental.MDB", "SELECT ArticleCode || ' ' || OldExchangeCode || ' ' || BadgeNumber || ' ' || State FROM Rental")))
+        Assert.StartsWith("SN1" & vbLf & "S180;SKI;", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+        ' The estimate paid covers the exchange: nothing is sold.
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE OperationType = 0"))
+    End Sub
+
+    <Fact>
+    Public Sub ARentalIsNeitherCodedNorSavedWhenTheTillDoesNotPrintAsItGoes()
+        ARentalTill()
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("AuFilDeLEau=1", "AuFilDeLEau=0"))
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Renting("S170", "2"))
+        Assert.Equal(0L, m_Root.Scalar("DB/GGRental.MDB", "SELECT COUNT(*) FROM Rental"))
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE OperationType = 0"))
+        Assert.Equal("SN1", File.ReadAllText(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+    End Sub
+
+    <Fact>
+    Public Sub TheTillStartedForRentalKeepsTheClientWindowWhenTheRentalServerDoesNotAnswer()
+        RentalData()
+        m_Command = "directrental"
+        File.Move(m_Root.Combine("DB", "GGRental.MDB"), m_Root.Combine("DB", "GGRental.MDB.away"))
+        Dim opened As String = Nothing
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Sub(window)
+                                                                      opened = window.GetType().FullName
+                                                                      window.Close()
+                                                                  End Sub)
+        Assert.Equal("GWGClient.frmClient", opened)
+    End Sub
+
+    <Fact>
+    Public Sub TheInvoiceOfARentalTransactionNamesTheClientAndHisGuarantee()
+        ARentalTill()
+        Dim reopened As Boolean
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale)
+                                sale.cmdFidelity.PerformClick()
+                                sale.TapeProcess("Payment")
+                                sale.cmdAdd.PerformClick()
+                                ' The transaction done, the rental window opens again.
+                                Dim limit As Date = Now.AddSeconds(20)
+                                While Not reopened AndAlso Now < limit
+                                    Application.DoEvents()
+                                End While
+                                ChooseRow(sale, 0)
+                                sale.TapeProcess("Invoicing")
+                            End Sub, Renting("S170", "2", "50"), Sub(support) support.AcceptButton.PerformClick(), Sub(window)
+                                                                                                                      reopened = window.Text = "Rental"
+                                                                                                                      window.Close()
+                                                                                                                  End Sub, AnswerYes)
+        Finally
+            task.Kill()
+        End Try
+        Assert.True(reopened)
+        Dim invoice As String = File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT")).Single())
+        Assert.Contains("FClientName: Jean Dupont", invoice)
+        Assert.Contains("FGComment: " & GGlobal.MMessage.FindMessage(60, 0) & " Cash 50.00 EUR", invoice)
+    End Sub
+
+    <Fact>
+    Public Sub TheTillStartedForRentalInQueryOrDirectModeOpensTheRentalWindowFromTheClientButton()
+        RentalData()
+        Dim opened As New List(Of String)
+        For Each command As String In {"queryrental", "directrental"}
+            m_Command = command
+            OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Sub(window)
+                                                                          opened.Add(window.Text)
+                                                                          window.Close()
+                                                                      End Sub)
+        Next
+        Assert.Equal({"Rental", "Rental"}, opened)
+    End Sub
+
+    <Fact>
+    Public Sub TheTillStartedForRentalKeepsTheClientWindowWhenTheCardSystemIsNotTheRentalOne()
+        RentalData("1")
+        m_Command = "queryrental"
+        Dim opened As String = Nothing
+        OnTheSaleScreen(Sub(sale) sale.cmdFidelity.PerformClick(), Sub(window)
+                                                                      opened = window.GetType().FullName
+                                                                      window.Close()
+                                                                  End Sub)
+        Assert.Equal("GWGClient.frmClient", opened)
     End Sub
 
     <Fact>
