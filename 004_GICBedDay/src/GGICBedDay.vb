@@ -32,7 +32,7 @@ Public Class GGICBedDay
             ' Each step runs only if every earlier one succeeded.
             If R = True Then R = GInvoicingGIGlobal_definst.GI.Init(CompanyCode)
             If R = True Then R = GAccountGAGlobal_definst.GA.Init(CompanyCode)
-            If R = True Then GGlobal.Config.Init(GBasicGBGlobal_definst.GB.GPath & "\ini\GICBedDay.ini")
+            If R = True Then GGlobal.Config.Init(GBasicGBGlobal_definst.GB.GPath & "\INI\GICBedDay.ini")
 
             If R = True Then
                 R = GGlobal.Config.ReadString("Database", "Message", "", PathFile, False)

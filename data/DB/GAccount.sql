@@ -1,0 +1,17 @@
+-- GAccount database (GPath\DB\GAccount.MDB, DSN GAccount): the sales of the cash desks, one row
+-- per sale operation, which the invoicing library (lib/GInvoicing) and part 004 invoice.
+-- A sale to a contract customer names it (ContractCustomerCode); the ticket is valid from
+-- StartValidityDate for TicketUsage units of its Unit; Amount 0 is a sale given free at the cash
+-- desk (a bed-day contract bills those beyond its number a day).
+CREATE TABLE SaleOperation (
+    CompanyCode TEXT,
+    OperationDate DATETIME,
+    ContractCustomerCode TEXT,
+    TicketCompanyCode TEXT,
+    TicketCode TEXT,
+    TicketMinUnit INTEGER,
+    TicketUsage INTEGER,
+    TicketQuantity INTEGER,
+    StartValidityDate DATETIME,
+    Amount DOUBLE
+);
