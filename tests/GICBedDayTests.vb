@@ -96,6 +96,18 @@ Public Class GICBedDayTests
     End Sub
 
     <Fact>
+    Public Sub ValidatedInvoicesMoveTheFollowUpOn()
+        Dim f As GContractFollowup = Followup()
+        For Each kind As EInvoiceType In {EInvoiceType.ECreditInvoice, EInvoiceType.EInvoice}
+            Dim made As GInvoice = Invoice(f, #2/15/2026#, kind)
+            Assert.True(f.ValidateInvoice(made, True))
+        Next
+        Dim next_ As GInvoice = Invoice(f, #2/28/2026#, EInvoiceType.ECreditInvoice)
+        Assert.Equal(#2/16/2026#, next_.StartDate.Value)
+        Assert.Equal({"02-20 3x50=150 10%"}, Lines(next_))
+    End Sub
+
+    <Fact>
     Public Sub ACustomerInvoicedByGroupIsRefused()
         Dim f As GContractFollowup = Followup("CLUB")
         Assert.False(f.AddNewInvoice(New GBDate(), New GBDate(#2/15/2026#), New GBDate(#2/15/2026#), Nothing, New GCollectionGBString(), EIDateMode.EIDMEndDate, 0))

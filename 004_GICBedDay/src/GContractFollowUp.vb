@@ -137,7 +137,7 @@ Public Class GContractFollowup
 
         NbInvoice = NbInvoice + 1
         'recherche status du follow up 
-        FindCCFollowup = GI.FindCCFollowup(GICBDI.Company.Code, ContractCustomer.CompanyCode, ContractCustomer.Code, GInvoicing.GDeclaration.EInvoiceType.ECreditInvoice, CCFollowUp)
+        FindCCFollowup = GI.FindCCFollowup(GICBDI.Company.Code, ContractCustomer.CompanyCode, ContractCustomer.Code, GInvoicing.GDeclaration.EInvoiceType.EInvoice, CCFollowUp)
 
         ' With no follow-up, or no last invoice date, the period starts at the configured start
         ' date. Otherwise it starts one second after the last invoiced moment, so periods never
