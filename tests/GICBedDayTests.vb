@@ -71,6 +71,7 @@ Public Class GICBedDayTests
         Assert.Equal(#12/1/2025#, credit.StartDate.Value)
         Assert.Equal(#2/15/2026 11:59:59 PM#, credit.EndDate.Value)
         Assert.Equal({"02-05 1x40=40 20%", "02-06 3x40=120 20%", "02-07 1x50=50 20%", "02-09 2x50=100 10%", "02-12 0x50=0 10%"}, Lines(credit))
+        Assert.Equal("2 passes used, 0 billed (within the contract)", credit.InvoiceDetails(5).Label.Value)
         Assert.Equal(310, credit.InvoiceAmount.Value, 6)
         Assert.Equal(35 + 9.09, credit.TaxAmount.Value, 6) ' 210 at 20 %, 100 at 10 %
     End Sub

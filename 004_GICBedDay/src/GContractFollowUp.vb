@@ -337,6 +337,7 @@ Public Class GContractFollowup
         Retour = True
         SSLabel1 = MMessage.FindMessage(GInvoicing.GDeclaration.EMessage.EError, ELabel.ESlabel1)
         SSLabel2 = MMessage.FindMessage(GInvoicing.GDeclaration.EMessage.EError, ELabel.ESlabel2)
+        SSLabel3 = MMessage.FindMessage(GInvoicing.GDeclaration.EMessage.EError, ELabel.ESlabel3)
 
         Rank = 0
         Retour = GD.FindCompany(ContractCustomer.CompanyCode, Company)
