@@ -11,7 +11,8 @@ Public MustInherit Class GAbstractContractFollowup
     Public ReadOnly GroupOuts As New List(Of GData.GGroup)
     ''' <summary>
     ''' The sales, the payments at the cash desk, what invoices billed of them and what is left to
-    ''' invoice; the EUR ones in the second currency.
+    ''' invoice; the EUR ones in the second currency. GI.Generate fills TurnOver, TurnOverEUR,
+    ''' TurnOverInvoice and InvoiceRest; the payments have no source in these databases and stay 0.
     ''' </summary>
     Public ReadOnly TurnOver, TurnOverEUR, SalePayment, SalePaymentEUR, TurnOverInvoice, SalePaymentInvoice,
         InvoiceRest, InvoiceRestEUR, TermPayment, TermPaymentEUR As New GBDouble()

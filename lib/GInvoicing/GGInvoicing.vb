@@ -24,7 +24,8 @@ End Class
 ''' unless LocalIni\ODBC.INI names another) with its settings, the invoices of the contract
 ''' customers and their follow-ups; the sales it invoices are those of the accounting database
 ''' (GA). A contract's follow-up (GAbstractContractFollowup) does its own part and calls the engine
-''' for the rest with ByFollowup True.
+''' for the rest with ByFollowup True (the engine then calls back only CalculateMoreInvoiceDetail);
+''' the last argument of AddNewInvoice and CalculateInvoice, Nothing from the plug-ins, is not used.
 ''' </summary>
 Public Class GGInvoicing
     Private DB As GMDB
@@ -46,8 +47,8 @@ Public Class GGInvoicing
     ''' </summary>
     Public Function Init(ByVal CompanyCode As GBString) As Boolean
         Me.CompanyCode.Value = CompanyCode.Value
-        For Each db As GMDB In {Me.DB, DataDB}
-            If db IsNot Nothing Then db.Dispose()
+        For Each old As GMDB In {DB, DataDB}
+            If old IsNot Nothing Then old.Dispose()
         Next
         DB = New GMDB()
         DataDB = New GMDB()
