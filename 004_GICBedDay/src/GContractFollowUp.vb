@@ -137,7 +137,7 @@ Public Class GContractFollowup
 
         NbInvoice = NbInvoice + 1
         'recherche status du follow up 
-        FindCCFollowup = GI.FindCCFollowup(GICBDI.Company.Code, ContractCustomer.CompanyCode, ContractCustomer.Code, GInvoicing.GDeclaration.EInvoiceType.ECreditInvoice, CCFollowUp)
+        FindCCFollowup = GI.FindCCFollowup(GICBDI.Company.Code, ContractCustomer.CompanyCode, ContractCustomer.Code, GInvoicing.GDeclaration.EInvoiceType.EInvoice, CCFollowUp)
 
         ' With no follow-up, or no last invoice date, the period starts at the configured start
         ' date. Otherwise it starts one second after the last invoiced moment, so periods never
@@ -337,6 +337,7 @@ Public Class GContractFollowup
         Retour = True
         SSLabel1 = MMessage.FindMessage(GInvoicing.GDeclaration.EMessage.EError, ELabel.ESlabel1)
         SSLabel2 = MMessage.FindMessage(GInvoicing.GDeclaration.EMessage.EError, ELabel.ESlabel2)
+        SSLabel3 = MMessage.FindMessage(GInvoicing.GDeclaration.EMessage.EError, ELabel.ESlabel3)
 
         Rank = 0
         Retour = GD.FindCompany(ContractCustomer.CompanyCode, Company)
