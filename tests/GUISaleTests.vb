@@ -1489,6 +1489,50 @@ Public Class GUISaleTests
         Assert.Equal("MEM 010000001", m_Root.Scalar(m_Session, "SELECT PriceGroupCode || ' ' || ClientCode FROM SOperation WHERE OperationType = 0"))
     End Sub
 
+    ''' <summary>
+    ''' The batch of client cards of the Badges' contract LOY, printed and encoded on the ticket
+    ''' support by the card format CARD; the till prints as it sells.
+    ''' </summary>
+    Private Sub CardBatch()
+        Badges()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO PrintingFormat VALUES ('1', 'CARD'); INSERT INTO PrintingFormatLine VALUES ('1', 'CARD', 1, '{LoyaltyContractLabel} ({LoyaltyContractCode}) until {LoyaltyCardExpiration}')")
+        m_Root.Execute("DB/GGCardSystem.MDB", "UPDATE CardSystem SET ViewSupportCode = 'TKT', PrintingFormatCode = 'CARD'")
+        m_Root.Execute("DB/GGCLient.MDB", "UPDATE Config SET CardSystemCode = '2'")
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings).Replace("[Print]" & vbLf, "[Print]" & vbLf & "AuFilDeLEau=1" & vbLf))
+    End Sub
+
+    ''' <summary>The batch window answered: two cards for the club's clients under LOY, each with a day pass.</summary>
+    Private Shared ReadOnly TwoCards As Action(Of Form) =
+        Sub(window)
+            Dim all As List(Of Control) = AllControls(window)
+            all.OfType(Of NumericUpDown)().Single().Value = 2
+            Dim boxes As List(Of TextBox) = all.OfType(Of TextBox)().Where(Function(box) TypeOf box.Parent Is FlowLayoutPanel).ToList()
+            boxes(0).Text = "Club"
+            boxes(1).Text = "DAY1"
+            all.OfType(Of ComboBox)().First().SelectedItem = "LOY"
+            all.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+        End Sub
+
+    <Fact>
+    Public Sub ABatchOfClientCardsMakesItsClientsSellsTheirTicketsAndRecordsTheCardsEncoded()
+        CardBatch()
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.TapeProcess("CreateMultiCards"), TwoCards)
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal("C10000001 Club|C10000002 Club", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT group_concat(Code || ' ' || Name, '|') FROM Client WHERE Code LIKE 'C1%'")))
+        ' Each badge has the number the encoder gave its card.
+        Assert.Equal("100000001 C10000001 LOY|100000002 C10000002 LOY", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT group_concat(NumBadge || ' ' || Client_Code || ' ' || ContractCode, '|') FROM BadgeHisto WHERE Client_Code LIKE 'C1%'")))
+        Assert.Equal("DAY MEM 40.0 C10000001 100000001|DAY MEM 40.0 C10000002 100000002", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(O.TicketCode || ' ' || O.PriceGroupCode || ' ' || O.Amount || ' ' || O.ClientCode || ' ' || I.Info, '|') FROM SOperation O, SSaleMoreInfo I WHERE O.OperationType = 0 AND I.SOperation_InternalRef = O.InternalRef AND I.Code = 'LCARD'")))
+        ' The card printed shows the contract's label and the card's end of validity.
+        Dim printed As String() = Directory.GetFiles(m_Root.Combine("DEVICE", "PRINTER1", "OUT")).Select(Function(f) File.ReadAllText(f)).ToArray()
+        Assert.Equal(2, printed.Length)
+        Assert.All(printed, Sub(card) Assert.Contains("Members (LOY) until " & New GBasic.GBDate With {.Value = New GData.GDGlobal().GD.GDConfig.EndDate.Value.Date}.DateFormatString(), card))
+    End Sub
+
     <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))

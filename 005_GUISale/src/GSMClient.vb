@@ -1131,9 +1131,9 @@ Friend Class GSMClient
 		Usage = TicketCodeUsage.Usage
 		TicketCodeUsage = Nothing
 		
-		PriceGroup.FindPriceWithDate(frmSale.DefInstance.MyTicket, Usage, GDataGDGlobal_definst.GD.MainCurrency.Code, SOperation.StartValidityDate, Price, True)
 		GDataGDGlobal_definst.GD.FindPriceGroup(UI.CompanyCode, SOperation.PriceGroupCode, frmSale.DefInstance.MyPriceGroup)
 		GDataGDGlobal_definst.GD.FindTicketWithoutKeyInPG(frmSale.DefInstance.MyPriceGroup.CompanyCode, frmSale.DefInstance.MyPriceGroup.Code, UI.CompanyCode, frmSale.DefInstance.MyTicket.Code, Usage, frmSale.DefInstance.MyTicket)
+		PriceGroup.FindPriceWithDate(frmSale.DefInstance.MyTicket, Usage, GDataGDGlobal_definst.GD.MainCurrency.Code, SOperation.StartValidityDate, Price, True)
 		GDataGDGlobal_definst.GD.TicketToEdit = frmSale.DefInstance.MyTicket
 		
 		Call MultiInitSOperation(SOperation, GSale.GDeclaration.EOperation.EReturn, frmSale.DefInstance.MyTicket, Usage, PriceGroup, Price.Value)
