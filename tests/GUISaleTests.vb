@@ -1534,6 +1534,26 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub ABatchOfClientCardsSaysHowManyCardsWereNotEditedWhenThePrinterIsOff()
+        CardBatch()
+        ' The ticket printer is not on at this station: the print task reports it off.
+        m_Root.Execute("DB/GDevice.MDB", "UPDATE Printer SET IsLocal = 0 WHERE LocalPrinterCode = 1")
+        Dim messages As New List(Of String)
+        Dim boxes As Integer
+        Dim task As Process = StartPrintTask()
+        Try
+            ' The cashier cancels the card that does not print, with no reason typed.
+            boxes = OnTheSaleScreen(Sub(sale) sale.TapeProcess("CreateMultiCards"), TwoCards, Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Cancel").PerformClick(), Sub(box) box.AcceptButton.PerformClick(), Noting(messages))
+        Finally
+            task.Kill()
+        End Try
+        ' The batch stops at the first card: none is recorded.
+        Assert.Equal(4, boxes)
+        Assert.Equal({GGlobal.MMessage.FindMessage(73, 0) & " :0/2" & vbCrLf & GGlobal.MMessage.FindMessage(73, 1) & " :2/2"}, messages)
+        Assert.Equal(0L, m_Root.Scalar("DB/GGCLient.MDB", "SELECT COUNT(*) FROM BadgeHisto WHERE Client_Code LIKE 'C1%'"))
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentCreatesAnEmptySessionMovesItsDateAndOpensIt()
         Assert.True(StartTill(EUISaleMode.EUISMadj))
         Dim login As New frmConnectAdj()
