@@ -20,7 +20,8 @@ Public Class GUISaleTests
         GGlobal.MTape = New GMTape() ' a new process starts with no function keys
         GGlobal.UI = New GGUISale()
         GGlobal.UI.CurrentMode = mode
-        Return GGlobal.UI.Init(True)
+        ' In sale mode Sub main then starts the card readers.
+        Return GGlobal.UI.Init(True) AndAlso (mode <> EUISaleMode.EUISMSale OrElse GDriverFactory.GReaderFactory.InitReaders())
     End Function
 
     Private Shared ReadOnly CloseBox As Action(Of Form) = Sub(box) box.Close()

@@ -172,7 +172,7 @@ Friend Class frmSDReload
         Dim TicketCode As New GBasic.GBString(TicketCodeUsage.Substring(0, 3))
         Me.ReloadTicketUsage = Short.Parse(TicketCodeUsage.Substring(3))
 
-        If Not GDataGDGlobal_definst.GD.FindTicketWithoutKeyInPG(Me.MF.SC.PriceGroup.CompanyCode, Me.MF.SC.PriceGroup.CompanyCode, New GBasic.GBString(TicketCompanyCode), TicketCode, Me.ReloadTicketUsage, Me.ReloadTicket) Then
+        If Not GDataGDGlobal_definst.GD.FindTicketWithoutKeyInPG(Me.MF.SC.PriceGroup.CompanyCode, Me.MF.SC.PriceGroup.Code, New GBasic.GBString(TicketCompanyCode), TicketCode, Me.ReloadTicketUsage, Me.ReloadTicket) Then
             GUI.GErrorMessage.Display(GBasicGBGlobal_definst.GB.Error, True, "", "", Nothing)
             Exit Sub
         End If

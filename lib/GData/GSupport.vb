@@ -144,7 +144,7 @@ End Class
 ''' this computer's lock key), and the source the reader takes it from.
 ''' </summary>
 Public Class GViewSupport
-    Private Shared m_ViewPermissionSupports() As GViewSupport
+    Friend Shared m_ViewPermissionSupports() As GViewSupport
 
     Public ReadOnly Property Support As GSupport
     Public ReadOnly Property ReaderSource As GPaperSource

@@ -1,0 +1,66 @@
+Imports GUISale
+
+''' <summary>The access control on the sale till: a card's permissions read, acted on and recycled; the badge follow-up and blocking.</summary>
+Partial Public Class GUISaleTests
+    ''' <summary>
+    ''' The gates SD (the access-control server) know company 1 and hold, on the chip 1-A1 of the card 1001 in the
+    ''' reader of printer 1, the day pass P1 sold at C1 under ticket number 7 in PUB for 45.00 from today, with 3
+    ''' units left; DAY is refunded by the ticket RFD (15.00 a unit). The reader reads the ticket support TKT.
+    ''' </summary>
+    Private Sub Gates(ByVal ParamArray rights() As String)
+        Dim today As String = Date.Today.ToString("yyyy-MM-dd 00:00:00")
+        m_Root.Execute("DB/GSDControl.MDB", "INSERT INTO AccessControl VALUES ('SD', 'Gates', 1, 'ELinkContractWithPerso', 1, '');" &
+            "INSERT INTO AccessControlCompany VALUES ('1');" &
+            "INSERT INTO Permission VALUES ('P1', '1', 1, 'A1', '', 'Day pass', 'C1', '1', 'DAY', 1, 7, 45, '1', 'PUB', '', '', '', '', '', '" & today & "', '" & today & "', 1, 3, 0, NULL)")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ViewSupport VALUES ('STATION1', '1', 'TKT', 0, '1');" &
+            "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, TaxCode, PriceMode, Printable) VALUES ('1', 'RFD', 1, 1, 'Refund', 'T1', 0, 0);" &
+            "UPDATE Ticket SET RefundTicket_CompanyCode = '1', RefundTicket_Code = 'RFD', RefundTicket_MinUnit = 1 WHERE Code = 'DAY';" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'RFD', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 15, NULL)" &
+            String.Concat(rights.Select(Function(r) ";INSERT INTO CashierRight VALUES ('1', 'AA', '" & r & "')")))
+        Dim reader As String = m_Root.Combine("DEVICE", "PRINTER1", "IN")
+        Directory.CreateDirectory(reader)
+        File.WriteAllLines(Path.Combine(reader, "CARD.TXT"), {"1001", "ChipType=1", "ChipId=A1"})
+    End Sub
+
+    ''' <summary>The view of the card, answered by checking its permissions and pressing a button.</summary>
+    Private Shared Function Choosing(ByVal button As String, ByVal ParamArray permissions() As String) As Action(Of Form)
+        Return Sub(view)
+                   For Each item As ListViewItem In AllControls(view).OfType(Of ListView)().Single().Items
+                       item.Checked = permissions.Contains(item.Text)
+                   Next
+                   AllControls(view).OfType(Of Button)().Single(Function(b) b.Text = button).PerformClick()
+               End Sub
+    End Function
+
+    Private Const LineOfTheCard As String = "SELECT OperationType || ' ' || TicketCode || ' ' || NumberOfUnit || ' ' || TicketPrice || ' ' || NumControlTicket FROM SOperation WHERE TicketCode <> ''"
+
+    <Fact>
+    Public Sub APermissionOfTheCardIsRefundedForItsUnitsLeftAsANegativeLine()
+        Gates("SSRefund")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"),
+                        Choosing("Refund", "Day pass"), Sub(refund) DirectCast(refund, frmSDRefund).cmdOK.PerformClick())
+        Assert.Equal("0 RFD -3 -45.0 0", m_Root.Scalar(m_Session, LineOfTheCard))
+    End Sub
+
+    <Fact>
+    Public Sub APermissionOfTheCardIsReloadedWithATicketTheGatesOfferForIt()
+        Gates()
+        ' DAY is reloaded with RLD, unlimited passages for 30.00.
+        m_Root.Execute("DB/GSDControl.MDB", "INSERT INTO ReloadTicket VALUES ('1', '1', 'DAY', '1', 'PUB', '', '', '1', 'RLD', 1)")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, TaxCode, PriceMode, Printable) VALUES ('1', 'RLD', 1, 1, 'Reload', 'T1', 7, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'RLD', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 30, NULL)")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"),
+                        Choosing("Reload", "Day pass"), Sub(reload) DirectCast(reload, frmSDReload).cmdOK.PerformClick())
+        Assert.Equal("0 RLD 0 30.0 0", m_Root.Scalar(m_Session, LineOfTheCard))
+    End Sub
+
+    <Fact>
+    Public Sub APermissionOfTheCardIsCancelledUnderItsTicketNumberAndTheLineNamesIt()
+        Gates("SSCancelByCard")
+        m_Root.Execute("DB/GData.MDB", "UPDATE Config SET UseControlTicketNumber = 1")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"),
+                        Choosing("Cancel permissions", "Day pass"), Sub(cancel) DirectCast(cancel, frmSDCancel).cmdOK.PerformClick())
+        Assert.Equal("8 DAY 0 45.0 7", m_Root.Scalar(m_Session, LineOfTheCard))
+        Assert.Equal("P1 1-A1", m_Root.Scalar(m_Session, "SELECT group_concat(Info, ' ') FROM SSaleMoreInfo WHERE Code IN ('UPID', 'CTNUM')"))
+    End Sub
+End Class
