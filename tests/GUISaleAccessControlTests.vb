@@ -63,4 +63,54 @@ Partial Public Class GUISaleTests
         Assert.Equal("8 DAY 0 45.0 7", m_Root.Scalar(m_Session, LineOfTheCard))
         Assert.Equal("P1 1-A1", m_Root.Scalar(m_Session, "SELECT group_concat(Info, ' ') FROM SSaleMoreInfo WHERE Code IN ('UPID', 'CTNUM')"))
     End Sub
+
+    ''' <summary>Keycards KEY, fed to printer 1 by its external token zone.</summary>
+    Private Sub Keycards()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Support (CompanyCode, Code, Label, Duplicate) VALUES ('1', 'KEY', 'Keycard', 0);" &
+            "INSERT INTO PrintSupport (LockKey, Support_CompanyCode, Support_Code, SupportType, LocalPrinterCode, PaperSource) VALUES ('STATION1', '1', 'KEY', 2, 1, 3)")
+    End Sub
+
+    ''' <summary>The medium for recycling, answered with the keycards.</summary>
+    Private Shared ReadOnly TheKeycards As Action(Of Form) = Sub(media)
+                                                                Dim list As ListBox = DirectCast(media, frmSupport).lstSupport
+                                                                list.SelectedIndex = list.Items.Cast(Of Object).ToList().FindIndex(Function(item) list.GetItemText(item).StartsWith("Keycard"))
+                                                                DirectCast(media, frmSupport).cmdOK.PerformClick()
+                                                            End Sub
+
+    <Fact>
+    Public Sub TheCardViewedIsRecycledByTheKeycardPrinterThroughThePrintTaskAndItsSerialNumberLogged()
+        Gates("SSEraseRecycle")
+        Keycards()
+        Dim messages As New List(Of String)
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Choosing("Recycle card"), TheKeycards, Noting(messages))
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal({GGlobal.MMessage.FindMessage(45, 17)}, messages)
+        Assert.Equal("1001", m_Root.Scalar(m_Session, "SELECT group_concat(SerialNumber) FROM SRecycledKeycard"))
+        Assert.True(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "RECYCLED", "1001.TXT")))
+    End Sub
+
+    <Fact>
+    Public Sub TheKeycardInThePrinterIsRecycledFromTheSupportMenuAndThePermissionsChosenOnACardWithoutLoggingIt()
+        Gates("SSEraseRecycle")
+        Keycards()
+        Dim messages As New List(Of String)
+        Dim task As Process = StartPrintTask()
+        Try
+            OnTheSaleScreen(Sub(sale)
+                                sale.TapeProcess("ViewTicket")
+                                ' The card stays in the reader.
+                                Assert.True(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
+                                sale.mnuRecycleSupport.PerformClick()
+                            End Sub, Choosing("Recycle permissions", "Day pass"), TheKeycards, Noting(messages),
+                            Sub(list) DirectCast(list, frmGetSupport).cmdAction.PerformClick(), Noting(messages), CloseBox)
+        Finally
+            task.Kill()
+        End Try
+        Assert.Equal({GGlobal.MMessage.FindMessage(45, 17), GGlobal.MMessage.FindMessage(45, 5) & " 1"}, messages)
+        Assert.Equal("1001", m_Root.Scalar(m_Session, "SELECT group_concat(SerialNumber) FROM SRecycledKeycard"))
+    End Sub
 End Class

@@ -59,14 +59,19 @@ Public Class TicketPrinterDevice
         Return True
     End Function
 
-    ''' <summary>Takes back the ticket: its file goes to RECYCLED.</summary>
+    ''' <summary>
+    ''' Takes back the ticket: its file goes to RECYCLED; one whose permissions only are erased
+    ''' (the request's PermissionsRawData) stays in the reader.
+    ''' </summary>
     Public Function Recycle(ByVal Request As GRequest) As Boolean Implements IPrinterRecycle.Recycle
         Dim done As Boolean = ReadCard(Request)
         If done Then
-            Directory.CreateDirectory(Path.Combine(Folder, "RECYCLED"))
-            File.Move(CardFile, Path.Combine(Folder, "RECYCLED", Request.SerialNumber.Value & ".TXT"))
+            If Request.PermissionsRawData = "" Then
+                Directory.CreateDirectory(Path.Combine(Folder, "RECYCLED"))
+                File.Move(CardFile, Path.Combine(Folder, "RECYCLED", Request.SerialNumber.Value & ".TXT"))
+            End If
             Request.RRecycledKeycards.Add(Request.SerialNumber.Value)
-            Request.NumberOfPrinted = Request.Quantity
+            Request.NumberOfPrinted = 1
         End If
         Request.UpdateInProcess()
         Return done
