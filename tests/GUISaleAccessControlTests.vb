@@ -113,4 +113,72 @@ Partial Public Class GUISaleTests
         Assert.Equal({GGlobal.MMessage.FindMessage(45, 17), GGlobal.MMessage.FindMessage(45, 5) & " 1"}, messages)
         Assert.Equal("1001", m_Root.Scalar(m_Session, "SELECT group_concat(SerialNumber) FROM SRecycledKeycard"))
     End Sub
+
+    ''' <summary>Another permission on the card, labelled by its id, as P1 but for the SQL changes given.</summary>
+    Private Sub AnotherPermission(ByVal id As String, ByVal changes As String)
+        m_Root.Execute("DB/GSDControl.MDB", "CREATE TEMP TABLE t AS SELECT * FROM Permission WHERE Id = 'P1'; UPDATE t SET Id = '" & id & "', Label = '" & id & "', " & changes & "; INSERT INTO Permission SELECT * FROM t")
+    End Sub
+
+    ''' <summary>An input box answered with a text.</summary>
+    Private Shared Function Typing(ByVal text As String) As Action(Of Form)
+        Return Sub(box)
+                   AllControls(box).OfType(Of TextBox)().Single().Text = text
+                   box.AcceptButton.PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub APermissionUsedUpOrWithoutRefundTicketIsNotRefunded()
+        Gates("SSRefund")
+        AnotherPermission("P2", "RemainingCredit = 0")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, TaxCode, PriceMode, Printable) VALUES ('1', 'WEK', 1, 1, 'Week pass', 'T1', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'WEK', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 200, NULL)")
+        AnotherPermission("P3", "TicketCode = 'WEK'")
+        Dim refused As New List(Of String)
+        Dim refusing As Action(Of Form) = Sub(form)
+                                              Dim refund As frmSDRefund = DirectCast(form, frmSDRefund)
+                                              refused.Add(refund.lblStatus.Text & " " & refund.cmdOK.Enabled)
+                                              refund.cmdCancel.PerformClick()
+                                          End Sub
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Choosing("Refund", "P2", "P3"), refusing, refusing)
+        Assert.Equal({GGlobal.MMessage.FindMessage(75, 12) & " False", GGlobal.MMessage.FindMessage(75, 14) & " False"}, refused)
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode <> ''"))
+    End Sub
+
+    <Fact>
+    Public Sub AReaderWithoutThePermissionInterfaceReadsNoCard()
+        Gates()
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            ' The driver of the reader is of another kind.
+                            UpgradeSupport.GDeviceGDevGlobal_definst.GDev.Readers.Single().ReaderDriver = New Object()
+                            sale.TapeProcess("ViewTicket")
+                        End Sub, Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(45, 12)}, messages)
+    End Sub
+
+    <Fact>
+    Public Sub AKeycardIsBlockedFromTheAutomaticControlMenuShownByTheCompanysOption()
+        Gates("SSBlockUnblock")
+        OnTheSaleScreen(Sub(sale)
+                            ' The menu stays hidden without the company's option SControlData; the till starts behind it.
+                            Assert.False(sale.mnuAutoControl.Visible)
+                            sale.mnuAutoControl.Visible = True
+                            sale.mnuBlockKeycard.PerformClick()
+                        End Sub, Sub(blocked) AllControls(blocked).OfType(Of Button)().Single(Function(b) b.Text = "Block").PerformClick(),
+                        Typing("1-A1"), Typing("Lost"), CloseBox)
+        Assert.Equal("1 A1 Lost", m_Root.Scalar("DB/GSDControl.MDB", "SELECT ChipType || ' ' || ChipId || ' ' || Reason FROM BlockedDataCarrier"))
+    End Sub
+
+    <Fact>
+    Public Sub BlockingAKeycardSaysSoWhenTheAccessControlServerDoesNotAnswer()
+        Gates("SSBlockUnblock")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            m_Root.Execute("DB/GSDControl.MDB", "UPDATE AccessControl SET ServerOnline = 0")
+                            sale.mnuAutoControl.Visible = True
+                            sale.mnuBlockKeycard.PerformClick()
+                        End Sub, Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(1, 127)}, messages)
+    End Sub
 End Class

@@ -159,7 +159,7 @@ Friend Class frmSDRefund
                 lblUnitPriceValue.Text = UpgradeSupport.GDataGDGlobal_definst.GD.MainCurrency.FormatCurr(UnitPrice.Value)
             Else
                 lblUnitPriceValue.Text = ""
-                lblStatus.Text = strPriceError
+                If bOK Then lblStatus.Text = strPriceError
             End If
 
             bOK = bOK And UpgradeSupport.GUIGUIGlobal_definst.GU.IsIntegerFieldValid(GnumNbUnit.Text)
