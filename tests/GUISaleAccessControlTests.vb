@@ -58,8 +58,12 @@ Partial Public Class GUISaleTests
     Public Sub APermissionOfTheCardIsCancelledUnderItsTicketNumberAndTheLineNamesIt()
         Gates("SSCancelByCard")
         m_Root.Execute("DB/GData.MDB", "UPDATE Config SET UseControlTicketNumber = 1")
-        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"),
-                        Choosing("Cancel permissions", "Day pass"), Sub(cancel) DirectCast(cancel, frmSDCancel).cmdOK.PerformClick())
+        ' Through the menu, the reader chosen in the list.
+        OnTheSaleScreen(Sub(sale) sale.mnuViewSupport.PerformClick(),
+                        Sub(list)
+                            DirectCast(list, frmGetSupport).lstSupports.SelectedIndex = 0
+                            DirectCast(list, frmGetSupport).cmdAction.PerformClick()
+                        End Sub, Choosing("Cancel permissions", "Day pass"), Sub(cancel) DirectCast(cancel, frmSDCancel).cmdOK.PerformClick(), CloseBox)
         Assert.Equal("8 DAY 0 45.0 7", m_Root.Scalar(m_Session, LineOfTheCard))
         Assert.Equal("P1 1-A1", m_Root.Scalar(m_Session, "SELECT group_concat(Info, ' ') FROM SSaleMoreInfo WHERE Code IN ('UPID', 'CTNUM')"))
     End Sub
@@ -180,5 +184,51 @@ Partial Public Class GUISaleTests
                             sale.mnuBlockKeycard.PerformClick()
                         End Sub, Noting(messages))
         Assert.Equal({GGlobal.MMessage.FindMessage(1, 127)}, messages)
+    End Sub
+
+    <Fact>
+    Public Sub TheRefundTakesTheClientContractCustomerAndVoucherChosenInItsSaleContext()
+        Gates("SSRefund", "SCRMClientManagement")
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 1, 0, 0)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0)")
+        Dim withoutVoucher As Boolean = True
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Choosing("Refund", "Day pass"),
+                        Sub(form) DirectCast(form, frmSDRefund).cmdChangeB2C.PerformClick(), ChoosingClient("Dupont"),
+                        Sub(form)
+                            Dim refund As frmSDRefund = DirectCast(form, frmSDRefund)
+                            refund.GComboB2B.BoundText = "HC"
+                            ' The hotel's voucher is asked before the refund.
+                            withoutVoucher = refund.cmdOK.Enabled
+                            refund.txtVoucher.Text = "V1"
+                            refund.cmdOK.PerformClick()
+                        End Sub)
+        Assert.False(withoutVoucher)
+        Assert.Equal("RFD -45.0 010000001 HC V1 PUB", m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || TicketPrice || ' ' || ClientCode || ' ' || ContractCustomerCode || ' ' || Voucher || ' ' || PriceGroupCode FROM SOperation WHERE TicketCode <> ''"))
+    End Sub
+
+    <Fact>
+    Public Sub ACancelIsRefusedWhenTheContextOfItsPermissionIsNotAllowedHere()
+        Gates("SSCancelByCard")
+        m_Root.Execute("DB/GData.MDB", "UPDATE Config SET UseControlTicketNumber = 1;" &
+            "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType, SaleCalendar_Code) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0, 'CAL'), ('2', 'XX', 'Other', 1, 0, 0, 0, '')")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI) VALUES ('1', '010000001', 'Jean', 'Dupont', 1, 0)")
+        ' Sold to a contract customer of another company, to the hotel (its sale calendar closed), in a price group
+        ' not offered here, and to a client, which AA may not sell to.
+        AnotherPermission("P2", "B2BCustomerCompanyCode = '2', B2BCustomerCode = 'XX'")
+        AnotherPermission("P3", "B2BCustomerCompanyCode = '1', B2BCustomerCode = 'HC'")
+        AnotherPermission("P4", "PriceGroupCode = 'OLD'")
+        AnotherPermission("P5", "B2CCustomerCompanyCode = '1', B2CCustomerCode = '010000001'")
+        Dim refused As New List(Of String)
+        Dim refusing As Action(Of Form) = Sub(form)
+                                              Dim cancel As frmSDCancel = DirectCast(form, frmSDCancel)
+                                              refused.Add(cancel.lblStatus.Text & " " & cancel.cmdOK.Enabled)
+                                              cancel.cmdCancel.PerformClick()
+                                          End Sub
+        OnTheSaleScreen(Sub(sale)
+                            m_Root.Execute("DB/GData.MDB", "INSERT INTO PriceGroup VALUES ('1', 'OLD', 'Old', 0, 1, 0, '', '', '1', 'SEASON')")
+                            sale.TapeProcess("ViewTicket")
+                        End Sub, Choosing("Cancel permissions", "P2", "P3", "P4", "P5"), refusing, refusing, refusing, refusing)
+        Assert.Equal({GSDManageForm.FindMsg(GSDManageForm.MsgEnum.ErrB2BNotAllowedForCashDeskModel), GGlobal.MMessage.FindMessage(12, 44),
+                      GSDManageForm.FindMsg(GSDManageForm.MsgEnum.EInvalidLockedPriceGroup), GSDManageForm.FindMsg(GSDManageForm.MsgEnum.ErrB2CNotAllowedForCashier)}.Select(Function(m) m & " False"), refused)
     End Sub
 End Class
