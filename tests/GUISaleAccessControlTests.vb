@@ -231,4 +231,38 @@ Partial Public Class GUISaleTests
         Assert.Equal({GSDManageForm.FindMsg(GSDManageForm.MsgEnum.ErrB2BNotAllowedForCashDeskModel), GGlobal.MMessage.FindMessage(12, 44),
                       GSDManageForm.FindMsg(GSDManageForm.MsgEnum.EInvalidLockedPriceGroup), GSDManageForm.FindMsg(GSDManageForm.MsgEnum.ErrB2CNotAllowedForCashier)}.Select(Function(m) m & " False"), refused)
     End Sub
+
+    <Fact>
+    Public Sub AFreeTimePermissionOnTheChipIsShownInTheCardViewAsTheFreeTimeViewTakesNoIssuer()
+        Gates("SSFreeTimeSpecialOp", "SCRMClientManagement")
+        File.AppendAllLines(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), {"FreeTime=IssuerControlId=1;Label=Free time;TicketCompanyCode=1;TicketCode=DAY;TicketUsage=1"})
+        Dim shown As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            Assert.True(GGlobal.SMFreeTime.IsFreeTimeAllowed)
+                            sale.TapeProcess("ViewTicket")
+                        End Sub, Sub(view)
+                                     shown = String.Join("|", AllControls(view).OfType(Of ListView)().Single().Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+                                     view.Close()
+                                 End Sub)
+        Assert.Equal("Free time|Day pass", shown)
+    End Sub
+
+    <Fact>
+    Public Sub ACancelIsRefusedForAClientLinkedToAnotherContractCustomerThanTheOneTheModelLocks()
+        Gates("SSCancelByCard", "SCRMClientManagement")
+        m_Root.Execute("DB/GData.MDB", "UPDATE Config SET UseControlTicketNumber = 1; UPDATE CashDeskModel SET LockContractCustomer = 1;" &
+            "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0), ('1', 'HD', 'Hostel', 1, 0, 0, 0)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI, ContractCustomer_CompanyCode, ContractCustomer_Code) VALUES ('1', '010000002', 'Anne', 'Martin', 1, 0, '1', 'HD')")
+        AnotherPermission("P2", "B2CCustomerCompanyCode = '1', B2CCustomerCode = '010000002'")
+        Dim refused As String = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            sale.GComboContractCustomer.BoundText = "HC"
+                            sale.TapeProcess("ViewTicket")
+                        End Sub, Choosing("Cancel permissions", "P2"), Sub(form)
+                                                                         Dim cancel As frmSDCancel = DirectCast(form, frmSDCancel)
+                                                                         refused = cancel.lblStatus.Text & " " & cancel.cmdOK.Enabled
+                                                                         cancel.cmdCancel.PerformClick()
+                                                                     End Sub)
+        Assert.Equal(GSDManageForm.FindMsg(GSDManageForm.MsgEnum.ECannotSelectB2CBecauseOfLinkedB2B) & " False", refused)
+    End Sub
 End Class
