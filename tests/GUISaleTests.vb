@@ -24,7 +24,8 @@ Public Class GUISaleTests
         GGlobal.UI.CurrentMode = mode
         GGlobal.UI.Rental = command.EndsWith("rental") ' directrental, queryrental
         GGlobal.UI.SQuery = command = "queryrental"
-        Return GGlobal.UI.Init(True)
+        ' In sale mode Sub main then starts the card readers.
+        Return GGlobal.UI.Init(True) AndAlso (mode <> EUISaleMode.EUISMSale OrElse GDriverFactory.GReaderFactory.InitReaders())
     End Function
 
     Private Shared ReadOnly CloseBox As Action(Of Form) = Sub(box) box.Close()
@@ -169,7 +170,10 @@ Public Class GUISaleTests
 
     ''' <summary>The print task of part 002 started beside the till, as the till starts it (mode auto).</summary>
     Private Shared Function StartPrintTask() As Process
-        Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+        Dim task As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GTSKPrinting.exe") & """ auto") With {.UseShellExecute = False})
+        ' Once it has loaded its printers it says so; a till asking before would wait for it in vain.
+        TestRoot.WaitFor(Function() File.Exists(Path.Combine(Environment.GetEnvironmentVariable("G7ROOT"), "PRINT", "TSKPRINTING.STATUS")), 60)
+        Return task
     End Function
 
     ''' <summary>A key pressed on the sale screen.</summary>
