@@ -1323,6 +1323,28 @@ Public Class GUISaleTests
         Assert.Equal("DAY 2|DAY 1", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT group_concat(TicketCode || ' ' || Quantity, '|') FROM SOOrder WHERE Order_Code = 'O1'")))
     End Sub
 
+    <Fact>
+    Public Sub AnOrderPrintedElsewhereMeanwhileIsNotTakenBackWhenTheTillStartsAgain()
+        AnOrder(0)
+        OnTheSaleScreen(Sub(sale) sale.cmdOrder.PerformClick(),
+                        Sub(form) DirectCast(form, frmMainOrder).cmdOrder.PerformClick(),
+                        Sub(list)
+                            Dim all As List(Of Control) = AllControls(list)
+                            all.OfType(Of TextBox)().First().Text = "O1"
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Find").PerformClick()
+                            all.OfType(Of Button)().Single(Function(b) b.Text = "Take into the sale").PerformClick()
+                        End Sub)
+        m_Root.Execute("DB/GGCLient.MDB", "UPDATE ClientOrder SET WorkTable = 1; UPDATE SOOrder SET WorkTable = 1")
+        Dim listed As Boolean
+        OnTheSaleScreen(Sub(sale) SellAndPay(sale, "DAY"), Sub(list)
+                                                               listed = True
+                                                               list.Close()
+                                                           End Sub)
+        ' The sale stays a sale: the order keeps its lines and no list opens again.
+        Assert.Equal("DAY 2", CStr(m_Root.Scalar("DB/GGCLient.MDB", "SELECT group_concat(TicketCode || ' ' || Quantity, '|') FROM SOOrder WHERE Order_Code = 'O1'")))
+        Assert.False(listed)
+    End Sub
+
     ''' <summary>
     ''' From the orders button: a choice of the orders menu, then in the list that opens its first
     ''' row ticked and a button clicked, and the answers that follow. Auto print is then left to
