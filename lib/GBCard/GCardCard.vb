@@ -76,7 +76,7 @@ Public Class GCardCard
     End Function
 
     ''' <summary>Writes the value of a key on its line, or on a new last line when there is none.</summary>
-    Private Sub SetValue(ByVal Key As String, ByVal Value As String)
+    Protected Sub SetValue(ByVal Key As String, ByVal Value As String)
         Dim index As Integer = IndexOfKey(Key)
         If index < 0 Then
             m_Lines.Add(Key & "=" & Value)

@@ -1,0 +1,57 @@
+Imports GUISale
+
+''' <summary>The magnetic (private) card and the ski-time card of the sale screen.</summary>
+Partial Public Class GUISaleTests
+    ''' <summary>
+    ''' The private-card system of company 1, its reader the folder DEVICE/MAGCARD (read through
+    ''' the support TKT on this station); the components of the debit (0), credit (1) and ski-time
+    ''' (3) cards and their contracts: CRED 10% off DAY up to 6.00, DEB paying on PAY and reloading
+    ''' on RELOAD, the ski-time contract TS crediting half of a ticket's unused value on PAY; the
+    ''' ski-time ticket B1 (30.00, half of its minutes used). AA may use the cards.
+    ''' </summary>
+    Private Sub CardReader()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSMoneticCard'), ('1', 'AA', 'SSkiTime');" &
+            "INSERT INTO ViewSupport VALUES ('STATION1', '1', 'TKT', 0, 'MAGCARD');" &
+            "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, PriceMode, Printable) VALUES ('1', 'PAY', 1, 1, 'Card payment', 0, 0), ('1', 'RELOAD', 1, 1, 'Card reload', 0, 0)")
+        m_Root.Execute("DB/GGCardSystem.MDB", "INSERT INTO CardSystem VALUES ('1', 1, 'Private card', 1, 'TKT', '', 0, 'MAGCARD')")
+        m_Root.Execute("DB/GCard.MDB", "INSERT INTO CardComponent VALUES (0, 'GAction.GGAction'), (1, 'GAction.GGAction'), (3, 'GTempo.GGTEMPO');" &
+            "INSERT INTO CardMoreInfo VALUES ('1', 'OwnerCompanyCode', 'COWN'), ('1', 'CardType', 'CTYP'), ('1', 'CardNumber', 'CNUM')")
+        m_Root.Execute("DB/GAction.MDB", "INSERT INTO ActionManagementModel VALUES ('1', 'CRED', 'Ten percent', -1, 0, 10, 'DAY1', 6, NULL, NULL, ''), ('1', 'DEB', 'Purse', -1, 0, 0, '', 0, 'PAY', 1, 'RELOAD1')")
+        m_Root.Execute("DB/GTempo.MDB", "INSERT INTO TempoManagementModel VALUES ('1', 'TS', 'Ski-time', 1, 'PAY', 1, 50, 0);" &
+            "INSERT INTO TempoTicket VALUES ('1', 'B1', 30, 240, 120, NULL, NULL, NULL)")
+        Directory.CreateDirectory(m_Root.Combine("DEVICE", "MAGCARD", "IN"))
+    End Sub
+
+    ''' <summary>A card dropped in the reader: its number, kind and contract, then its data lines.</summary>
+    Private Sub InTheReader(ByVal number As String, ByVal cardType As Integer, ByVal contract As String, ByVal ParamArray data() As String)
+        File.WriteAllLines(m_Root.Combine("DEVICE", "MAGCARD", "IN", "CARD.TXT"), {number, "CardType=" & cardType, "OwnerCompanyCode=1", "ContractCode=" & contract}.Concat(data))
+    End Sub
+
+    ''' <summary>The lines of a card given back by the reader.</summary>
+    Private Function Ejected(ByVal number As String) As String()
+        Return File.ReadAllLines(m_Root.Combine("DEVICE", "MAGCARD", "OUT", number & ".TXT"))
+    End Function
+
+    ''' <summary>The window of a card shown, answered with an amount to reload ("" for none).</summary>
+    Private Shared Function Reloading(ByVal amount As String) As Action(Of Form)
+        Return Sub(window)
+                   If amount <> "" Then AllControls(window).OfType(Of TextBox)().Single().Text = amount
+                   window.AcceptButton.PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub TheCardButtonsShowForACashierWithTheCardRightsAndTheMagneticCardOneIsHighlightedWhileACardIsIn()
+        CardReader()
+        InTheReader("C1", 1, "CRED")
+        Dim shown As Boolean
+        Dim colour As Drawing.Color
+        OnTheSaleScreen(Sub(sale)
+                            shown = sale.cmdMagneticCard.Visible AndAlso sale.cmdMagneticCard.Enabled AndAlso sale.cmdTempoSki.Visible
+                            sale.cmdMagneticCard.PerformClick()
+                            colour = sale.cmdMagneticCard.BackColor
+                        End Sub, Reloading(""))
+        Assert.True(shown)
+        Assert.Equal(Drawing.Color.FromArgb(252, 195, 0).ToArgb(), colour.ToArgb())
+    End Sub
+End Class
