@@ -54,4 +54,29 @@ Partial Public Class GUISaleTests
         Assert.True(shown)
         Assert.Equal(Drawing.Color.FromArgb(252, 195, 0).ToArgb(), colour.ToArgb())
     End Sub
+
+    <Fact>
+    Public Sub ADebitCardReadIsReloadedByASaleLineThatCarriesItsNumberAndTheCardIsWrittenAndGivenBack()
+        CardReader()
+        InTheReader("D1", 0, "DEB", "Credit=10")
+        OnTheSaleScreen(Sub(sale) sale.cmdMagneticCard.PerformClick(), Reloading("20"), AnswerNo)
+        Assert.Equal("RELOAD 20.0 D1", m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || Info FROM SOperation, SSaleMoreInfo WHERE OperationType = 0 AND Code = 'CNUM'"))
+        Assert.Contains("Credit=30", Ejected("D1"))
+    End Sub
+
+    <Fact>
+    Public Sub ACreditCardTakesItsDiscountOffTheLinesUpToItsMostAndTheTransactionPaidWritesItOnTheCard()
+        CardReader()
+        InTheReader("C1", 1, "CRED", "Amount=0")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdMagneticCard.PerformClick()
+                            Sell(sale, "DAY")
+                            SellAndPay(sale, "DAY")
+                        End Sub, Reloading(""), Noting(messages))
+        ' 4.50 off the first pass; the second gets what is left of the 6.00.
+        Assert.Equal({GGlobal.MMessage.FindMessage(51, 5)}, messages)
+        Assert.Equal("40.5 43.5", m_Root.Scalar(m_Session, "SELECT group_concat(Amount, ' ') FROM SOperation WHERE TicketCode = 'DAY'"))
+        Assert.Equal({"Amount=6", "Quantity=2"}, Ejected("C1").Where(Function(line) line.StartsWith("Amount") OrElse line.StartsWith("Quantity")).OrderBy(Function(line) line))
+    End Sub
 End Class

@@ -156,10 +156,10 @@ Public Class GViewSupport
         m_ReaderCode = ReaderCode
     End Sub
 
-    ''' <summary>The reader of this computer that reads the support; Nothing when it is not started.</summary>
+    ''' <summary>The reader of this computer that reads the support; one of its code without a driver when it is not started (such as a card system's reader).</summary>
     Public ReadOnly Property Reader As GDevice.GReader
         Get
-            Return New GDevice.GDevGlobal().GDev.Readers.FirstOrDefault(Function(r) r.ReaderCode = m_ReaderCode)
+            Return If(New GDevice.GDevGlobal().GDev.Readers.FirstOrDefault(Function(r) r.ReaderCode = m_ReaderCode), New GDevice.GReader With {.ReaderCode = m_ReaderCode})
         End Get
     End Property
 
