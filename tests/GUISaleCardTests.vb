@@ -79,4 +79,29 @@ Partial Public Class GUISaleTests
         Assert.Equal("40.5 43.5", m_Root.Scalar(m_Session, "SELECT group_concat(Amount, ' ') FROM SOperation WHERE TicketCode = 'DAY'"))
         Assert.Equal({"Amount=6", "Quantity=2"}, Ejected("C1").Where(Function(line) line.StartsWith("Amount") OrElse line.StartsWith("Quantity")).OrderBy(Function(line) line))
     End Sub
+
+    <Fact>
+    Public Sub ADebitCardPaysTheTransactionByADebitLineAndIsWrittenAndGivenBack()
+        CardReader()
+        InTheReader("D1", 0, "DEB", "Credit=50")
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdMagneticCard.PerformClick()
+                            SellAndPay(sale, "DAY")
+                        End Sub, Reloading(""))
+        Assert.Equal("PAY -45.0 D1", m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || Info FROM SOperation, SSaleMoreInfo WHERE TicketCode = 'PAY' AND Code = 'CNUM'"))
+        Assert.Contains("Amount=45", Ejected("D1"))
+    End Sub
+
+    <Fact>
+    Public Sub ALineOverTheCreditOfADebitCardIsRefused()
+        CardReader()
+        InTheReader("D1", 0, "DEB", "Credit=30")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdMagneticCard.PerformClick()
+                            Sell(sale, "DAY")
+                        End Sub, Reloading(""), Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(51, 8)}, messages)
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
+    End Sub
 End Class
