@@ -104,4 +104,47 @@ Partial Public Class GUISaleTests
         Assert.Equal({GGlobal.MMessage.FindMessage(51, 8)}, messages)
         Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
     End Sub
+
+    ''' <summary>The ski-time credit window, answered with the bar code of a ticket given back.</summary>
+    Private Shared Function GivingBack(ByVal barCode As String) As Action(Of Form)
+        Return Sub(window)
+                   AllControls(window).OfType(Of TextBox)().Single().Text = barCode
+                   window.GetType().GetMethod("txtBarCode_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(window, {Nothing, New KeyEventArgs(Keys.Enter)})
+                   AllControls(window).OfType(Of Button)().Single(Function(b) b IsNot window.CancelButton).PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub ASkiTimeCardIsCreditedWithTheUnusedValueOfATicketGivenBack()
+        CardReader()
+        InTheReader("7", 3, "")
+        OnTheSaleScreen(Sub(sale) sale.cmdTempoSki.PerformClick(), GivingBack("B1"))
+        ' Half of the 15.00 left unused on B1.
+        Assert.Equal("15.0 7.5", m_Root.Scalar(m_Session, "SELECT TicketPrice || ' ' || Amount FROM SOperation WHERE TicketLabel = 'B1'"))
+        Assert.Contains("Avoir=7.5", Ejected("7"))
+        Assert.Equal("7", m_Root.Scalar("DB/GTempo.MDB", "SELECT CardNumber FROM TempoTicket WHERE CreditDate IS NOT NULL"))
+    End Sub
+
+    <Fact>
+    Public Sub ASkiTimeCardPaysTheTicketOfTheTransactionFromItsCredit()
+        CardReader()
+        InTheReader("8", 3, "", "Avoir=50")
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.cmdTempoSki.PerformClick()
+                        End Sub, AnswerYes)
+        Assert.Equal("PAY -45.0 8", m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount || ' ' || Info FROM SOperation, SSaleMoreInfo WHERE TicketCode = 'PAY' AND Code = 'CNUM'"))
+        Assert.Contains("Avoir=5", Ejected("8"))
+    End Sub
+
+    <Fact>
+    Public Sub ASkiTimeTicketGivenBackByItsBarCodePaysPartOfTheTransactionAtOnce()
+        CardReader()
+        InTheReader("9", 3, "")
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            sale.TapeProcess("BarCodeTemposki")
+                        End Sub, GivingBack("B1"))
+        Assert.Equal("3 7.5|0 -7.5", m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation WHERE TicketLabel = 'B1' OR TicketCode = 'PAY'"))
+    End Sub
 End Class

@@ -116,8 +116,9 @@ Public Class GMCard
         Return True
     End Function
 
-    ''' <summary>True once the reader is empty, so that the next card can be read.</summary>
+    ''' <summary>Follows the eject of the card: a card still in the reader is given back (to OUT\); True once the reader is empty, so that the next card can be read.</summary>
     Public Function FollowEjectCard() As Boolean
+        If ReaderFolder <> "" AndAlso File.Exists(CardFile) Then EjectCard()
         Return ReaderFolder = "" OrElse Not File.Exists(CardFile)
     End Function
 
