@@ -147,4 +147,71 @@ Partial Public Class GUISaleTests
                         End Sub, GivingBack("B1"))
         Assert.Equal("3 7.5|0 -7.5", m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation WHERE TicketLabel = 'B1' OR TicketCode = 'PAY'"))
     End Sub
+
+    <Fact>
+    Public Sub NoCardIsReadWhileTheCardServiceOfTheCompanyIsLocked()
+        CardReader()
+        m_Root.Execute("DB/GCard.MDB", "INSERT INTO CardService VALUES ('1', 1)")
+        InTheReader("C1", 1, "CRED")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale) sale.cmdMagneticCard.PerformClick(), Noting(messages))
+        Assert.Equal({"The card service is locked : 1"}, messages)
+    End Sub
+
+    <Fact>
+    Public Sub AnExpiredCardIsRefusedAndGivenBack()
+        CardReader()
+        InTheReader("C1", 1, "CRED", "ExpiryDate=2001-01-01")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdMagneticCard.PerformClick()
+                            Sell(sale, "DAY")
+                        End Sub, Noting(messages))
+        Assert.StartsWith("The card C1 expired", messages.Single())
+        Assert.NotEmpty(Ejected("C1"))
+        Assert.Equal(45.0, m_Root.Scalar(m_Session, "SELECT Amount FROM SOperation WHERE TicketCode = 'DAY'"))
+    End Sub
+
+    <Fact>
+    Public Sub ACardOfAnotherKindIsAnUnknownSkiTimeCardAndIsGivenBack()
+        CardReader()
+        InTheReader("7", 4, "")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale) sale.cmdTempoSki.PerformClick(), Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(50, 11)}, messages)
+        Assert.NotEmpty(Ejected("7"))
+    End Sub
+
+    <Fact>
+    Public Sub TicketsOfDifferentPricesAreNotPaidByASkiTimeCard()
+        CardReader()
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO Ticket (CompanyCode, Code, MinUnit, MaxUnit, Label, Unit_Code, TaxCode, PriceMode, Printable) VALUES ('1', 'HLF', 1, 1, 'Half day', 'DAY', 'T1', 0, 0);" &
+            "INSERT INTO Price VALUES ('1', 'PUB', '1', 'HLF', 1, 0, '1', 0, 'SEASON', 'ALL', '1', 'EUR', 30, NULL)")
+        InTheReader("8", 3, "", "Avoir=50")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            Sell(sale, "HLF")
+                            sale.cmdTempoSki.PerformClick()
+                        End Sub, Noting(messages))
+        Assert.Equal({GGlobal.MMessage.FindMessage(50, 10)}, messages)
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'PAY'"))
+    End Sub
+
+    <Fact>
+    Public Sub ACardTakenOutOfTheReaderBeforeTheEndOfTheTransactionIsAskedBackUntilItIsWritten()
+        CardReader()
+        InTheReader("C1", 1, "CRED")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdMagneticCard.PerformClick()
+                            File.Move(m_Root.Combine("DEVICE", "MAGCARD", "IN", "CARD.TXT"), m_Root.Combine("C1.TXT"))
+                            SellAndPay(sale, "DAY")
+                        End Sub, Reloading(""), Sub(box)
+                                                    File.Move(m_Root.Combine("C1.TXT"), m_Root.Combine("DEVICE", "MAGCARD", "IN", "CARD.TXT"))
+                                                    Noting(messages)(box)
+                                                End Sub)
+        Assert.Equal({"No card in the reader"}, messages)
+        Assert.Contains("Quantity=1", Ejected("C1"))
+    End Sub
 End Class
