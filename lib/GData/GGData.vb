@@ -114,6 +114,7 @@ Partial Public Class GGData
         If dsnName <> "" Then m_DSN = dsnName
         If GSharedPath = "" Then GSharedPath = GB.GPath
         If Not ConnectDB() Then Return False
+        GViewSupport.m_ViewPermissionSupports = Nothing
 
         Dim rows As DataTable = Query("GGData", "Init", "SELECT Code FROM Company ORDER BY Code")
         If rows Is Nothing Then Return False

@@ -144,7 +144,7 @@ End Class
 ''' this computer's lock key), and the source the reader takes it from.
 ''' </summary>
 Public Class GViewSupport
-    Private Shared m_ViewPermissionSupports() As GViewSupport
+    Friend Shared m_ViewPermissionSupports() As GViewSupport
 
     Public ReadOnly Property Support As GSupport
     Public ReadOnly Property ReaderSource As GPaperSource
@@ -168,7 +168,7 @@ Public Class GViewSupport
         Return Support.Label.Value
     End Function
 
-    ''' <summary>The supports of this computer that permissions are read from, read once.</summary>
+    ''' <summary>The supports of this computer that permissions are read from, read once each time the data database is opened.</summary>
     Public Shared ReadOnly Property ViewPermissionSupports As GViewSupport()
         Get
             If m_ViewPermissionSupports Is Nothing Then

@@ -13,7 +13,7 @@ Public Class GGTEMPO
 
     Private Const Dsn As String = "GTempo"
 
-    Private Shared m_DB As GMDB
+    Private m_DB As GMDB
     Private m_CanUpdateWaitTime As Boolean
 
     ''' <summary>The last error of the component.</summary>
