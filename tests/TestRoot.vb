@@ -57,15 +57,21 @@ Public Class TestRoot
     ''' </summary>
     Public Shared Function Answering(ByVal action As Action, ByVal ParamArray steps() As Action(Of Form)) As Integer
         Dim taken As Integer = 0
+        ' The window whose step has not returned yet: a slow machine may tick again before the step runs.
+        Dim unanswered As Form = Nothing
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                   If dialog Is Nothing OrElse taken >= steps.Length Then Return
+                                   If dialog Is Nothing OrElse taken >= steps.Length OrElse dialog Is unanswered Then Return
                                    taken += 1
                                    ' Taken after the tick returns: a step that opens a modal window blocks, and the
                                    ' timer does not tick again while a tick is running.
                                    Dim [step] As Action(Of Form) = steps(taken - 1)
-                                   dialog.BeginInvoke(Sub() [step](dialog))
+                                   unanswered = dialog
+                                   dialog.BeginInvoke(Sub()
+                                                          [step](dialog)
+                                                          If unanswered Is dialog Then unanswered = Nothing
+                                                      End Sub)
                                End Sub
         timer.Start()
         action()
