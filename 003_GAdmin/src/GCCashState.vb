@@ -19,10 +19,10 @@ Public Class GCCashState
     ''' <summary>
     ''' GCommit is passed ByRef, so MCCashState may change the caller's flag.
     ''' </summary>
-    Public Function AddNew(ByRef GCommit As Boolean) As Boolean
+    Public Function AddNew(Optional ByRef GCommit As Boolean = True) As Boolean
         AddNew = MCCashState.AddNewCCashState(Me, GCommit)
     End Function
-    Public Function Update(ByRef GCommit As Boolean) As Boolean
+    Public Function Update(Optional ByRef GCommit As Boolean = True) As Boolean
         Update = MCCashState.UpdateCCashState(Me, GCommit)
     End Function
     Public Function GetFileName() As String

@@ -161,7 +161,7 @@ Friend Class frmAccountAnalyser
         Dim Cancel As GBasic.GBBoolean
         Cancel = New GBasic.GBBoolean
 
-        Call GUIIxnorelGUIGlobal_definst.GUG.ShowPeriod(StartDate, EndDate, Cancel)
+        Call UpgradeSupport.GUIGeskiGUIGlobal_definst.GUG.ShowPeriod(StartDate, EndDate, Cancel)
         If Not Cancel.Value Then
             mskStartDate.Text = StartDate.DateFormatString
             mskEndDate.Text = EndDate.DateFormatString

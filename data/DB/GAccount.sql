@@ -15,3 +15,20 @@ CREATE TABLE SaleOperation (
     StartValidityDate DATETIME,
     Amount DOUBLE
 );
+
+-- The cash states taken into the accounts, and the locks that the accounting jobs leave on them.
+CREATE TABLE CashState (
+    CompanyCode TEXT,
+    InternalRef TEXT,
+    AccountingDate DATETIME,
+    UserCode TEXT,
+    CashDeskModelCode TEXT,
+    CashDeskCode TEXT,
+    PositionNumber INTEGER,
+    Status INTEGER
+);
+CREATE TABLE AccountLock (
+    CompanyCode TEXT,
+    InternalRef TEXT,
+    LockDate DATETIME
+);

@@ -20,12 +20,28 @@ End Class
 ''' <summary>An integer value.</summary>
 Public Class GBInteger
     Public Property Value As Integer
+
+    Public Sub SQLToVB(ByVal Field As Object)
+        Dim v As Object = GBConvert.FieldValue(Field)
+        Value = If(v Is Nothing, 0, CInt(v))
+    End Sub
+
+    Public Function VBtoSQL(Optional ByVal BaseType As EDBDriverType = EDBDriverType.GDBDRIVER_Access) As String
+        Return Value.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
 End Class
 
 ''' <summary>A number, and its form in SQL.</summary>
 Public Class GBDouble
     Private m_Value As Double
     Private m_IsNull As Boolean
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal Value As Double)
+        Me.Value = Value
+    End Sub
 
     Public Property Value As Double
         Get
@@ -58,9 +74,16 @@ End Class
 
 ''' <summary>A yes/no value, and its form in SQL.</summary>
 Public Class GBBoolean
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal Value As Boolean)
+        Me.Value = Value
+    End Sub
+
     Public Property Value As Boolean
 
-    Public Sub SQLToVB(ByVal Field As Object)
+    Public Sub SQLToVB(ByVal Field As Object, Optional ByVal BaseType As EDBDriverType = EDBDriverType.GDBDRIVER_Access)
         Dim v As Object = GBConvert.FieldValue(Field)
         Value = v IsNot Nothing AndAlso CBool(v)
     End Sub
@@ -149,6 +172,12 @@ Public Class GBDate
         End Get
     End Property
 
+    Public ReadOnly Property DateTimeFormatString As String
+        Get
+            Return If(DateIsNull, "", Value.ToShortDateString() & " " & Value.ToLongTimeString())
+        End Get
+    End Property
+
     ''' <summary>The date as an SQL literal for Access.</summary>
     Public ReadOnly Property DateFormatStringDB As String
         Get
@@ -211,4 +240,15 @@ Public Class GBDate
         If TypeOf Other Is GBDate Then Return DirectCast(Other, GBDate).Value
         Return CDate(Other)
     End Function
+End Class
+
+''' <summary>A period of days, from StartDate to EndDate.</summary>
+Public Class GBTimePeriod
+    Public ReadOnly Property StartDate As New GBDate()
+    Public ReadOnly Property EndDate As New GBDate()
+
+    Public Sub New(ByVal StartDate As GBDate, ByVal EndDate As GBDate)
+        Me.StartDate.Value = StartDate.Value
+        Me.EndDate.Value = EndDate.Value
+    End Sub
 End Class

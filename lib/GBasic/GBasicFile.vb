@@ -1,5 +1,12 @@
 ''' <summary>One file, named by Path.</summary>
 Public Class GBasicFile
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal Path As String)
+        Me.Path = Path
+    End Sub
+
     Public Property Path As String
 
     ''' <summary>True when the file exists and can be opened; ShowError shows why it can't.</summary>
@@ -42,6 +49,16 @@ Public Class GBasicFile
     End Function
 
     ''' <summary>The file name with its extension.</summary>
+    ''' <summary>The folder of the file.</summary>
+    Public Function GetDirPath() As String
+        Return IO.Path.GetDirectoryName(Path.Replace("\", "/"))
+    End Function
+
+    ''' <summary>Gives the file another name in its folder.</summary>
+    Public Function Rename(ByVal NewName As String) As Boolean
+        Return Move(IO.Path.Combine(GetDirPath(), NewName))
+    End Function
+
     Public Function GetName() As String
         Return System.IO.Path.GetFileName(Path)
     End Function

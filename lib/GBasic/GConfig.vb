@@ -1,5 +1,12 @@
 ''' <summary>An INI file: [Section] lines followed by Key=Value lines; names ignore case.</summary>
 Public Class GConfig
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal FileName As String)
+        Init(FileName)
+    End Sub
+
     Private m_FileName As String
 
     ''' <summary>
@@ -127,6 +134,10 @@ Public Class GConfig
     End Function
 
     Public Function WriteInteger(ByVal Section As String, ByVal Key As String, ByVal Value As Integer) As Boolean
+        Return WriteString(Section, Key, Value.ToString(Globalization.CultureInfo.InvariantCulture))
+    End Function
+
+    Public Function WriteLong(ByVal Section As String, ByVal Key As String, ByVal Value As Long) As Boolean
         Return WriteString(Section, Key, Value.ToString(Globalization.CultureInfo.InvariantCulture))
     End Function
 

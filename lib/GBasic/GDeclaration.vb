@@ -13,6 +13,29 @@ Public Module GDeclaration
         DRIVER_SQL_SERVER = GDBDRIVER_SQLServer
     End Enum
 
+    ''' <summary>
+    ''' Who runs a database job: the admin component (creating a database of its own) or the
+    ''' library of another component whose database is set up through the admin's windows.
+    ''' </summary>
+    ''' <summary>How much a zip archive is compressed.</summary>
+    Public Enum EZipFactor
+        EZF_none = 0
+        EZF_fast = 1
+        Normal = 6
+        EZF_optimum = 9
+    End Enum
+
+    Public Enum HKEY_REGISTRY
+        HKEY_CURRENT_USER = 1
+        HKEY_LOCAL_MACHINE = 2
+    End Enum
+
+    Public Enum EDBJob
+        EJAdmin = 0
+        EDBJCreate = EJAdmin
+        EBExternal = 1
+    End Enum
+
     ''' <summary>How serious an error is, from none to fatal.</summary>
     Public Enum EErrorLevel
         ENoError = 0

@@ -16,6 +16,34 @@ Public Class GDirectory
         End Try
     End Function
 
+    Private m_SubDirectories As Queue(Of String)
+
+    ''' <summary>The first sub-folder of the folder (its full path); False when there is none.</summary>
+    Public Function FindFirstSubDirectory(ByRef Name As String) As Boolean
+        m_SubDirectories = New Queue(Of String)(If(Directory.Exists(Root), Directory.GetDirectories(Root).OrderBy(Function(d) d), Enumerable.Empty(Of String)()))
+        Return FindNextSubDirectory(Name)
+    End Function
+
+    ''' <summary>The next sub-folder of the folder (its full path); False after the last.</summary>
+    Public Function FindNextSubDirectory(ByRef Name As String) As Boolean
+        If m_SubDirectories Is Nothing OrElse m_SubDirectories.Count = 0 Then Return False
+        Name = m_SubDirectories.Dequeue()
+        Return True
+    End Function
+
+    ''' <summary>As FindFirstSubDirectory, the name of the sub-folder only.</summary>
+    Public Function FindFirstSubDirectoryWithoutPath(ByRef Name As String) As Boolean
+        If Not FindFirstSubDirectory(Name) Then Return False
+        Name = Path.GetFileName(Name)
+        Return True
+    End Function
+
+    Public Function FindNextSubDirectoryWithoutPath(ByRef Name As String) As Boolean
+        If Not FindNextSubDirectory(Name) Then Return False
+        Name = Path.GetFileName(Name)
+        Return True
+    End Function
+
     ''' <summary>Makes the folder and its parents.</summary>
     Public Function Create() As Boolean
         Return New GBGlobal().GB.MakeDirectory(Root)

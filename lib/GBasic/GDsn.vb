@@ -1,7 +1,7 @@
 ''' <summary>
 ''' A data source name: the name by which a program opens a database. An Access DSN names a
 ''' database file (AccessDBQ); a SQL Server DSN names a server and a database, here the file
-''' GPath\SQLSERVER\&lt;server&gt;\&lt;database&gt;.MDB. The DSNs of this computer are kept in
+''' G7Path\SQLSERVER\&lt;server&gt;\&lt;database&gt;.MDB. The DSNs of this computer are kept in
 ''' GLocalPath\LocalIni\ODBC.INI, a section per name; a name not kept there names the file
 ''' GPath\DB\&lt;name&gt;.MDB.
 ''' </summary>
@@ -44,7 +44,7 @@ Public Class GDsn
     Public ReadOnly Property FileName As String
         Get
             Dim gb As GGBasic = New GBGlobal().GB
-            If Type = EDBDriverType.GDBDRIVER_SQLServer Then Return gb.ConcatDirectoryFile(gb.GPath, "SQLSERVER\" & SQLServer & "\" & SQLDatabase & ".MDB")
+            If Type = EDBDriverType.GDBDRIVER_SQLServer Then Return gb.ConcatDirectoryFile(GSQLServer.ServerFolder(SQLServer), SQLDatabase & ".MDB")
             Return AccessDBQ
         End Get
     End Property
@@ -69,6 +69,10 @@ Public Class GDsn
             registry.WriteString(Name, "DBQ", AccessDBQ) AndAlso registry.WriteString(Name, "Server", SQLServer) AndAlso registry.WriteString(Name, "Database", SQLDatabase)
         If Not saved AndAlso ShowError Then MsgBox("Cannot save the DSN " & Name, MsgBoxStyle.Exclamation)
         Return saved
+    End Function
+
+    Public Function Update(Optional ByVal ShowError As Boolean = False) As Boolean
+        Return Save(ShowError)
     End Function
 
     Public Function AddNew(Optional ByVal ShowError As Boolean = False) As Boolean

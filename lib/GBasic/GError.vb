@@ -22,13 +22,13 @@ Public Class GError
     Public Property System As String = ""
 
     ''' <summary>An error whose text is message Number of Domain in a message file.</summary>
-    Public Sub Init(ByVal MMessage As GMMessage, ByVal Domain As Integer, ByVal Number As Integer, ByVal Level As EErrorLevel, ByVal [Class] As String, ByVal Method As String, Optional ByVal Info As String = "", Optional ByVal Source As String = "", Optional ByVal ErrNumber As Integer = 0, Optional ByVal HelpFile As String = "")
+    Public Sub Init(ByVal MMessage As GMMessage, ByVal Domain As Integer, ByVal Number As Integer, Optional ByVal Level As EErrorLevel = EErrorLevel.EError, Optional ByVal [Class] As String = "", Optional ByVal Method As String = "", Optional ByVal Info As String = "", Optional ByVal Source As String = "", Optional ByVal ErrNumber As Integer = 0, Optional ByVal HelpFile As String = "")
         InitWithString(MMessage.FindMessage(Domain, Number), Level, [Class], Method, Info, Source, ErrNumber, HelpFile)
         message.Domain = Domain
         message.Number = Number
     End Sub
 
-    Public Sub InitWithString(ByVal Message As String, ByVal Level As EErrorLevel, ByVal [Class] As String, ByVal Method As String, ByVal Info As String, ByVal Source As String, ByVal ErrNumber As Integer, ByVal HelpFile As String)
+    Public Sub InitWithString(ByVal Message As String, ByVal Level As EErrorLevel, ByVal [Class] As String, ByVal Method As String, Optional ByVal Info As String = "", Optional ByVal Source As String = "", Optional ByVal ErrNumber As Integer = 0, Optional ByVal HelpFile As String = "")
         Me.message = New GMessage With {.Message = Message}
         Me.Level = Level
         Me.Class = [Class]

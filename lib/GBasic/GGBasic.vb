@@ -56,6 +56,9 @@ Partial Public Class GGBasic
     Public Function Init(Optional ByVal Reload As Boolean = True) As Boolean
         If Reload OrElse m_G7Path Is Nothing Then
             m_G7Path = If(Environment.GetEnvironmentVariable("G7ROOT"), "C:\Geski7")
+            m_GPath = GBasicCS.GG7.GetGPath()
+            m_GCurrentPath = GBasicCS.GG7.GetGCurrentPath()
+            m_GSharedPath = GBasicCS.GG7.GetGSharedPath()
             GBasicCS.GTrace.Folder = ConcatDirectoryFile(GLocalPath, "TRACE")
             Config.Init(ConcatDirectoryFile(GPath, "INI\GBasic.ini"))
             Dim season As New GConfig()
@@ -72,10 +75,17 @@ Partial Public Class GGBasic
         End Get
     End Property
 
-    Public ReadOnly Property GPath() As String
+    Private m_GPath As String
+    Private m_GCurrentPath As String
+
+    ''' <summary>The working data (GBasicCS.GG7 keeps it; G7Path unless the admin moved it).</summary>
+    Public Property GPath() As String
         Get
-            Return m_G7Path
+            Return m_GPath
         End Get
+        Set(ByVal Value As String)
+            m_GPath = Value
+        End Set
     End Property
 
     ''' <summary>The season in use (GPath\INI\GSeason.ini [Season] Code and Label).</summary>
@@ -83,17 +93,22 @@ Partial Public Class GGBasic
     Public Property ActiveSeasonLabel As String = ""
 
     ''' <summary>The root of the databases shared by the cash desks.</summary>
+    Private m_GSharedPath As String
+
     Public ReadOnly Property GSharedPath() As String
         Get
-            Return m_G7Path
+            Return m_GSharedPath
         End Get
     End Property
 
-    ''' <summary>The data root of the current season.</summary>
-    Public ReadOnly Property GCurrentPath() As String
+    ''' <summary>The data root of the current season (GBasicCS.GG7 keeps it).</summary>
+    Public Property GCurrentPath() As String
         Get
-            Return m_G7Path
+            Return m_GCurrentPath
         End Get
+        Set(ByVal Value As String)
+            m_GCurrentPath = Value
+        End Set
     End Property
 
     Public ReadOnly Property GLocalPath() As String
@@ -109,8 +124,17 @@ Partial Public Class GGBasic
     End Function
 End Class
 
-Public Class GFSystem
+Partial Public Class GFSystem
     Public Sub Sleep(ByVal Milliseconds As Integer)
         Threading.Thread.Sleep(Milliseconds)
     End Sub
 End Class
+
+''' <summary>The engine under its bare name GB, for the code that imports the GBasic namespace.</summary>
+Public Module GBGlobals
+    Public ReadOnly Property GB() As GGBasic
+        Get
+            Return New GBGlobal().GB
+        End Get
+    End Property
+End Module

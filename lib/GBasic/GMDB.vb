@@ -57,6 +57,22 @@ Public Class GMDB
         m_Database = Nothing
     End Sub
 
+    ''' <summary>Writes Value into the column of the rows that Where (a WHERE clause) picks.</summary>
+    Public Function UpdateBlob(ByVal Table As String, ByVal Column As String, ByVal Where As String, ByVal Value As Byte()) As Boolean
+        Return ExecuteQuery("UPDATE [" & Table & "] SET [" & Column & "] = @p0 " & Where, Value)
+    End Function
+
+    ''' <summary>Inserts the rows of Rows into the table of the same columns.</summary>
+    Public Function InsertDataTable(ByVal Rows As DataTable, ByVal Table As String) As Boolean
+        Dim columns As String() = Rows.Columns.Cast(Of DataColumn)().Select(Function(c) "[" & c.ColumnName & "]").ToArray()
+        Dim values As String() = Enumerable.Range(0, columns.Length).Select(Function(i) "@p" & i).ToArray()
+        Dim sql As String = "INSERT INTO [" & Table & "] (" & String.Join(", ", columns) & ") VALUES (" & String.Join(", ", values) & ")"
+        For Each row As DataRow In Rows.Rows
+            If Not ExecuteQuery(sql, row.ItemArray) Then Return False
+        Next
+        Return True
+    End Function
+
     ''' <summary>The engine the database runs on, which decides how values are written in SQL.</summary>
     Public ReadOnly Property BaseType As EDBDriverType = EDBDriverType.GDBDRIVER_Access
 

@@ -1,9 +1,31 @@
 ''' <summary>Levels of a trace line, from the most to the least important.</summary>
 Public Enum TraceLevel
+    [ERROR] = 0
     WARNING = 1
     INFORMATION = 2
     DEBUG = 3
     TLDetailed = 4
+    ' The other names the code gives the levels.
+    TLError = [ERROR]
+    LEVEL_GERROR = [ERROR]
+    TraceDataLevelError = [ERROR]
+    LEVEL_GWARNING = WARNING
+    TLInfo = INFORMATION
+    Info = INFORMATION
+    LEVEL_GINFO = INFORMATION
+    TraceDataLevelInfo = INFORMATION
+    TLDebug = DEBUG
+    LEVEL_GDEBUG = DEBUG
+    TraceDataLevelDebug = DEBUG
+    tlTraceLevel3 = DEBUG
+    TLVerbose = TLDetailed
+    Verbose = TLDetailed
+End Enum
+
+''' <summary>The trace files of the components: each source writes its own file.</summary>
+Public Enum TraceSourceEnum
+    Admin
+    GTRANSFERT
 End Enum
 
 ''' <summary>
@@ -20,6 +42,17 @@ Public Class GTrace
     Public Sub New(ByVal name As String)
         Me.Name = name
     End Sub
+
+    Public Sub New(ByVal source As TraceSourceEnum)
+        Me.New(source.ToString())
+    End Sub
+
+    ''' <summary>The file of the trace.</summary>
+    Public ReadOnly Property TraceFilename As String
+        Get
+            Return Path.Combine(If(Folder, ""), Name & ".log")
+        End Get
+    End Property
 
     Public Sub Print(ByVal level As TraceLevel, ByVal format As String, ByVal ParamArray params() As Object)
         If String.IsNullOrEmpty(Folder) Then Return

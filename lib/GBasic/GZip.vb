@@ -1,0 +1,57 @@
+Imports System.IO.Compression
+
+''' <summary>
+''' The zip archives of the programs, through the zip library of the framework.
+''' </summary>
+Public Class GZip
+    ''' <summary>Raised for each file put in an archive; the handler may change the entry's name.</summary>
+    Public Event ZipRenameCallback(ByRef ItemName As String, ByRef iDate As Integer, ByRef iTime As Integer, ByRef lAttrib As Integer, ByRef OrigItemName As String, ByRef rc As Integer)
+
+    ''' <summary>
+    ''' Zips the files named in Files (each quoted, separated by spaces; a name may hold * and ?)
+    ''' into ZipFile, with Recurse in the sub-folders too. Relative keeps each file's path under the
+    ''' folder of its name, else its name only. Returns 0 when done, else an error number.
+    ''' </summary>
+    Public Function ZIPFiles(ByVal Tag As String, ByVal Files As String, ByVal ZipFile As String, ByVal Recurse As Boolean, ByVal Append As Boolean, ByVal Relative As Boolean, ByVal Include As String, ByVal Password As String, ByVal Factor As EZipFactor, ByVal ShowProgress As Boolean) As Short
+        Dim names As New List(Of String)
+        For Each part As String In Files.Split(""""c)
+            If part.Trim() <> "" Then names.Add(part.Trim())
+        Next
+        Try
+            Write(Tag, names, ZipFile, Recurse, Append, Relative, Include, Factor, Me)
+            Return 0
+        Catch ex As Exception
+            Return 1
+        End Try
+    End Function
+
+    Friend Sub Raise(ByRef Name As String, ByVal Original As String)
+        Dim d, t, a, rc As Integer
+        RaiseEvent ZipRenameCallback(Name, d, t, a, Original, rc)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the archive: each name is a file or a mask whose folder is the root of its entries;
+    ''' Include, when given, holds masks (separated by spaces) under that root to take instead.
+    ''' </summary>
+    Friend Shared Sub Write(ByVal Tag As String, ByVal Names As IEnumerable(Of String), ByVal ZipFile As String, ByVal Recurse As Boolean, ByVal Append As Boolean, ByVal Relative As Boolean, ByVal Include As String, ByVal Factor As EZipFactor, ByVal Zip As GZip)
+        If Not Append AndAlso File.Exists(ZipFile) Then File.Delete(ZipFile)
+        Using archive As ZipArchive = IO.Compression.ZipFile.Open(ZipFile, If(File.Exists(ZipFile), ZipArchiveMode.Update, ZipArchiveMode.Create))
+            For Each name As String In Names
+                Dim root As String = Path.GetDirectoryName(name.Replace("\", "/"))
+                Dim masks As String() = If(Include.Trim() = "", {Path.GetFileName(name)}, Include.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
+                For Each mask As String In masks
+                    Dim folder As String = Path.Combine(root, Path.GetDirectoryName(mask.Replace("\", "/")))
+                    If Not Directory.Exists(folder) Then Continue For
+                    Dim deep As Boolean = Recurse OrElse Include.Trim() <> ""
+                    For Each found As String In Directory.GetFiles(folder, Path.GetFileName(mask), If(deep, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
+                        If Path.GetFullPath(found) = Path.GetFullPath(ZipFile) Then Continue For
+                        Dim entry As String = If(Relative, found.Substring(root.Length).TrimStart("/"c), Path.GetFileName(found)).Replace("\", "/")
+                        If Zip IsNot Nothing Then Zip.Raise(entry, found.Replace("\", "/"))
+                        archive.CreateEntryFromFile(found, entry, If(Factor = EZipFactor.EZF_none, CompressionLevel.NoCompression, CompressionLevel.Optimal))
+                    Next
+                Next
+            Next
+        End Using
+    End Sub
+End Class
