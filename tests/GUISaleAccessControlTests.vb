@@ -233,9 +233,9 @@ Partial Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub AFreeTimePermissionOnTheChipIsShownInTheCardViewAsTheFreeTimeViewTakesNoIssuer()
+    Public Sub AFreeTimePermissionOfAnIssuerTheGatesDoNotKnowIsShownInTheCardView()
         Gates("SSFreeTimeSpecialOp", "SCRMClientManagement")
-        File.AppendAllLines(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), {"FreeTime=IssuerControlId=1;Label=Free time;TicketCompanyCode=1;TicketCode=DAY;TicketUsage=1"})
+        File.AppendAllLines(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT"), {"FreeTime=IssuerControlId=2;Label=Free time;TicketCompanyCode=1;TicketCode=DAY;TicketUsage=1"})
         Dim shown As String = Nothing
         OnTheSaleScreen(Sub(sale)
                             Assert.True(GGlobal.SMFreeTime.IsFreeTimeAllowed)

@@ -581,7 +581,9 @@ msgGo:
 
     End Function
     Public Function IsCompanyIDOK(ByVal CompanyID As Integer) As Boolean
-        Return False
+        ' The card is this installation's when its issuer id is the number of a company that the
+        ' access control knows.
+        Return GSDControl.GAccessControl.CurrentAccessControl IsNot Nothing AndAlso GSDControl.GAccessControl.CurrentAccessControl.KnowsCompany(CStr(CompanyID))
     End Function
 
 

@@ -142,6 +142,12 @@ Public Class GAccessControl
         Return New ValidationView(True, "")
     End Function
 
+    ''' <summary>True when the server knows the company (table AccessControlCompany).</summary>
+    Public Function KnowsCompany(ByVal CompanyCode As String) As Boolean
+        Dim rows As DataTable = Query("SELECT CompanyCode FROM AccessControlCompany WHERE CompanyCode = @p0", CompanyCode)
+        Return rows IsNot Nothing AndAlso rows.Rows.Count > 0
+    End Function
+
     ''' <summary>Opens the server's database again, after DisconnectDB.</summary>
     Public Sub ConnectDB()
         If m_DB IsNot Nothing Then Return
