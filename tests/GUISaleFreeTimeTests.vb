@@ -28,6 +28,53 @@ Partial Public Class GUISaleTests
                End Sub
     End Function
 
+    Private Const FreeTimeLines As String = "SELECT group_concat(TicketCode || ' ' || Quantity || ' ' || TicketPrice, '|') FROM SOperation WHERE TicketCode <> ''"
+
+    <Fact>
+    Public Sub ADayAddOnSellsTheCreditTheFreeTimeCardLacksForADay()
+        FreeTimeCard("", "SSFreeTimeAddOn")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Day"))
+        Assert.Equal("ADD 1 17.5", m_Root.Scalar(m_Session, FreeTimeLines))
+    End Sub
+
+    <Fact>
+    Public Sub AHalfDayAddOnOfAFreeTimeCardWhoseInsuranceIsLostSellsTheInsuranceAgainLinkedToIt()
+        FreeTimeCard("VIP=1;Account2=0", "SSFreeTimeAddOn")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Half day"))
+        Assert.Equal("ADD 1 7.5|INS 1 2.0", m_Root.Scalar(m_Session, FreeTimeLines))
+    End Sub
+
+    <Fact>
+    Public Sub ANightAddOnOfAFreeTimeCardWhoseCreditCoversTheNightSellsOnlyTheLostInsurance()
+        FreeTimeCard("VIP=1;Account2=0", "SSFreeTimeAddOn")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Night"))
+        Assert.Equal("INS 1 2.0", m_Root.Scalar(m_Session, FreeTimeLines))
+    End Sub
+
+    <Fact>
+    Public Sub AFreeTimeRepaymentGivesBackTheCreditAndTheInsuranceDaysLeft()
+        FreeTimeCard("", "SSFreeTimeRepayment")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Repayment"))
+        Assert.Equal("REP 1 -12.5|INS 3 -2.0", m_Root.Scalar(m_Session, FreeTimeLines))
+    End Sub
+
+    <Fact>
+    Public Sub AFreeTimeTransferTurnsTheInsuranceDaysLeftIntoCredit()
+        FreeTimeCard("")
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Transfer"))
+        Assert.Equal("ADD 1 6.0|INS 3 -2.0", m_Root.Scalar(m_Session, FreeTimeLines))
+    End Sub
+
+    <Fact>
+    Public Sub TheGuaranteeOfAFreeTimeCardWithNothingLeftIsGivenBackByACashierWhoMayUpdateClients()
+        FreeTimeCard("Account1=0;Account2=0", "SSFreeTimeRepayment", "SCRMCMUpdate")
+        OnTheSaleScreen(Sub(sale)
+                            GGlobal.SConfig.AllowUpdateClient = True
+                            sale.TapeProcess("ViewTicket")
+                        End Sub, Pressing("&Guarantee"))
+        Assert.Equal("GAR 1 -5.0", m_Root.Scalar(m_Session, FreeTimeLines))
+    End Sub
+
     <Fact>
     Public Sub TheConsumptionOfTheFreeTimeCardListsItsPassagesThenTheCardIsShownAgain()
         FreeTimeCard("")

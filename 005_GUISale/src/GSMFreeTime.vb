@@ -326,7 +326,7 @@ msgGo:
         Dim ticket As New GData.GTicket
         Dim basicTicketCode As New GBasic.GBString
         Dim basicTicketUsage As Short
-        Dim SkiDate As New GBasic.GBDate
+        Dim SkiDate As New GBasic.GBDate(Now)
         Dim lastOne As Boolean
 
         ' TicketCode holds code and usage in one string; they are split before the lookup.
