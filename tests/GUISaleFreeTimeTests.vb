@@ -117,6 +117,14 @@ Partial Public Class GUISaleTests
     End Function
 
     <Fact>
+    Public Sub AnExpiredFreeTimeCardSaysSoAndOffersNoAddOn()
+        FreeTimeCard("EndValidityDate=" & Date.Today.AddDays(-1).ToString("yyyy-MM-dd"), "SSFreeTimeAddOn")
+        Dim shown As New List(Of String)
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), NotingTheView(shown))
+        Assert.Equal({GGlobal.MMessage.FindMessage(GData.GDeclaration.EMessages.EMMoreInfo, GData.GDeclaration.EMoreInfoMessages.EMICardExpired) & " False"}, shown)
+    End Sub
+
+    <Fact>
     Public Sub AFreeTimeCardWhoseSkiPassHasNoContractSaysSoAndOffersNoAddOn()
         FreeTimeCard("TicketCode=WEK", "SSFreeTimeAddOn")
         Dim shown As New List(Of String)

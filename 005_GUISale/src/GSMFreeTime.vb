@@ -62,7 +62,7 @@ Friend Class GSMFreeTime
         Dim creditinsuranceStr As String
         Dim insuranceRemain As String = ""
         Dim validityDate As New GBasic.GBDate
-        Dim tmpDate As New GBasic.GBDate
+        Dim tmpDate As New GBasic.GBDate(Now)
         Dim ExpiredCard As Boolean
         Dim CardInsuranceLostBySC As Boolean
         Dim repayGuarantee As Boolean
