@@ -38,7 +38,7 @@ Partial Public Class GUISaleTests
     End Sub
 
     <Fact>
-    Public Sub AHalfDayAddOnOfAFreeTimeCardWhoseInsuranceIsLostSellsTheInsuranceAgainLinkedToIt()
+    Public Sub AHalfDayAddOnOfAFreeTimeCardWhoseInsuranceIsLostSellsTheInsuranceAgainWithIt()
         FreeTimeCard("VIP=1;Account2=0", "SSFreeTimeAddOn")
         OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Half day"))
         Assert.Equal("ADD 1 7.5|INS 1 2.0", m_Root.Scalar(m_Session, FreeTimeLines))
