@@ -62,7 +62,7 @@ Friend Class GSMFreeTime
         Dim creditinsuranceStr As String
         Dim insuranceRemain As String = ""
         Dim validityDate As New GBasic.GBDate
-        Dim tmpDate As New GBasic.GBDate
+        Dim tmpDate As New GBasic.GBDate(Now)
         Dim ExpiredCard As Boolean
         Dim CardInsuranceLostBySC As Boolean
         Dim repayGuarantee As Boolean
@@ -326,7 +326,7 @@ msgGo:
         Dim ticket As New GData.GTicket
         Dim basicTicketCode As New GBasic.GBString
         Dim basicTicketUsage As Short
-        Dim SkiDate As New GBasic.GBDate
+        Dim SkiDate As New GBasic.GBDate(Now)
         Dim lastOne As Boolean
 
         ' TicketCode holds code and usage in one string; they are split before the lookup.
@@ -581,7 +581,9 @@ msgGo:
 
     End Function
     Public Function IsCompanyIDOK(ByVal CompanyID As Integer) As Boolean
-        Return False
+        ' The card is this installation's when its issuer id is the number of a company that the
+        ' access control knows.
+        Return GSDControl.GAccessControl.CurrentAccessControl IsNot Nothing AndAlso GSDControl.GAccessControl.CurrentAccessControl.KnowsCompany(CStr(CompanyID))
     End Function
 
 
