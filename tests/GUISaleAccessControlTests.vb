@@ -110,7 +110,10 @@ Partial Public Class GUISaleTests
                                 Assert.True(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "IN", "CARD.TXT")))
                                 sale.mnuRecycleSupport.PerformClick()
                             End Sub, Choosing("Recycle permissions", "Day pass"), TheKeycards, Noting(messages),
-                            Sub(list) DirectCast(list, frmGetSupport).cmdAction.PerformClick(), Noting(messages), CloseBox)
+                            Sub(list)
+                                DirectCast(list, frmGetSupport).lstSupports.SelectedIndex = 0
+                                DirectCast(list, frmGetSupport).cmdAction.PerformClick()
+                            End Sub, Noting(messages), CloseBox, CloseBox, CloseBox) ' a message more fails the test rather than leave the list open
         Finally
             task.Kill()
         End Try
