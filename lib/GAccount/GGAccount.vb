@@ -17,7 +17,11 @@ End Class
 ''' per sale operation (table SaleOperation).
 ''' </summary>
 Public Class GGAccount
-    Private DB As GMDB
+    Inherits GDsnEngine
+
+    Public Sub New()
+        MyBase.New("GAccount")
+    End Sub
 
     ''' <summary>The last error of the engine.</summary>
     Public ReadOnly Property [Error] As New GError()

@@ -28,7 +28,11 @@ End Class
 ''' the last argument of AddNewInvoice and CalculateInvoice, Nothing from the plug-ins, is not used.
 ''' </summary>
 Public Class GGInvoicing
-    Private DB As GMDB
+    Inherits GDsnEngine
+
+    Public Sub New()
+        MyBase.New("GInvoicing")
+    End Sub
     Private DataDB As GMDB
 
     ''' <summary>The last error of the engine.</summary>

@@ -1,9 +1,16 @@
-Imports GBasic
+''' <summary>
+''' An engine whose database is named by a DSN (the accounting and invoicing engines): what the
+''' admin component calls of it, its connection, DSN and SQL Server database.
+''' </summary>
+Public MustInherit Class GDsnEngine
+    Protected DB As GMDB
 
-''' <summary>What the admin component calls of the engine: its connection, DSN and SQL Server database.</summary>
-Partial Public Class GGInvoicing
     ''' <summary>The name of the engine's DSN.</summary>
-    Public ReadOnly Property DSN As String = "GInvoicing"
+    Public ReadOnly Property DSN As String
+
+    Protected Sub New(ByVal DSN As String)
+        Me.DSN = DSN
+    End Sub
 
     ''' <summary>The engine its DSN is kept for (Access unless it is kept as a SQL Server one).</summary>
     Public ReadOnly Property BaseType As EDBDriverType
@@ -36,11 +43,11 @@ Partial Public Class GGInvoicing
         Return DSN & CompanyCode
     End Function
 
-    ''' <summary>Writes the engine of the database, and its name, into GPath\INI\GInvoicing.ini [Database].</summary>
+    ''' <summary>Writes the engine of the database, and its name, into GPath\INI\&lt;DSN&gt;.ini [Database].</summary>
     Public Function WriteDriverTypeInConfig(ByVal DriverType As EDBDriverType, ByVal DatabaseName As String) As Boolean
         Dim gb As GGBasic = New GBGlobal().GB
         Dim config As New GConfig()
-        config.Init(gb.ConcatDirectoryFile(gb.GPath, "INI\GInvoicing.ini"))
+        config.Init(gb.ConcatDirectoryFile(gb.GPath, "INI\" & DSN & ".ini"))
         Return config.WriteString("Database", "DriverType", If(DriverType = EDBDriverType.GDBDRIVER_SQLServer, "SQL", "ACCESS")) AndAlso config.WriteString("Database", DSN, DatabaseName)
     End Function
 End Class
