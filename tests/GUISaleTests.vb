@@ -29,8 +29,8 @@ Public Class GUISaleTests
     End Function
 
     Private Shared ReadOnly CloseBox As Action(Of Form) = Sub(box) box.Close()
-    Private Shared ReadOnly AnswerNo As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick()
-    Private Shared ReadOnly AnswerYes As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Yes").PerformClick()
+    Friend Shared ReadOnly AnswerNo As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "No").PerformClick()
+    Friend Shared ReadOnly AnswerYes As Action(Of Form) = Sub(box) box.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Yes").PerformClick()
 
     ''' <summary>
     ''' Signs in through frmConnect as a cashier types it. A message box that follows is closed and a
@@ -136,7 +136,7 @@ Public Class GUISaleTests
     End Function
 
     ''' <summary>The text of Mono's message box.</summary>
-    Private Shared Function MessageBoxText(ByVal box As Form) As String
+    Friend Shared Function MessageBoxText(ByVal box As Form) As String
         Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
     End Function
 

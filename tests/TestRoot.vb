@@ -18,7 +18,8 @@ Public Class TestRoot
             Dim target As String = IO.Path.Combine(Path, source.Substring(DataFolder.Length + 1))
             Directory.CreateDirectory(IO.Path.GetDirectoryName(target))
             If source.EndsWith(".sql") Then
-                Using connection As New SqliteConnection("Data Source=" & IO.Path.ChangeExtension(target, ".MDB"))
+                ' As the start names them: the admin component opens its database as Admin\GAdmin.mdb.
+                Using connection As New SqliteConnection("Data Source=" & IO.Path.ChangeExtension(target, If(target.Contains("/Admin/"), ".mdb", ".MDB")))
                     connection.Open()
                     Using command As New SqliteCommand(File.ReadAllText(source), connection)
                         command.ExecuteNonQuery()

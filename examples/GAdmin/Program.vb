@@ -52,10 +52,11 @@ Module Program
                 season.path.Value = a(4)
                 season.Status.Value = 1
                 ok = If(args(0) = "create", season.Create(Not a.Contains("nodata")), season.CreateFrom(model))
-            Case "update" ' update <code> <label> <start> <end>
+            Case "update" ' update <code> <label> <start> <end> [path]
                 ok = season.Find(New GBString(a(0)))
                 If ok Then
                     Fill(season, a)
+                    If a.Length > 4 Then season.path.Value = a(4)
                     ok = season.Update()
                 End If
             Case "close" ' close [cleanall]: closes the current season
@@ -65,8 +66,12 @@ Module Program
                     If(args(0) = "setcurrent", season.SetCurrent(), If(args(0) = "activate", season.Activate(), season.IsAllDisconnected()))
             Case "delete" ' delete <code> [data]
                 ok = season.Find(New GBString(a(0))) AndAlso season.Delete(a.Contains("data"))
-            Case "move" ' move <code> <folder>
+            Case "move" ' move <code> <folder>: the season's data, then its path
                 ok = season.Find(New GBString(a(0))) AndAlso season.MoveTo(a(1))
+                If ok Then
+                    season.path.Value = a(1)
+                    ok = season.Update()
+                End If
             Case "target" ' target <folder> [move]
                 ok = GADM.ChangeTarget(a(0), a.Contains("move"))
             Case "sharedtarget" ' sharedtarget <folder>

@@ -16,7 +16,7 @@ Public Class GConfig
     Public Property bUseOpenFile As Boolean
 
     Public Sub Init(ByVal FileName As String)
-        m_FileName = FileName
+        m_FileName = SqlEngine.OnDisk(FileName)
     End Sub
 
     ''' <summary>The file's lines; none when it is missing.</summary>

@@ -50,8 +50,10 @@ Partial Public Class GGBasic
     ''' <summary>Copies the files of Source that match Pattern into Destination, with Recurse its sub-folders too.</summary>
     Public Function CopyAllDirectory(ByVal Source As String, ByVal Destination As String, Optional ByVal Pattern As String = "*.*", Optional ByVal Recurse As Boolean = True) As Boolean
         Try
+            Source = SqlEngine.OnDisk(Source)
+            Destination = SqlEngine.OnDisk(Destination)
             Directory.CreateDirectory(Destination)
-            For Each found As String In Directory.GetFiles(Source, If(Pattern = "*.*", "*", Pattern))
+            For Each found As String In SqlEngine.GetFiles(Source, Pattern)
                 File.Copy(found, Path.Combine(Destination, Path.GetFileName(found)), True)
             Next
             If Recurse Then

@@ -89,7 +89,7 @@ Partial Public Class GGBasic
 
     Public Function MakeDirectory(ByVal Folder As String) As Boolean
         Try
-            Directory.CreateDirectory(Folder)
+            Directory.CreateDirectory(SqlEngine.OnDisk(Folder))
             Return True
         Catch ex As Exception
             [Error].InitWithString(ex.Message, EErrorLevel.EError, "GGBasic", "MakeDirectory", Folder, "", 0, "")
@@ -106,7 +106,7 @@ Partial Public Class GGBasic
 
     Public Function CopyFile(ByVal Source As String, ByVal Destination As String, Optional ByVal Overwrite As Boolean = False) As Boolean
         Try
-            File.Copy(Source, Destination, Overwrite)
+            File.Copy(SqlEngine.OnDisk(Source), SqlEngine.OnDisk(Destination), Overwrite)
             Return True
         Catch ex As Exception
             [Error].InitWithString(ex.Message, EErrorLevel.EError, "GGBasic", "CopyFile", Source, "", 0, "")
@@ -135,7 +135,7 @@ Partial Public Class GGBasic
             Next
         End If
         Try
-            For Each fileName As String In Directory.GetFiles(Folder, If(Pattern = "*.*", "*", Pattern))
+            For Each fileName As String In SqlEngine.GetFiles(Folder, Pattern)
                 If Not kept.Contains(Path.GetFileName(fileName).ToUpperInvariant()) Then File.Delete(fileName)
             Next
             Return True

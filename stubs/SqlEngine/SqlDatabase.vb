@@ -15,6 +15,7 @@ Public Class SqlDatabase
 
     ''' <summary>Opens the database file; it must exist.</summary>
     Public Sub New(ByVal FileName As String)
+        FileName = OnDisk(FileName)
         If Not IO.File.Exists(FileName) Then Throw New IO.FileNotFoundException("Database not found", FileName)
         m_Connection = New SqliteConnection("Data Source=" & FileName)
         m_Connection.Open()
@@ -37,7 +38,7 @@ Public Class SqlDatabase
         Dim translated As String = SqlDialect.Translate(Sql, files)
         Dim attached As Integer = 0
         Try
-            For Each file As String In files
+            For Each file As String In files.Select(AddressOf OnDisk)
                 If Not IO.File.Exists(file) Then Throw New IO.FileNotFoundException("Database not found", file)
                 Using command As SqliteCommand = MakeCommand("ATTACH DATABASE @p0 AS " & SqlDialect.ExternalPrefix & attached, {IO.Path.GetFullPath(file)})
                     command.ExecuteNonQuery()
