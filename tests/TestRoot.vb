@@ -18,8 +18,9 @@ Public Class TestRoot
             Dim target As String = IO.Path.Combine(Path, source.Substring(DataFolder.Length + 1))
             Directory.CreateDirectory(IO.Path.GetDirectoryName(target))
             If source.EndsWith(".sql") Then
-                ' As the start names them: the admin component opens its database as Admin\GAdmin.mdb.
-                Using connection As New SqliteConnection("Data Source=" & IO.Path.ChangeExtension(target, If(target.Contains("/Admin/"), ".mdb", ".MDB")))
+                ' As the start names them: the admin component opens its database as Admin\GAdmin.mdb and
+                ' looks for its control database (ModelLocalDB) as *.mdb.
+                Using connection As New SqliteConnection("Data Source=" & IO.Path.ChangeExtension(target, If(target.Contains("/Admin/") OrElse target.Contains("/ModelLocalDB/"), ".mdb", ".MDB")))
                     connection.Open()
                     Using command As New SqliteCommand(File.ReadAllText(source), connection)
                         command.ExecuteNonQuery()

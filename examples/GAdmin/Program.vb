@@ -16,6 +16,12 @@ Module Program
         Dim a As String() = args.Skip(1).ToArray()
         Dim season As New GSeason()
         Dim ok As Boolean
+        If args.Length > 0 AndAlso args(0).StartsWith("control") Then
+            ' The host's part of the control jobs: the control database, and the accounts (central)
+            ' or the transmissions (other desks) that the states are checked against.
+            If Not GADM.ControlSale.ConnectGControlSale() Then Return Fail(GADM.Error)
+            If GADM.IsCentral Then GADM.InitGA(company) Else GADM.InitGT()
+        End If
         Select Case If(args.Length = 0, "init", args(0))
             Case "init"
                 Console.WriteLine("Administrator {0}, central {1}", GADM.ADMConfig.Administrator.Value, GADM.IsCentral)
@@ -79,6 +85,24 @@ Module Program
             Case "period" ' the active season's period into the data's Config
                 GADM.UpdateActiveSeasonPeriod()
                 ok = True
+            Case "checkstate" ' checkstate <file>: the cash-state file gets what its session holds
+                Dim file As New GConfig()
+                file.Init(a(0))
+                ok = GADM.CheckSCashState(company, file)
+            Case "control", "controlreset", "controlshared", "controlreceived" ' <desk>: the control list built, refreshed from the shared sale database, or the other desks' rows checked again
+                Dim desk As New GBString(a(0))
+                ok = If(args(0) = "controlshared", GADM.ControlSale.UpdateWithSharedDb(company, desk), If(args(0) = "controlreceived", GADM.ControlSale.UpdateReceivedCashStates(company, desk),
+                    GADM.ControlSale.InitControlSale(company, desk, args(0) = "controlreset"))) AndAlso ListControl(GADM)
+            Case "controlsend" ' controlsend <desk>: the control list to the drive, as <company>-<desk>.ZIP
+                ok = GADM.ControlSale.SendControlSale(company, New GBString(a(0)))
+            Case "controlreceive" ' the control lists of the drive into this one
+                ok = GADM.ControlSale.ReceiveControlSale(company) AndAlso ListControl(GADM)
+            Case "controldelete" ' controldelete <internal ref>: the row, and the till's control row of its session
+                Dim row As GCCashState = Nothing
+                ok = ListControl(GADM, a(0), row) AndAlso row IsNot Nothing AndAlso GADM.ControlSale.DeleteCCashState(company, row)
+            Case "deskhere" ' deskhere <desk>: whether the desk's accounting data comes to this desk
+                Console.WriteLine("Transmitted here {0}, auxiliary central {1}", GADM.ControlSale.IsCashDeskTranmittedHere(company, New GBString(a(0))), GADM.ControlSale.IsCentralAux)
+                ok = True
             Case Else
                 Console.Error.WriteLine("unknown job " & args(0))
                 Return 2
@@ -95,6 +119,30 @@ Module Program
         season.StartDate.Value = Date.Parse(a(2), Globalization.CultureInfo.InvariantCulture)
         season.EndDate.Value = Date.Parse(a(3), Globalization.CultureInfo.InvariantCulture)
     End Sub
+
+    ''' <summary>Lists the control rows, each with the file of its session; Found gets the row of InternalRef.</summary>
+    Private Function ListControl(ByVal GADM As GGAdmin, Optional ByVal InternalRef As String = "", Optional ByRef Found As GCCashState = Nothing) As Boolean
+        Dim rs As DAO.Recordset = Nothing, n As Integer
+        If Not GADM.ControlSale.ExecuteQueryWithResult("SELECT * FROM CCashState ORDER BY CashDeskCode, InternalRef", rs, n) Then Return False
+        While Not rs.EOF
+            Dim row As New GCCashState()
+            row.CompanyCode.SQLToVB(rs.Fields("CompanyCode").Value)
+            row.InternalRef.SQLToVB(rs.Fields("InternalRef").Value)
+            row.UserCode.SQLToVB(rs.Fields("UserCode").Value)
+            row.CashDeskModelCode.SQLToVB(rs.Fields("CashDeskModelCode").Value)
+            row.CashDeskCode.SQLToVB(rs.Fields("CashDeskCode").Value)
+            row.PositionNumber = rs.Fields("PositionNumber").Value
+            row.AccountingDate = rs.Fields("AccountingDate").Value
+            row.Status = rs.Fields("Status").Value
+            row.ControlState = rs.Fields("ControlState").Value
+            Console.WriteLine("{0} {1}-{2}-{3}-{4} position {5} {6:yyyy-MM-dd} status {7} {8} turnover {9} {10}", row.InternalRef.Value, row.CompanyCode.Value, row.UserCode.Value, row.CashDeskModelCode.Value,
+                              row.CashDeskCode.Value, row.PositionNumber, row.AccountingDate, CInt(row.Status), row.ControlState, rs.Fields("TurnOver").Value, row.GetFileName())
+            If row.InternalRef.Value = InternalRef Then Found = row
+            rs.MoveNext()
+        End While
+        rs.Close()
+        Return True
+    End Function
 
     Private Function Fail(ByVal [Error] As GError) As Integer
         Console.Error.WriteLine(If([Error] Is Nothing, "failed", [Error].ToString()))

@@ -10,13 +10,13 @@ Partial Public Class GGBasic
     End Property
 
     ''' <summary>
-    ''' The exchange drive (a removable disk on Windows): GBasic.ini [Station] Drive, else the
-    ''' folder GLocalPath\DRIVE; it ends with a backslash.
+    ''' The exchange drive (a removable disk on Windows): the station's GBasic.INI [Station] Drive,
+    ''' else the folder GLocalPath\DRIVE; it ends with a backslash.
     ''' </summary>
     Public ReadOnly Property Drive As String
         Get
             Dim folder As String = ""
-            Config.ReadString("Station", "Drive", ConcatDirectoryFile(GLocalPath, "DRIVE"), folder, False)
+            StationConfig.ReadString("Station", "Drive", ConcatDirectoryFile(GLocalPath, "DRIVE"), folder, False)
             Return If(folder.EndsWith("\"), folder, folder & "\")
         End Get
     End Property
@@ -112,9 +112,13 @@ Partial Public Class GGBasic
         End Try
     End Function
 
-    ''' <summary>Unzips the entries of ZipFile that match Mask into Destination, over the files there.</summary>
-    Public Function UnZIPFiles(ByVal ZipFile As String, ByVal Destination As String, ByVal Mask As String, ByVal Tag As String) As Boolean
+    ''' <summary>
+    ''' Unzips the entries of ZipFile that match Mask into Destination, over the files there; Tag
+    ''' gets the tag that the archive was written with.
+    ''' </summary>
+    Public Function UnZIPFiles(ByVal ZipFile As String, ByVal Destination As String, ByVal Mask As String, ByRef Tag As String) As Boolean
         Try
+            Tag = GZip.GetTag(ZipFile)
             Using archive As ZipArchive = IO.Compression.ZipFile.OpenRead(ZipFile)
                 For Each entry As ZipArchiveEntry In archive.Entries
                     If entry.Name = "" OrElse Not (entry.Name Like Mask.Replace("*.*", "*")) Then Continue For

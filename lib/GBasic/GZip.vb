@@ -53,5 +53,35 @@ Public Class GZip
                 Next
             Next
         End Using
+        If Tag <> "" Then SetTag(ZipFile, Tag)
     End Sub
+
+    ''' <summary>Where the end record of an archive starts (its last 22 bytes, then its comment).</summary>
+    Private Shared Function EndRecord(ByVal Bytes As Byte()) As Integer
+        For i As Integer = Bytes.Length - 22 To Math.Max(0, Bytes.Length - 22 - 65535) Step -1
+            If Bytes(i) = &H50 AndAlso Bytes(i + 1) = &H4B AndAlso Bytes(i + 2) = 5 AndAlso Bytes(i + 3) = 6 Then Return i
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>The archive keeps the tag of the program that wrote it as its comment.</summary>
+    Private Shared Sub SetTag(ByVal ZipFile As String, ByVal Tag As String)
+        Dim bytes As Byte() = File.ReadAllBytes(ZipFile)
+        Dim start As Integer = EndRecord(bytes)
+        Dim comment As Byte() = Text.Encoding.Default.GetBytes(Tag)
+        Dim tagged(start + 22 + comment.Length - 1) As Byte
+        Array.Copy(bytes, tagged, start + 20)
+        tagged(start + 20) = CByte(comment.Length And &HFF)
+        tagged(start + 21) = CByte(comment.Length >> 8)
+        comment.CopyTo(tagged, start + 22)
+        File.WriteAllBytes(ZipFile, tagged)
+    End Sub
+
+    ''' <summary>The tag that an archive was written with ("" when none).</summary>
+    Friend Shared Function GetTag(ByVal ZipFile As String) As String
+        Dim bytes As Byte() = File.ReadAllBytes(ZipFile)
+        Dim start As Integer = EndRecord(bytes)
+        If start < 0 Then Return ""
+        Return Text.Encoding.Default.GetString(bytes, start + 22, Math.Min(bytes(start + 20) Or (CInt(bytes(start + 21)) << 8), bytes.Length - start - 22))
+    End Function
 End Class

@@ -696,10 +696,13 @@ Partial Public Class GGSale
 
     ' ---- Shared sale database ----
 
-    ''' <summary>The sessions of a cash desk that the shared sale database holds.</summary>
+    ''' <summary>
+    ''' The sessions of the other cash desks of a company (all but CashDeskCode, the one whose own
+    ''' till keeps its sessions) that the shared sale database holds.
+    ''' </summary>
     Public Function FindCashStatesInSharedDb(ByVal CompanyCode As String, ByVal CashDeskCode As String) As List(Of GSCashState)
         Dim result As New List(Of GSCashState)
-        Dim rows As DataTable = QueryShared("GGSale", "FindCashStatesInSharedDb", "SELECT * FROM SCashState WHERE CompanyCode = @p0 AND CashDeskCode = @p1 ORDER BY InternalRef", CompanyCode, CashDeskCode)
+        Dim rows As DataTable = QueryShared("GGSale", "FindCashStatesInSharedDb", "SELECT * FROM SCashState WHERE CompanyCode = @p0 AND CashDeskCode <> @p1 ORDER BY InternalRef", CompanyCode, CashDeskCode)
         If rows Is Nothing Then Return result
         For Each row As DataRow In rows.Rows
             Dim state As New GSCashState()

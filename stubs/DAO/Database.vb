@@ -38,19 +38,29 @@ Public Class Database
         End Get
     End Property
 
-    ''' <summary>Starts a transaction: the changes that follow are kept by CommitTrans, undone by Rollback.</summary>
+    ''' <summary>How many transactions are open: they nest, as DAO's do.</summary>
+    Private m_Depth As Integer
+
+    ''' <summary>
+    ''' Starts a transaction: the changes that follow are kept by CommitTrans, undone by Rollback.
+    ''' One started inside another is kept or undone within it; the outermost decides.
+    ''' </summary>
     Public Sub BeginTrans()
-        m_Database.Execute("BEGIN TRANSACTION")
+        m_Depth += 1
+        m_Database.Execute("SAVEPOINT T" & m_Depth)
     End Sub
 
     ''' <summary>Keeps the changes made since BeginTrans.</summary>
     Public Sub CommitTrans()
-        m_Database.Execute("COMMIT TRANSACTION")
+        m_Database.Execute("RELEASE SAVEPOINT T" & m_Depth)
+        m_Depth -= 1
     End Sub
 
     ''' <summary>Undoes the changes made since BeginTrans.</summary>
     Public Sub Rollback()
-        m_Database.Execute("ROLLBACK TRANSACTION")
+        m_Database.Execute("ROLLBACK TO SAVEPOINT T" & m_Depth)
+        m_Database.Execute("RELEASE SAVEPOINT T" & m_Depth)
+        m_Depth -= 1
     End Sub
 
     ''' <summary>Closes the database file.</summary>
