@@ -58,3 +58,34 @@ CREATE TABLE CCFollowUp (
     IType INTEGER,
     LastInvoiceDate DATETIME
 );
+
+-- The settings that a reset of the sales data keeps (the admin component copies them, whole rows,
+-- into a new database made from the model): the adjustment accounts, the settings of the groups
+-- of customers, the rules of the payment dates and their starts, and the letters.
+CREATE TABLE AdjAccount (
+    CompanyCode TEXT,
+    Code TEXT,
+    Label TEXT,
+    Account TEXT
+);
+CREATE TABLE GroupConfig (
+    CompanyCode TEXT,
+    Group_Type TEXT,
+    Group_Code TEXT,
+    IType INTEGER
+);
+CREATE TABLE PaymentDateCalculation (
+    CompanyCode TEXT,
+    Code TEXT,
+    Days INTEGER
+);
+CREATE TABLE StartPaymentDateCalculation (
+    CompanyCode TEXT,
+    Code TEXT,
+    Label TEXT
+);
+CREATE TABLE LetterConfig (
+    CompanyCode TEXT,
+    Code TEXT,
+    Text TEXT
+);

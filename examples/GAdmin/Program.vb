@@ -79,6 +79,21 @@ Module Program
             Case "period" ' the active season's period into the data's Config
                 GADM.UpdateActiveSeasonPeriod()
                 ok = True
+            Case "resetsale", "initsale" ' the sales data of this desk (a central desk: of the company) | this desk again from the models
+                Accounts(GADM, company)
+                ok = If(args(0) = "resetsale", New GMReset().ResetSale(company.Value, GADM.CashDesk.Code.Value), New GMReset().InitSale(company.Value, GADM.CashDesk.Code.Value))
+            Case "resetrentals"
+                ok = New GMReset().ResetRentals()
+            Case "resetclients" ' resetclients [sales]: every client, or only what they bought
+                ok = If(a.Contains("sales"), New GMReset().ResetSalesClients(), New GMReset().ResetAllClients())
+            Case "compact"
+                Accounts(GADM, company)
+                ok = New GMCompactDB().Compact(company.Value)
+            Case "unlockaccount"
+                Accounts(GADM, company)
+                ok = GADM.UnLockAccount()
+            Case "unlockcash" ' unlockcash <yyyy-mm-dd>: the cash states of the day
+                ok = GADM.UnLockCashState(company, New GBDate(Date.Parse(a(0), Globalization.CultureInfo.InvariantCulture)))
             Case Else
                 Console.Error.WriteLine("unknown job " & args(0))
                 Return 2
@@ -88,6 +103,13 @@ Module Program
         Console.WriteLine("OK")
         Return 0
     End Function
+
+    ''' <summary>The host's part before a job on the accounting, invoicing or transmission data.</summary>
+    Private Sub Accounts(ByVal GADM As GGAdmin, ByVal company As GBString)
+        GADM.InitGA(company)
+        GADM.InitGI(company)
+        GADM.InitGT()
+    End Sub
 
     Private Sub Fill(ByVal season As GSeason, ByVal a As String())
         season.Code.Value = a(0)

@@ -84,6 +84,7 @@ Partial Public Class GGBasic
 
     ''' <summary>Compacts a database file (through DAO); False, with Error set, when it can't.</summary>
     Public Function CompactDatabase(ByVal FileName As String, Optional ByVal ShowError As Boolean = False) As Boolean
+        FileName = SqlEngine.OnDisk(FileName)
         Dim work As String = FileName & ".compact"
         Try
             If File.Exists(work) Then File.Delete(work)

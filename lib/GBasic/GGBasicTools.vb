@@ -116,6 +116,7 @@ Partial Public Class GGBasic
 
     ''' <summary>Deletes a folder and all it holds.</summary>
     Public Function DeleteAllDirectory(ByVal Folder As String) As Boolean
+        Folder = SqlEngine.OnDisk(Folder)
         Try
             If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
             Return True
@@ -127,6 +128,7 @@ Partial Public Class GGBasic
 
     ''' <summary>Deletes the files of a folder that match the pattern, but those named in ExceptFiles.</summary>
     Public Function DeleteFilesInDirectory(ByVal Folder As String, Optional ByVal Pattern As String = "*.*", Optional ByVal ExceptFiles As Collection = Nothing) As Boolean
+        Folder = SqlEngine.OnDisk(Folder)
         If Not Directory.Exists(Folder) Then Return True
         Dim kept As New List(Of String)
         If ExceptFiles IsNot Nothing Then
