@@ -7,7 +7,6 @@ Imports GAdmin
 ''' transmissions (other desks) that the states are checked against.
 ''' </summary>
 Partial Public Class GAdminTests
-    Private ReadOnly m_Company As New GBString("1")
     Private ReadOnly m_C1 As New GBString("C1")
 
     ''' <summary>
