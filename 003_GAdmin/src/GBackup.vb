@@ -433,7 +433,7 @@ Public Class GBackup
 
         Public Overrides Function Archive(ByVal companyCode As String, ByVal season As GSeason, ByVal path As String) As TaskResultEnum
             Dim singlefiles As New List(Of String)
-            For Each dbFile As String In Directory.GetFiles(season.GetDataPath() & "\DB", "*.mdb")
+            For Each dbFile As String In SqlEngine.GetFiles(season.GetDataPath() & "\DB", "*.mdb")
                 ' Each file is listed under the data path by name only, not under DB or INI.
                 ' Recursion is switched on in the zip call below.
                 singlefiles.Add(season.GetDataPath() & "\" & New FileInfo(dbFile).Name)

@@ -79,6 +79,32 @@ Module Program
             Case "period" ' the active season's period into the data's Config
                 GADM.UpdateActiveSeasonPeriod()
                 ok = True
+            Case "backup", "restore" ' backup <folder> <content>[,<content>...] [<season>] | restore <backup folder> <content>... [<season>]
+                ' The host's part first: the engines of accounting, invoicing and transmission that
+                ' the jobs close and open again (a station without a transmission database has none).
+                GADM.InitGT()
+                Dim co As New GData.GCompany()
+                ok = GADM.InitGA(company) AndAlso GADM.InitGI(company) AndAlso GD.FindCompany(company, co) AndAlso
+                    If(a.Length > 2, season.Find(New GBString(a(2))), season.FindActive())
+                Dim backup As New GBackup(If(args(0) = "backup", a(0) & "\" & GBackup.GetNewFileName(), a(0)))
+                Dim contents As EBackupContent = CType([Enum].Parse(GetType(EBackupContent), a(1), True), EBackupContent)
+                ' Only what the licence allows is offered: any backup's contents, or those of this backup.
+                Dim offered As EBackupContent = If(args(0) = "backup", GBackup.GetAllowedContent(co), backup.GetBackupContent(co))
+                If ok AndAlso (contents And Not offered) <> 0 Then
+                    Console.Error.WriteLine("Not offered: " & Labels(contents And Not offered))
+                    Return 1
+                End If
+                ok = ok AndAlso If(args(0) = "backup", backup.Archive(company.Value, season, contents), backup.Restore(company.Value, season, contents))
+                If ok Then Console.WriteLine("Backup {0}: {1}", backup, Labels(backup.GetBackupContent(co)))
+            Case "backups" ' backups <folder> [<season>]: newest first, each with its content; what the licence allows
+                Dim co As New GData.GCompany()
+                ok = GD.FindCompany(company, co)
+                If ok Then
+                    Console.WriteLine("Allowed: {0}", Labels(GBackup.GetAllowedContent(co)))
+                    For Each backup As GBackup In GBackup.GetBackups(a(0), If(a.Length > 1, a(1), ""))
+                        Console.WriteLine("{0}: {1}", backup, Labels(backup.GetBackupContent(co)))
+                    Next
+                End If
             Case Else
                 Console.Error.WriteLine("unknown job " & args(0))
                 Return 2
@@ -95,6 +121,10 @@ Module Program
         season.StartDate.Value = Date.Parse(a(2), Globalization.CultureInfo.InvariantCulture)
         season.EndDate.Value = Date.Parse(a(3), Globalization.CultureInfo.InvariantCulture)
     End Sub
+
+    Private Function Labels(ByVal contents As EBackupContent) As String
+        Return String.Join(", ", [Enum].GetValues(GetType(EBackupContent)).Cast(Of EBackupContent)().Where(Function(c) (contents And c) = c).Select(AddressOf GBackup.GetContentLabel))
+    End Function
 
     Private Function Fail(ByVal [Error] As GError) As Integer
         Console.Error.WriteLine(If([Error] Is Nothing, "failed", [Error].ToString()))

@@ -32,24 +32,34 @@ Public Class GZip
 
     ''' <summary>
     ''' Writes the archive: each name is a file or a mask whose folder is the root of its entries;
-    ''' Include, when given, holds masks (separated by spaces) under that root to take instead.
+    ''' Include, when given, holds masks (separated by spaces) under the root of the first name whose
+    ''' files, with their sub-folders, are taken too. Names match whatever their case, as on Windows.
     ''' </summary>
     Friend Shared Sub Write(ByVal Tag As String, ByVal Names As IEnumerable(Of String), ByVal ZipFile As String, ByVal Recurse As Boolean, ByVal Append As Boolean, ByVal Relative As Boolean, ByVal Include As String, ByVal Factor As EZipFactor, ByVal Zip As GZip)
+        ZipFile = SqlEngine.OnDisk(ZipFile)
         If Not Append AndAlso File.Exists(ZipFile) Then File.Delete(ZipFile)
+        ' Each source: its root, its mask under the root and whether its sub-folders are searched.
+        Dim sources As New List(Of Tuple(Of String, String, Boolean))
+        For Each name As String In Names
+            sources.Add(Tuple.Create(Path.GetDirectoryName(name.Replace("\", "/")), Path.GetFileName(name.Replace("\", "/")), Recurse))
+        Next
+        If sources.Count > 0 Then
+            For Each mask As String In Include.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+                sources.Add(Tuple.Create(sources(0).Item1, mask.Replace("\", "/"), True))
+            Next
+        End If
+        Dim taken As New HashSet(Of String)
         Using archive As ZipArchive = IO.Compression.ZipFile.Open(ZipFile, If(File.Exists(ZipFile), ZipArchiveMode.Update, ZipArchiveMode.Create))
-            For Each name As String In Names
-                Dim root As String = Path.GetDirectoryName(name.Replace("\", "/"))
-                Dim masks As String() = If(Include.Trim() = "", {Path.GetFileName(name)}, Include.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
-                For Each mask As String In masks
-                    Dim folder As String = Path.Combine(root, Path.GetDirectoryName(mask.Replace("\", "/")))
-                    If Not Directory.Exists(folder) Then Continue For
-                    Dim deep As Boolean = Recurse OrElse Include.Trim() <> ""
-                    For Each found As String In Directory.GetFiles(folder, Path.GetFileName(mask), If(deep, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
-                        If Path.GetFullPath(found) = Path.GetFullPath(ZipFile) Then Continue For
-                        Dim entry As String = If(Relative, found.Substring(root.Length).TrimStart("/"c), Path.GetFileName(found)).Replace("\", "/")
-                        If Zip IsNot Nothing Then Zip.Raise(entry, found.Replace("\", "/"))
-                        archive.CreateEntryFromFile(found, entry, If(Factor = EZipFactor.EZF_none, CompressionLevel.NoCompression, CompressionLevel.Optimal))
-                    Next
+            For Each source As Tuple(Of String, String, Boolean) In sources
+                Dim root As String = SqlEngine.OnDisk(source.Item1)
+                Dim folder As String = SqlEngine.OnDisk(Path.Combine(root, Path.GetDirectoryName(source.Item2)))
+                If Not Directory.Exists(folder) Then Continue For
+                Dim pattern As String = Path.GetFileName(source.Item2).Replace("*.*", "*").ToUpperInvariant()
+                For Each found As String In Directory.GetFiles(folder, "*", If(source.Item3, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
+                    If Not Path.GetFileName(found).ToUpperInvariant() Like pattern OrElse Path.GetFullPath(found) = Path.GetFullPath(ZipFile) OrElse Not taken.Add(Path.GetFullPath(found)) Then Continue For
+                    Dim entry As String = If(Relative, found.Substring(root.Length).TrimStart("/"c), Path.GetFileName(found)).Replace("\", "/")
+                    If Zip IsNot Nothing Then Zip.Raise(entry, found.Replace("\", "/"))
+                    archive.CreateEntryFromFile(found, entry, If(Factor = EZipFactor.EZF_none, CompressionLevel.NoCompression, CompressionLevel.Optimal))
                 Next
             Next
         End Using
