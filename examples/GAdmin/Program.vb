@@ -79,6 +79,27 @@ Module Program
             Case "period" ' the active season's period into the data's Config
                 GADM.UpdateActiveSeasonPeriod()
                 ok = True
+            Case "dbconfig" ' dbconfig account|invoicing|client|dta [askparam]: the settings of the component's database
+                Dim component As IDatabaseConfigurator = GDta.GGDta.GetDatabaseConfigurator()
+                If a(0) = "client" Then component = New GDsnDatabaseConfigurator(New GGCLient.GGCGlobal().GGC.DSN, True)
+                If a(0) = "account" AndAlso GADM.InitGA(company) Then component = New GAccount.GAGlobal().GA
+                If a(0) = "invoicing" AndAlso GADM.InitGI(company) Then component = New GInvoicing.GIGlobal().GI
+                Dim backup As New GBString()
+                ' Any descriptor locks the fields on a desk that has a site profile.
+                GADM.ShowDBConfig(GData.GDeclaration.EDatabaseDescriptor.TransactionAccount, company, component, If(a.Contains("askparam"), GAdmin.GDeclaration.EDBCreateMode.EDBCAskParam, GAdmin.GDeclaration.EDBCreateMode.EDBCCreate), True, a(0), backup)
+                Dim dsn As GDsn = component.GetDSN(company.Value)
+                If dsn IsNot Nothing Then Console.WriteLine("DSN {0}: {1}", dsn.Name, dsn.FileName)
+                If backup.Value <> "" Then Console.WriteLine("Backup location {0}", backup.Value)
+                ok = True
+            Case "dbcreate" ' the creation of a SQL Server database from a script
+                GADM.ShowDBCreate()
+                ok = True
+            Case "dbtransfert" ' the copy of an Access database's tables into a SQL Server database
+                GADM.ShowDBTransfert()
+                ok = True
+            Case "encryption" ' the file encryption tool
+                GADM.ShowToolsEncryption()
+                ok = True
             Case Else
                 Console.Error.WriteLine("unknown job " & args(0))
                 Return 2

@@ -54,9 +54,12 @@ Public Class GBasicFile
         Return IO.Path.GetDirectoryName(Path.Replace("\", "/"))
     End Function
 
-    ''' <summary>Gives the file another name in its folder.</summary>
+    ''' <summary>Gives the file another name in its folder; Path still names the old one (free now).</summary>
     Public Function Rename(ByVal NewName As String) As Boolean
-        Return Move(IO.Path.Combine(GetDirPath(), NewName))
+        Dim target As String = IO.Path.Combine(GetDirPath(), NewName)
+        If File.Exists(target) Then Err.Raise(58, "GBasicFile.Rename", "File already exists")
+        File.Move(Path, target)
+        Return True
     End Function
 
     Public Function GetName() As String

@@ -15,14 +15,15 @@ End Interface
 ''' <summary>
 ''' The settings of the databases of a library that keeps every company in the one database of its
 ''' DSN (an Access file unless the DSN is kept as a SQL Server one; the SQL Server database is named
-''' after the DSN).
+''' after the DSN). The client database also keeps the folder of the clients' photos (HasPhotoPath).
 ''' </summary>
 Public Class GDsnDatabaseConfigurator
     Implements IDatabaseConfigurator
     Private ReadOnly m_Dsn As String
 
-    Public Sub New(ByVal Dsn As String)
+    Public Sub New(ByVal Dsn As String, Optional ByVal HasPhotoPath As Boolean = False)
         m_Dsn = Dsn
+        Me.HasPhotoPath = HasPhotoPath
     End Sub
 
     ''' <summary>The DSN kept under the name, else the Access file it names; Nothing when that file is not there.</summary>

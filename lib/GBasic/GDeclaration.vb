@@ -1,8 +1,11 @@
 Public Module GDeclaration
-    ''' <summary>The database engine a database runs on; it decides how values are written in SQL.</summary>
+    ''' <summary>
+    ''' The database engine a database runs on; it decides how values are written in SQL. The
+    ''' database window keeps these numbers as the item data of its type list (0: none chosen).
+    ''' </summary>
     Public Enum EDBDriverType
-        GDBDRIVER_Access = 0
-        GDBDRIVER_SQLServer = 1
+        GDBDRIVER_Access = 1
+        GDBDRIVER_SQLServer = 2
         ' The other names the code gives the two engines.
         EDBAccess = GDBDRIVER_Access
         EDBD_MSACCESS = GDBDRIVER_Access
@@ -13,10 +16,6 @@ Public Module GDeclaration
         DRIVER_SQL_SERVER = GDBDRIVER_SQLServer
     End Enum
 
-    ''' <summary>
-    ''' Who runs a database job: the admin component (creating a database of its own) or the
-    ''' library of another component whose database is set up through the admin's windows.
-    ''' </summary>
     ''' <summary>How much a zip archive is compressed.</summary>
     Public Enum EZipFactor
         EZF_none = 0
@@ -30,9 +29,13 @@ Public Module GDeclaration
         HKEY_LOCAL_MACHINE = 2
     End Enum
 
+    ''' <summary>
+    ''' Who runs a database job: the admin component (creating a database of its own) or the
+    ''' library of another component whose database is set up through the admin's windows.
+    ''' </summary>
     Public Enum EDBJob
         EJAdmin = 0
-        EDBJCreate = EJAdmin
+        EDBJCreate = EJAdmin ' the name that ShowDBCreate gives the admin's own job
         EBExternal = 1
     End Enum
 

@@ -1,8 +1,11 @@
 ''' <summary>
 ''' An engine whose database is named by a DSN (the accounting and invoicing engines): what the
-''' admin component calls of it, its connection, DSN and SQL Server database.
+''' admin component calls of it, its connection, DSN and SQL Server database, and the settings
+''' that the admin's database window reads: the admin's own job, which creates the database from
+''' the script &lt;DSN&gt;.jpa.
 ''' </summary>
 Public MustInherit Class GDsnEngine
+    Implements IDatabaseConfigurator
     Protected DB As GMDB
 
     ''' <summary>The name of the engine's DSN.</summary>
@@ -34,20 +37,45 @@ Public MustInherit Class GDsnEngine
     End Sub
 
     ''' <summary>The DSN of a company's database (every company is in the one database of the DSN); Nothing when it is not there.</summary>
-    Public Function GetDSN(ByVal CompanyCode As String) As GDsn
+    Public Function GetDSN(ByVal CompanyCode As String) As GDsn Implements IDatabaseConfigurator.GetDSN
         Return New GDsnDatabaseConfigurator(DSN).GetDSN(CompanyCode)
     End Function
 
     ''' <summary>The SQL Server database of a company: the DSN's name and the company's code.</summary>
-    Public Function SQLServerDBName(ByVal CompanyCode As String) As String
+    Public Function SQLServerDBName(ByVal CompanyCode As String) As String Implements IDatabaseConfigurator.SQLServerDBName
         Return DSN & CompanyCode
     End Function
 
-    ''' <summary>Writes the engine of the database, and its name, into GPath\INI\&lt;DSN&gt;.ini [Database].</summary>
-    Public Function WriteDriverTypeInConfig(ByVal DriverType As EDBDriverType, ByVal DatabaseName As String) As Boolean
+    ''' <summary>The file of the SQL Server database of a company in a season.</summary>
+    Public Function SQLServerFileName(ByVal CompanyCode As String, ByVal SeasonCode As String) As String Implements IDatabaseConfigurator.SQLServerFileName
+        Return SQLServerDBName(CompanyCode) & If(SeasonCode = "", "", "_" & SeasonCode)
+    End Function
+
+    Public ReadOnly Property HasPhotoPath As Boolean Implements IDatabaseConfigurator.HasPhotoPath
+
+    Public ReadOnly Property ScriptName As String Implements IDatabaseConfigurator.ScriptName
+        Get
+            Return DSN & ".jpa"
+        End Get
+    End Property
+
+    Public ReadOnly Property DataTransfertScriptName As String Implements IDatabaseConfigurator.DataTransfertScriptName
+        Get
+            Return DSN & ".G7"
+        End Get
+    End Property
+
+    Public ReadOnly Property JobType As EDBJob Implements IDatabaseConfigurator.JobType
+        Get
+            Return EDBJob.EJAdmin
+        End Get
+    End Property
+
+    ''' <summary>Writes the engine of the database, and its server, into GPath\INI\&lt;DSN&gt;.ini [Database].</summary>
+    Public Function WriteDriverTypeInConfig(ByVal DriverType As EDBDriverType, ByVal Server As String) As Boolean
         Dim gb As GGBasic = New GBGlobal().GB
         Dim config As New GConfig()
         config.Init(gb.ConcatDirectoryFile(gb.GPath, "INI\" & DSN & ".ini"))
-        Return config.WriteString("Database", "DriverType", If(DriverType = EDBDriverType.GDBDRIVER_SQLServer, "SQL", "ACCESS")) AndAlso config.WriteString("Database", DSN, DatabaseName)
+        Return config.WriteString("Database", "DriverType", If(DriverType = EDBDriverType.GDBDRIVER_SQLServer, "SQL", "ACCESS")) AndAlso config.WriteString("Database", "Server", Server)
     End Function
 End Class

@@ -68,9 +68,10 @@ Public Class GSQLServer
         Return True
     End Function
 
-    ''' <summary>Makes an empty database and runs the script (its SQL statements) on it.</summary>
+    ''' <summary>Makes an empty database and runs the script (its SQL statements), if one is named, on it.</summary>
     Public Function CreateDatabase(ByVal Database As String, ByVal Script As String, ByVal FileName As String) As Boolean
         If m_Folder Is Nothing Then Return Fail("CreateDatabase", "Not connected", Database)
+        If Script <> "" AndAlso Not File.Exists(Script) Then Return Fail("CreateDatabase", "Script not found", Script)
         Try
             Using db As New SqlEngine.SqlDatabase(CreateEmpty(FileOf(Database)))
                 If File.Exists(Script) Then db.Execute(File.ReadAllText(Script))

@@ -119,15 +119,14 @@ Partial Public Class GGGCLient
 
     ''' <summary>
     ''' The folder of the clients' photos (&lt;client code&gt;.jpg): GGCLient.ini [Photo] Path,
-    ''' GPath\Photo\Client when it names none. Setting it writes it there.
+    ''' GPath\Photo\Client when it names none, read each time (the working data may have moved).
+    ''' Setting it writes it there.
     ''' </summary>
     Public Property GClientPhotoPath As String
         Get
-            If m_PhotoPath = "" Then
-                Dim config As New GConfig()
-                config.Init(SettingsFile)
-                config.ReadString("Photo", "Path", GB.ConcatDirectoryFile(GB.GPath, "Photo\Client"), m_PhotoPath, False)
-            End If
+            Dim config As New GConfig()
+            config.Init(SettingsFile)
+            config.ReadString("Photo", "Path", GB.ConcatDirectoryFile(GB.GPath, "Photo\Client"), m_PhotoPath, False)
             Return m_PhotoPath
         End Get
         Set(ByVal Value As String)
