@@ -197,10 +197,8 @@ Partial Public Class GAdminTests
         Dim component As IDatabaseConfigurator = ClientsOnTheServer()
         Dim visible As Boolean
         Dim shown As List(Of String) = Driving(Sub() ShowDBConfig(component), Sub(window)
-                                                                                   Dim config As frmDBConfig = CType(window, frmDBConfig)
-                                                                                   visible = config.fraDBPotoPath.Visible
-                                                                                   config.txtDBPhotoPath.Text = target
-                                                                                   config.cmdCancel.PerformClick()
+                                                                                   visible = CType(window, frmDBConfig).fraDBPotoPath.Visible
+                                                                                   window.GetType().GetMethod("ChangePhotoPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(window, {target}) ' as the folder browser gives it
                                                                                End Sub, GUISaleTests.AnswerYes)
         Assert.True(visible)
         Assert.Equal({"Move the photos of the clients to the new folder?"}, shown)

@@ -82,8 +82,13 @@ Module Program
             Case "dbconfig" ' dbconfig account|invoicing|client|dta [askparam]: the settings of the component's database
                 Dim component As IDatabaseConfigurator = GDta.GGDta.GetDatabaseConfigurator()
                 If a(0) = "client" Then component = New GDsnDatabaseConfigurator(New GGCLient.GGCGlobal().GGC.DSN, True)
-                If a(0) = "account" AndAlso GADM.InitGA(company) Then component = New GAccount.GAGlobal().GA
-                If a(0) = "invoicing" AndAlso GADM.InitGI(company) Then component = New GInvoicing.GIGlobal().GI
+                If a(0) = "account" Then GADM.InitGA(company) : component = New GAccount.GAGlobal().GA
+                If a(0) = "invoicing" Then GADM.InitGI(company) : component = New GInvoicing.GIGlobal().GI
+                ' The window shows a database that is there (DTA's: its DSN kept on a SQL Server).
+                If component.GetDSN(company.Value) Is Nothing Then
+                    Console.Error.WriteLine("no database for " & a(0))
+                    Return 1
+                End If
                 Dim backup As New GBString()
                 ' Any descriptor locks the fields on a desk that has a site profile.
                 GADM.ShowDBConfig(GData.GDeclaration.EDatabaseDescriptor.TransactionAccount, company, component, If(a.Contains("askparam"), GAdmin.GDeclaration.EDBCreateMode.EDBCAskParam, GAdmin.GDeclaration.EDBCreateMode.EDBCCreate), True, a(0), backup)
