@@ -80,7 +80,7 @@ Public Class GICBedDayTests
     Public Sub CalculateInvoiceReplacesTheLinesFromTheSalesOfNow()
         Dim f As GContractFollowup = Followup()
         Dim credit As GInvoice = Invoice(f, #2/15/2026#, EInvoiceType.ECreditInvoice)
-        m_Root.Execute("DB/GAccount.MDB", "INSERT INTO SaleOperation VALUES ('1', '2026-02-13 17:00:00', 'HOTEL', '1', 'DAY', 1, 1, 3, '2026-02-14 00:00:00', 0)")
+        m_Root.Execute("DB/GAccount.MDB", "INSERT INTO SaleOperation (CompanyCode, OperationDate, ContractCustomerCode, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketQuantity, StartValidityDate, Amount) VALUES ('1', '2026-02-13 17:00:00', 'HOTEL', '1', 'DAY', 1, 1, 3, '2026-02-14 00:00:00', 0)")
         Assert.True(f.CalculateInvoice(credit, True, True))
         Assert.Equal("02-14 1x50=50 10%", Lines(credit).Last())
         Assert.Equal(360, credit.InvoiceAmount.Value, 6)

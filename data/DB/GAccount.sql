@@ -13,7 +13,74 @@ CREATE TABLE SaleOperation (
     TicketUsage INTEGER,
     TicketQuantity INTEGER,
     StartValidityDate DATETIME,
-    Amount DOUBLE
+    Amount DOUBLE,
+    InternalRef DOUBLE,
+    MSaleOperation_InternalRef DOUBLE,
+    CashState_InternalRef TEXT,
+    TransactionCode INTEGER,
+    OperationType INTEGER,
+    PriceGroupCode TEXT,
+    MainCurrencyCode TEXT,
+    TicketPrice DOUBLE,
+    Difference DOUBLE,
+    CurrencyCode TEXT,
+    CurrencyAmount DOUBLE,
+    ContractCustomerCompanyCode TEXT,
+    Voucher TEXT,
+    OrderCompanyCode TEXT,
+    OrderCode TEXT,
+    ClientCompanyCode TEXT,
+    ClientCode TEXT
+);
+
+-- The orders and the payments of the cash states, beside their sales (the operation analyser of
+-- the admin component reads the three).
+CREATE TABLE OrderOperation (
+    InternalRef DOUBLE,
+    MOrderOperation_InternalRef DOUBLE,
+    CashState_InternalRef TEXT,
+    TransactionCode INTEGER,
+    CompanyCode TEXT,
+    OperationType INTEGER,
+    OperationDate DATETIME,
+    TicketCompanyCode TEXT,
+    TicketCode TEXT,
+    TicketMinUnit INTEGER,
+    TicketUsage INTEGER,
+    PriceGroupCode TEXT,
+    MainCurrencyCode TEXT,
+    TicketPrice DOUBLE,
+    Amount DOUBLE,
+    TicketQuantity INTEGER,
+    Difference DOUBLE,
+    CurrencyCode TEXT,
+    CurrencyAmount DOUBLE,
+    ContractCustomerCompanyCode TEXT,
+    ContractCustomerCode TEXT,
+    Voucher TEXT,
+    OrderCompanyCode TEXT,
+    OrderCode TEXT,
+    ClientCompanyCode TEXT,
+    ClientCode TEXT
+);
+CREATE TABLE PaymentOperation (
+    InternalRef DOUBLE,
+    CashState_InternalRef TEXT,
+    TransactionCode INTEGER,
+    CompanyCode TEXT,
+    OperationType INTEGER,
+    OperationDate DATETIME,
+    PaymentTypeCode TEXT,
+    MainCurrencyCode TEXT,
+    Amount DOUBLE,
+    Difference DOUBLE,
+    CurrencyCode TEXT,
+    CurrencyAmount DOUBLE,
+    ContractCustomerCompanyCode TEXT,
+    ContractCustomerCode TEXT,
+    Voucher TEXT,
+    ClientCompanyCode TEXT,
+    ClientCode TEXT
 );
 
 -- The cash states taken into the accounts, and the locks that the accounting jobs leave on them.

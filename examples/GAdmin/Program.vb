@@ -79,6 +79,12 @@ Module Program
             Case "period" ' the active season's period into the data's Config
                 GADM.UpdateActiveSeasonPeriod()
                 ok = True
+            Case "cslist" ' the shift files of the company: list, analyse, delete, open, save, zip
+                ok = GADM.InitGA(company) ' a central desk looks each shift up in the accounting
+                If ok Then GADM.ShowCSAnalyserList(company)
+            Case "accountlist" ' the cash states of the accounting, and their analysis
+                ok = GADM.InitGA(company)
+                If ok Then GADM.ShowAccountAnalyser(company)
             Case Else
                 Console.Error.WriteLine("unknown job " & args(0))
                 Return 2

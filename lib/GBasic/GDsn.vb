@@ -85,8 +85,12 @@ Public Class GDsn
         Return deleted
     End Function
 
-    ''' <summary>The file a DSN name opens: the kept DSN's, else GPath\DB\&lt;name&gt;.MDB.</summary>
+    ''' <summary>
+    ''' The file a DSN name opens: the kept DSN's, else GPath\DB\&lt;name&gt;.MDB. A full file name
+    ''' names the file itself, as a connection without a DSN does.
+    ''' </summary>
     Public Shared Function FileOf(ByVal Name As String) As String
+        If IO.Path.IsPathRooted(Name.Replace("\"c, IO.Path.DirectorySeparatorChar)) Then Return Name
         Dim dsn As New GDsn()
         If dsn.Find(Name, EDBDriverType.GDBDRIVER_Access) OrElse dsn.Find(Name, EDBDriverType.GDBDRIVER_SQLServer) Then Return dsn.FileName
         Dim gb As GGBasic = New GBGlobal().GB

@@ -30,8 +30,8 @@ Public Class GMDBResultSet
         End Get
     End Property
 
-    ''' <summary>A column of the current row, by name or by number.</summary>
-    Public ReadOnly Property rdoColumns(ByVal NameOrIndex As Object) As GMDBColumn
+    ''' <summary>A column of the current row, by name or by number; the default member, as in RDO.</summary>
+    Default Public ReadOnly Property rdoColumns(ByVal NameOrIndex As Object) As GMDBColumn
         Get
             Dim column As DataColumn = If(TypeOf NameOrIndex Is String, m_Table.Columns(CStr(NameOrIndex)), m_Table.Columns(CInt(NameOrIndex)))
             If column Is Nothing Then Throw New ArgumentException("Item not found in this collection: " & CStr(NameOrIndex))

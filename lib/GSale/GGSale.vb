@@ -221,17 +221,21 @@ Partial Public Class GGSale
         Return Number > 0
     End Function
 
-    ''' <summary>Opens the database of a session file (a file under GPath\DB ending with .MDB).</summary>
+    ''' <summary>
+    ''' Opens the database of a session file (a file ending with .MDB): one under GPath\DB by its
+    ''' name there, another one (a copy that the admin's analysis is given) by its full name.
+    ''' </summary>
     Friend Function ConnectSession(ByVal FileName As String) As Boolean
         CloseSession()
         Dim root As String = GB.ConcatDirectoryFile(GB.GPath, "DB\")
         Dim normal As String = FileName.Replace("/", "\")
         root = root.Replace("/", "\")
-        If Not normal.StartsWith(root, StringComparison.OrdinalIgnoreCase) OrElse Not normal.EndsWith(".MDB") Then
-            Return Fail("GGSale", "ConnectSession", "Not a cash session database of this installation", FileName)
+        If Not normal.EndsWith(".MDB", StringComparison.OrdinalIgnoreCase) Then
+            Return Fail("GGSale", "ConnectSession", "Not a cash session database", FileName)
         End If
+        Dim name As String = If(normal.StartsWith(root, StringComparison.OrdinalIgnoreCase), normal.Substring(root.Length, normal.Length - root.Length - 4), FileName)
         Dim database As New GMDB()
-        If Not File.Exists(FileName) OrElse Not database.Init(normal.Substring(root.Length, normal.Length - root.Length - 4)) Then
+        If Not File.Exists(FileName) OrElse Not database.Init(name) Then
             Return Fail("GGSale", "ConnectSession", "Cannot open the cash session database", FileName)
         End If
         m_Session = database

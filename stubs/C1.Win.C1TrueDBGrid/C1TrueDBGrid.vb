@@ -593,6 +593,31 @@ Public Class C1TrueDBGrid
         Else
             MyBase.OnDataSourceChanged(e)
         End If
+        FollowPosition()
+    End Sub
+
+    ' The currency manager of the bound list, whose position the current row follows.
+    Private m_Manager As CurrencyManager
+
+    ''' <summary>
+    ''' The current row follows the position of the bound list: a grid without one takes the row of
+    ''' that position once the list has rows. Mono's grid does so only when it is bound to a list that
+    ''' already has rows; here the row is made current once the list has told the grid of its rows.
+    ''' </summary>
+    Private Sub FollowPosition()
+        Dim manager As CurrencyManager = BoundManager()
+        If manager Is m_Manager Then Return
+        If m_Manager IsNot Nothing Then RemoveHandler m_Manager.PositionChanged, AddressOf Manager_PositionChanged
+        m_Manager = manager
+        If m_Manager IsNot Nothing Then AddHandler m_Manager.PositionChanged, AddressOf Manager_PositionChanged
+    End Sub
+
+    Private Sub Manager_PositionChanged(ByVal sender As Object, ByVal e As EventArgs)
+        If CurrentCell Is Nothing AndAlso IsHandleCreated AndAlso Not m_Rebinding Then
+            BeginInvoke(New MethodInvoker(Sub()
+                                              If CurrentCell Is Nothing AndAlso m_Manager IsNot Nothing Then MoveTo(m_Manager.Position, -1)
+                                          End Sub))
+        End If
     End Sub
 
     Protected Overrides Sub OnDataMemberChanged(ByVal e As EventArgs)
