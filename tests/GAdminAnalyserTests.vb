@@ -55,6 +55,7 @@ Partial Public Class GAdminTests
         Shift("1-AA-PV-C1-1")
         Shift("1-AA-PV-C1-2", "UPDATE SCashState SET PositionNumber = 2, Status = 21;") ' accounted, but not in the accounting
         Shift("1-BB-PV-C1-3", "UPDATE SCashState SET PositionNumber = 3, Status = 1;") ' another cashier's name, not sent
+        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), m_Root.Combine("DB", "1", "20260115", "1-AA-PV-C1-4.MDB")) ' no shift in it
         StartAnalysers()
         Dim shown As String() = Nothing, errors As String = Nothing
         TestRoot.Answering(Sub() GADM.ShowCSAnalyserList(m_Company),
@@ -67,8 +68,9 @@ Partial Public Class GAdminTests
                            End Sub)
         Assert.Equal({"1-AA-PV-C1-1 | 5 | 45.00 | Not accounted | ",
                       "1-AA-PV-C1-2 | 21 | 45.00 | Not accounted | Missing from the accounting",
+                      "1-AA-PV-C1-4 |  |  |  | The file can't be read",
                       "1-BB-PV-C1-3 | 1 | 45.00 | Not accounted | Wrong cashier (=AA ; BB required)"}, shown)
-        Assert.Equal("Errors found (3)", errors) ' the wrong cashier and the status of the third
+        Assert.Equal("Errors found (4)", errors) ' the last one's wrong cashier and status count twice
     End Sub
 
     <Fact>
@@ -102,7 +104,7 @@ Partial Public Class GAdminTests
     End Sub
 
     <Fact>
-    Public Sub AnalyseShowsTheOperationsOfAShiftAndMovesFromErrorToError()
+    Public Sub DetailShowsTheOperationsOfAShiftAndMovesFromErrorToError()
         Shift("1-AA-PV-C1-1", "UPDATE SOperation SET PriceGroupCode = '' WHERE InternalRef = 2; UPDATE SOperation SET Amount = 40 WHERE InternalRef = 3;")
         StartAnalysers()
         Dim shown As String() = Nothing, moves As New List(Of String)
