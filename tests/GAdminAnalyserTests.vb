@@ -8,8 +8,6 @@ Imports C1.Win.C1TrueDBGrid
 ''' and their accounting from examples/GAdmin-account.sql.
 ''' </summary>
 Partial Public Class GAdminTests
-    Private ReadOnly m_Company As New GBString("1")
-
     ''' <summary>A shift file of the day, from the example shift; Sql then changes it.</summary>
     Private Sub Shift(ByVal name As String, Optional ByVal sql As String = "")
         Dim day As String = m_Root.Combine("DB", "1", "20260115")

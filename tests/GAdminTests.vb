@@ -9,6 +9,7 @@ Imports GAdmin
 Partial Public Class GAdminTests
     Private ReadOnly m_Root As New TestRoot()
     Private ReadOnly m_Seasons As String = m_Root.Combine("Seasons")
+    Private ReadOnly m_Company As New GBString("1")
     Private GADM As GGAdmin
 
     Public Sub New()
