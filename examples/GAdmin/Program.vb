@@ -170,6 +170,12 @@ Module Program
             Case "encryption" ' the file encryption tool
                 GADM.ShowToolsEncryption()
                 ok = True
+            Case "cslist" ' the shift files of the company: list, analyse, delete, open, save, zip
+                ok = GADM.InitGA(company) ' a central desk looks each shift up in the accounting
+                If ok Then GADM.ShowCSAnalyserList(company)
+            Case "accountlist" ' the cash states of the accounting, and their analysis
+                ok = GADM.InitGA(company)
+                If ok Then GADM.ShowAccountAnalyser(company)
             Case Else
                 Console.Error.WriteLine("unknown job " & args(0))
                 Return 2
