@@ -1,8 +1,8 @@
 -- A shift of desk C1 (cashier AA, model PV) of company 1, stopped on 2026-01-15 as its first
 -- position and sent to the central desk (status 1 + 4), for a copy of the model of a shift file:
 --   mkdir -p "$G7ROOT/DB/1/20260115"
---   cp "$G7ROOT/DB/GSaleCashState.MDB" "$G7ROOT/DB/1/20260115/1-AA-PV-C1-1.MDB"
---   sqlite3 "$G7ROOT/DB/1/20260115/1-AA-PV-C1-1.MDB" < examples/GAdmin-shift.sql
+--   cp "$G7ROOT/DB/GSaleCashState.MDB" "$G7ROOT/DB/1/20260115/1-AA-PV-C1-1.mdb"
+--   sqlite3 "$G7ROOT/DB/1/20260115/1-AA-PV-C1-1.mdb" < examples/GAdmin-shift.sql
 -- One transaction (its start, a day pass, its cash payment) and the start of the next one, left
 -- open when the desk stopped.
 INSERT INTO SCashState (CompanyCode, InternalRef, UserCode, CashDeskCode, CashDeskModelCode, AccountingDate, CreationDate, PositionNumber, Status)

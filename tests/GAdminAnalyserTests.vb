@@ -53,7 +53,7 @@ Partial Public Class GAdminTests
         Shift("1-AA-PV-C1-1")
         Shift("1-AA-PV-C1-2", "UPDATE SCashState SET PositionNumber = 2, Status = 21;") ' accounted, but not in the accounting
         Shift("1-BB-PV-C1-3", "UPDATE SCashState SET PositionNumber = 3, Status = 1;") ' another cashier's name, not sent
-        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), m_Root.Combine("DB", "1", "20260115", "1-AA-PV-C1-4.MDB")) ' no shift in it
+        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), m_Root.Combine("DB", "1", "20260115", "1-AA-PV-C1-4.mdb")) ' no shift in it
         StartAnalysers()
         Dim shown As String() = Nothing, errors As String = Nothing
         TestRoot.Answering(Sub() GADM.ShowCSAnalyserList(m_Company),
@@ -98,7 +98,7 @@ Partial Public Class GAdminTests
         Assert.True(other)
         Assert.Equal({"This file has been loaded. Do you want to delete it?"}, boxes)
         Assert.Equal({"1-AA-PV-C1-1 | Accounted"}, shown)
-        Assert.False(File.Exists(m_Root.Combine("DB", "1", "20260115", "1-AA-PV-C1-2.MDB")))
+        Assert.False(File.Exists(m_Root.Combine("DB", "1", "20260115", "1-AA-PV-C1-2.mdb")))
     End Sub
 
     <Fact>

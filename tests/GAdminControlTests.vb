@@ -49,8 +49,8 @@ Partial Public Class GAdminTests
     <Fact>
     Public Sub CheckSCashStateWritesWhatTheSessionHoldsElseNamesTheReceiver()
         Directory.CreateDirectory(m_Root.Combine("DB", "1", "20260110"))
-        IO.File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), m_Root.Combine("DB", "1", "20260110", "1-AA-PV-C1-1.MDB"))
-        m_Root.Execute("DB/1/20260110/1-AA-PV-C1-1.MDB", "INSERT INTO SCashState (CompanyCode, InternalRef, UserCode, CashDeskCode, CashDeskModelCode, AccountingDate, CreationDate, PositionNumber, Status) VALUES ('1', 'R2', 'AA', 'C1', 'PV', '2026-01-10', '2026-01-10 08:00:00', 1, 5);" &
+        IO.File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), m_Root.Combine("DB", "1", "20260110", "1-AA-PV-C1-1.mdb"))
+        m_Root.Execute("DB/1/20260110/1-AA-PV-C1-1.mdb", "INSERT INTO SCashState (CompanyCode, InternalRef, UserCode, CashDeskCode, CashDeskModelCode, AccountingDate, CreationDate, PositionNumber, Status) VALUES ('1', 'R2', 'AA', 'C1', 'PV', '2026-01-10', '2026-01-10 08:00:00', 1, 5);" &
             "INSERT INTO SOperation (CompanyCode, SCashState_InternalRef, InternalRef, OperationType, Amount) VALUES ('1', 'R2', 1, 0, 45), ('1', 'R2', 2, 0, 90)")
         Dim file As String = m_Root.Combine("state.ini")
         IO.File.WriteAllText(file, "[General]" & vbCrLf & "AccountingDate=2026-01-10" & vbCrLf & "User=AA" & vbCrLf & "CashDesk=C1" & vbCrLf & "CashDeskModel=PV" & vbCrLf & "PositionNumber=1" & vbCrLf & "[Trans]" & vbCrLf & "Sender=C1" & vbCrLf)

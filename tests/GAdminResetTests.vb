@@ -15,8 +15,8 @@ Partial Public Class GAdminTests
     Private Sub SalesData()
         Dim company As String = m_Root.Combine("DB", "1")
         Directory.CreateDirectory(Path.Combine(company, "20260110"))
-        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), Path.Combine(company, "1-AA-PV-C1.MDB"))
-        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), Path.Combine(company, "20260110", "1-AA-PV-C1-1.MDB"))
+        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), Path.Combine(company, "1-AA-PV-C1.mdb"))
+        File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), Path.Combine(company, "20260110", "1-AA-PV-C1-1.mdb"))
         File.Copy(m_Root.Combine("DB", "GAccount.MDB"), Path.Combine(company, "GAccount.MDB"))
         File.Copy(m_Root.Combine("DB", "GInvoicing.MDB"), Path.Combine(company, "GInvoicing.MDB"))
         m_Root.Execute("DB/1/GInvoicing.MDB", "INSERT INTO Config VALUES (1, 30); INSERT INTO AdjAccount VALUES ('1', 'A', 'Adjust', '658'); INSERT INTO Invoice (CompanyCode, Code) VALUES ('1', 'F1')")
@@ -170,7 +170,7 @@ Partial Public Class GAdminTests
         Accounts()
         Assert.True(New GMCompactDB().Compact("1"))
         Assert.True(New FileInfo(m_Root.Combine("DB", "GData.MDB")).Length < before \ 2)
-        Assert.Equal({"1-AA-PV-C1.MDB", "20260110", "GAccount.MDB", "GInvoicing.MDB"}, Files("DB", "1"))
+        Assert.Equal({"1-AA-PV-C1.mdb", "20260110", "GAccount.MDB", "GInvoicing.MDB"}, Files("DB", "1"))
         File.Delete(m_Root.Combine("DB", "1", "GAccount.MDB"))
         Dim ok As Boolean = True
         Assert.Single(Boxes(Function() New GMCompactDB().Compact("1"), ok))
@@ -193,18 +193,18 @@ Partial Public Class GAdminTests
         Directory.CreateDirectory(day)
         ' Positions 1 and 4 stopped, 2 canceled (128), 3 printed (256); each locked by another station
         For Each state As Integer() In {New Integer() {1, 1}, New Integer() {2, 129}, New Integer() {3, 257}, New Integer() {4, 1}}
-            Dim session As String = String.Format("DB/1/20260110/1-AA-PV-C1-{0}.MDB", state(0))
+            Dim session As String = String.Format("DB/1/20260110/1-AA-PV-C1-{0}.mdb", state(0))
             File.Copy(m_Root.Combine("DB", "GSaleCashState.MDB"), m_Root.Combine(session))
             m_Root.Execute(session, String.Format("INSERT INTO SCashState (CompanyCode, InternalRef, UserCode, CashDeskCode, CashDeskModelCode, AccountingDate, PositionNumber, Status) VALUES ('1', 'R{0}', 'AA', 'C1', 'PV', '2026-01-10 00:00:00', {0}, {1}); INSERT INTO SLock VALUES ('OTHER', 'BB', '2026-01-10')", state(0), state(1)))
         Next
-        Dim locks As Func(Of String) = Function() String.Join(" ", Enumerable.Range(1, 4).Select(Function(i) m_Root.Scalar(String.Format("DB/1/20260110/1-AA-PV-C1-{0}.MDB", i), "SELECT COUNT(*) FROM SLock")))
+        Dim locks As Func(Of String) = Function() String.Join(" ", Enumerable.Range(1, 4).Select(Function(i) m_Root.Scalar(String.Format("DB/1/20260110/1-AA-PV-C1-{0}.mdb", i), "SELECT COUNT(*) FROM SLock")))
         Assert.True(Start())
         Assert.True(GADM.UnLockCashState(m_Company, New GBDate(#1/10/2026#)))
         Assert.Equal("0 1 1 0", locks())
         Assert.True(GADM.UnLockCashState(m_Company, New GBDate(#1/11/2026#))) ' none that day
-        m_Root.Execute("DB/1/20260110/1-AA-PV-C1-1.MDB", "DROP TABLE SLock")
-        m_Root.Execute("DB/1/20260110/1-AA-PV-C1-4.MDB", "INSERT INTO SLock VALUES ('OTHER', 'BB', '2026-01-10')")
+        m_Root.Execute("DB/1/20260110/1-AA-PV-C1-1.mdb", "DROP TABLE SLock")
+        m_Root.Execute("DB/1/20260110/1-AA-PV-C1-4.mdb", "INSERT INTO SLock VALUES ('OTHER', 'BB', '2026-01-10')")
         Assert.False(GADM.UnLockCashState(m_Company, New GBDate(#1/10/2026#)))
-        Assert.Equal(1L, m_Root.Scalar("DB/1/20260110/1-AA-PV-C1-4.MDB", "SELECT COUNT(*) FROM SLock"))
+        Assert.Equal(1L, m_Root.Scalar("DB/1/20260110/1-AA-PV-C1-4.mdb", "SELECT COUNT(*) FROM SLock"))
     End Sub
 End Class

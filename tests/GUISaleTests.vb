@@ -6,7 +6,7 @@ Public Class GUISaleTests
     Private ReadOnly m_Root As New TestRoot()
     Private ReadOnly m_Today As String = Date.Today.ToString("yyyyMMdd")
     ''' <summary>The session of the day that AA opens at PV on the desk C1.</summary>
-    Private ReadOnly m_Session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")
+    Private ReadOnly m_Session As String = m_Root.Combine("DB", "1", "1-AA-PV-C1.mdb")
     ''' <summary>The tests of the loyalty card begin behind the company's option: the till starts with it allowed.</summary>
     Private m_LoyaltyCardAllowed As Boolean
     ''' <summary>The command the till is started with on the sale screen (sale when empty).</summary>
@@ -77,7 +77,7 @@ Public Class GUISaleTests
         If Not ended Then till.Kill()
         Assert.True(ended)
         Assert.Equal(0, till.ExitCode)
-        Assert.True(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")))
+        Assert.True(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.mdb")))
         Assert.Equal(1L, m_Root.Scalar("LocalDB/S1/GUISale.MDB", "SELECT COUNT(*) FROM SCashStateControl WHERE UserCode = 'AA' AND CashDeskCode = 'C1'"))
         Assert.Equal(0L, m_Root.Scalar("DB/GData.MDB", "SELECT COUNT(*) FROM CashDeskConnection"))
     End Sub
@@ -102,11 +102,11 @@ Public Class GUISaleTests
         ' The dongle stays in force: a company that needs one refuses a cashier who is not an admin.
         m_Root.Execute("DB/GData.MDB", "INSERT INTO CashierRight VALUES ('1', 'AA', 'SSale'); UPDATE Company SET WithDongle = 1")
         Assert.Equal(DialogResult.Cancel, SignIn("PV", "PW", "AA", "AAPW"))
-        Assert.False(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")))
+        Assert.False(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.mdb")))
 
         m_Root.Execute("DB/GData.MDB", "UPDATE Company SET WithDongle = 0")
         Assert.Equal(DialogResult.OK, SignIn("PV", "PW", "AA", "AAPW"))
-        Assert.True(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.MDB")))
+        Assert.True(File.Exists(m_Root.Combine("DB", "1", "1-AA-PV-C1.mdb")))
         Assert.Equal("C1", UpgradeSupport.GSL.SCashState.CashDeskCode.Value)
         Assert.Equal(1L, m_Root.Scalar("DB/GData.MDB", "SELECT COUNT(*) FROM CashDeskConnection WHERE Cashier_Code = 'AA'"))
         GGlobal.UI.CashDesk.Disconnect(1)
@@ -1218,7 +1218,7 @@ Public Class GUISaleTests
                End Sub
     End Function
 
-    Private Shared Function AllControls(ByVal parent As Control) As List(Of Control)
+    Friend Shared Function AllControls(ByVal parent As Control) As List(Of Control)
         Dim found As New List(Of Control)
         For Each child As Control In parent.Controls
             found.Add(child)
@@ -1924,7 +1924,7 @@ Public Class GUISaleTests
                                form.mskUserCode.Text = "AA"
                                form.cmdOK.PerformClick()
                            End Sub)
-        Dim session As String = m_Root.Combine("DB", "1", m_Today, "1-AA-PV-C1-1.MDB")
+        Dim session As String = m_Root.Combine("DB", "1", m_Today, "1-AA-PV-C1-1.mdb")
         Assert.True(File.Exists(session))
         UpgradeSupport.GSL.UnLockDatabase()
         GGlobal.UI.CashDesk.Disconnect(1)
@@ -1944,7 +1944,7 @@ Public Class GUISaleTests
                            End Sub,
                            CloseBox,
                            Sub(f) adjustment.cmdCancel.PerformClick())
-        Dim moved As String = m_Root.Combine("DB", "1", newDay.ToString("yyyyMMdd"), "1-AA-PV-C1-1.MDB")
+        Dim moved As String = m_Root.Combine("DB", "1", newDay.ToString("yyyyMMdd"), "1-AA-PV-C1-1.mdb")
         Assert.True(File.Exists(moved))
         Assert.False(File.Exists(session))
 

@@ -177,8 +177,8 @@ Public Module GDeclaration
 
     ''' <summary>
     ''' The state of a cash session (column Status of SCashState), a set of flags. An open session
-    ''' has none: its database is GPath\DB\&lt;company&gt;\&lt;company&gt;-&lt;user&gt;-&lt;model&gt;-&lt;desk&gt;.MDB.
-    ''' Once stopped it moves to GPath\DB\&lt;company&gt;\&lt;yyyymmdd&gt;\...-&lt;position&gt;.MDB.
+    ''' has none: its database is GPath\DB\&lt;company&gt;\&lt;company&gt;-&lt;user&gt;-&lt;model&gt;-&lt;desk&gt;.mdb.
+    ''' Once stopped it moves to GPath\DB\&lt;company&gt;\&lt;yyyymmdd&gt;\...-&lt;position&gt;.mdb.
     ''' </summary>
     <Flags>
     Public Enum ECashStateStatus

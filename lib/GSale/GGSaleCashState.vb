@@ -42,7 +42,7 @@ Partial Public Class GGSale
         Dim folder As String = DayFolder(CompanyCode, AccountingDate)
         Dim last As Short = 0
         If Directory.Exists(folder) Then
-            For Each fileName As String In Directory.GetFiles(folder, CompanyCode & "-*.MDB")
+            For Each fileName As String In SqlEngine.GetFiles(folder, CompanyCode & "-*.mdb")
                 Dim company, user, model, desk As New GBString()
                 Dim position As Short
                 UnCodeFileName(fileName, company, user, model, desk, position)
@@ -199,7 +199,7 @@ Partial Public Class GGSale
     Public Function FindFirstSCashStateWithDate(ByVal CompanyCode As GBString, ByVal AccountingDate As GBDate, ByVal Connect As Boolean, ByRef ErrorFiles As String, ByRef SCashState As GSCashState) As Boolean
         Dim folder As String = DayFolder(CompanyCode.Value, AccountingDate.Value)
         Dim files As New List(Of String)
-        If Directory.Exists(folder) Then files.AddRange(Directory.GetFiles(folder, CompanyCode.Value & "-*.MDB"))
+        If Directory.Exists(folder) Then files.AddRange(SqlEngine.GetFiles(folder, CompanyCode.Value & "-*.mdb"))
         files.Sort(StringComparer.OrdinalIgnoreCase)
         m_DateFiles = New Queue(Of String)(files)
         Return FindNextSCashStateWithDate(CompanyCode, AccountingDate, Connect, ErrorFiles, SCashState)

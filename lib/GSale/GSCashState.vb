@@ -30,8 +30,8 @@ Public Class GSCashState
     End Property
 
     ''' <summary>
-    ''' The session's database file: GPath\DB\C\C-U-M-D.MDB while it is open, and once stopped
-    ''' GPath\DB\C\yyyymmdd\C-U-M-D-position.MDB (C company, U cashier, M model, D desk).
+    ''' The session's database file: GPath\DB\C\C-U-M-D.mdb while it is open, and once stopped
+    ''' GPath\DB\C\yyyymmdd\C-U-M-D-position.mdb (C company, U cashier, M model, D desk).
     ''' </summary>
     Public Function GetFileName() As String
         If FileName <> "" Then Return FileName
@@ -45,7 +45,7 @@ Public Class GSCashState
         If FileName <> "" Then Return Path.GetFileName(FileName.Replace("\", "/"))
         Dim name As String = CompanyCode.Value & "-" & UserCode.Value & "-" & CashDeskModelCode.Value & "-" & CashDeskCode.Value
         If IsStopped Then name &= "-" & PositionNumber
-        Return name & ".MDB"
+        Return name & ".mdb" ' as the till and the admin component name a session's file
     End Function
 
     Private ReadOnly Property IsStopped As Boolean
