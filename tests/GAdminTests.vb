@@ -162,6 +162,21 @@ Partial Public Class GAdminTests
     End Sub
 
     <Fact>
+    Public Sub CreateFromKeepsOnlyTheInvoicingSettingsOfEachCompany()
+        For Each company As String In {"1", "2"}
+            Directory.CreateDirectory(m_Root.Combine("DB", company))
+            File.Copy(m_Root.Combine("DB", "GInvoicing.MDB"), m_Root.Combine("DB", company, "GInvoicing.MDB"))
+            m_Root.Execute("DB/" & company & "/GInvoicing.MDB", "INSERT INTO Config VALUES (1, 30); INSERT INTO Invoice (CompanyCode, Code) VALUES ('1', 'F1')")
+        Next
+        Assert.True(Start())
+        Assert.True(NewSeason("S2").CreateFrom(Current()))
+        For Each company As String In {"1", "2"}
+            Assert.Equal(1L, m_Root.Scalar("Seasons/S2/DB/" & company & "/GInvoicing.mdb", "SELECT COUNT(*) FROM Config"))
+            Assert.Equal(0L, m_Root.Scalar("Seasons/S2/DB/" & company & "/GInvoicing.mdb", "SELECT COUNT(*) FROM Invoice"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub UpdateWritesTheActiveSeasonsLabelIntoItsData()
         Assert.True(Start())
         Dim s1 As GSeason = Current()

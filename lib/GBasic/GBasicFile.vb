@@ -24,7 +24,7 @@ Public Class GBasicFile
     Public Function Copy(ByVal Destination As String, Optional ByVal Overwrite As Boolean = True) As Boolean
         Try
             Directory.CreateDirectory(System.IO.Path.GetDirectoryName(Destination))
-            File.Copy(Path, Destination, Overwrite)
+            File.Copy(SqlEngine.OnDisk(Path), SqlEngine.OnDisk(Destination), Overwrite)
             Return True
         Catch ex As Exception
             Return False
@@ -48,7 +48,6 @@ Public Class GBasicFile
         Return True
     End Function
 
-    ''' <summary>The file name with its extension.</summary>
     ''' <summary>The folder of the file.</summary>
     Public Function GetDirPath() As String
         Return IO.Path.GetDirectoryName(Path.Replace("\", "/"))
