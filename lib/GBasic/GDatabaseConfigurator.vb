@@ -27,7 +27,7 @@ Public Class GDsnDatabaseConfigurator
     End Sub
 
     ''' <summary>The DSN kept under the name, else the Access file it names; Nothing when that file is not there.</summary>
-    Public Function GetDSN(ByVal CompanyCode As String) As GDsn Implements IDatabaseConfigurator.GetDSN
+    Public Overridable Function GetDSN(ByVal CompanyCode As String) As GDsn Implements IDatabaseConfigurator.GetDSN
         Dim dsn As New GDsn()
         If dsn.Find(m_Dsn, EDBDriverType.GDBDRIVER_Access) OrElse dsn.Find(m_Dsn, EDBDriverType.GDBDRIVER_SQLServer) Then Return dsn
         If Not File.Exists(GDsn.FileOf(m_Dsn)) Then Return Nothing
@@ -36,12 +36,12 @@ Public Class GDsnDatabaseConfigurator
 
     Public ReadOnly Property HasPhotoPath As Boolean Implements IDatabaseConfigurator.HasPhotoPath
 
-    Public Function SQLServerDBName(ByVal CompanyCode As String) As String Implements IDatabaseConfigurator.SQLServerDBName
+    Public Overridable Function SQLServerDBName(ByVal CompanyCode As String) As String Implements IDatabaseConfigurator.SQLServerDBName
         Return m_Dsn
     End Function
 
     Public Function SQLServerFileName(ByVal CompanyCode As String, ByVal SeasonCode As String) As String Implements IDatabaseConfigurator.SQLServerFileName
-        Return m_Dsn & If(SeasonCode = "", "", "_" & SeasonCode)
+        Return SQLServerDBName(CompanyCode) & If(SeasonCode = "", "", "_" & SeasonCode)
     End Function
 
     Public ReadOnly Property ScriptName As String Implements IDatabaseConfigurator.ScriptName
@@ -56,7 +56,7 @@ Public Class GDsnDatabaseConfigurator
         End Get
     End Property
 
-    Public ReadOnly Property JobType As EDBJob Implements IDatabaseConfigurator.JobType
+    Public Overridable ReadOnly Property JobType As EDBJob Implements IDatabaseConfigurator.JobType
         Get
             Return EDBJob.EBExternal
         End Get

@@ -5,13 +5,14 @@
 ''' the script &lt;DSN&gt;.jpa.
 ''' </summary>
 Public MustInherit Class GDsnEngine
-    Implements IDatabaseConfigurator
+    Inherits GDsnDatabaseConfigurator
     Protected DB As GMDB
 
     ''' <summary>The name of the engine's DSN.</summary>
     Public ReadOnly Property DSN As String
 
     Protected Sub New(ByVal DSN As String)
+        MyBase.New(DSN)
         Me.DSN = DSN
     End Sub
 
@@ -36,36 +37,12 @@ Public MustInherit Class GDsnEngine
         DB = Nothing
     End Sub
 
-    ''' <summary>The DSN of a company's database (every company is in the one database of the DSN); Nothing when it is not there.</summary>
-    Public Function GetDSN(ByVal CompanyCode As String) As GDsn Implements IDatabaseConfigurator.GetDSN
-        Return New GDsnDatabaseConfigurator(DSN).GetDSN(CompanyCode)
-    End Function
-
     ''' <summary>The SQL Server database of a company: the DSN's name and the company's code.</summary>
-    Public Function SQLServerDBName(ByVal CompanyCode As String) As String Implements IDatabaseConfigurator.SQLServerDBName
+    Public Overrides Function SQLServerDBName(ByVal CompanyCode As String) As String
         Return DSN & CompanyCode
     End Function
 
-    ''' <summary>The file of the SQL Server database of a company in a season.</summary>
-    Public Function SQLServerFileName(ByVal CompanyCode As String, ByVal SeasonCode As String) As String Implements IDatabaseConfigurator.SQLServerFileName
-        Return SQLServerDBName(CompanyCode) & If(SeasonCode = "", "", "_" & SeasonCode)
-    End Function
-
-    Public ReadOnly Property HasPhotoPath As Boolean Implements IDatabaseConfigurator.HasPhotoPath
-
-    Public ReadOnly Property ScriptName As String Implements IDatabaseConfigurator.ScriptName
-        Get
-            Return DSN & ".jpa"
-        End Get
-    End Property
-
-    Public ReadOnly Property DataTransfertScriptName As String Implements IDatabaseConfigurator.DataTransfertScriptName
-        Get
-            Return DSN & ".G7"
-        End Get
-    End Property
-
-    Public ReadOnly Property JobType As EDBJob Implements IDatabaseConfigurator.JobType
+    Public Overrides ReadOnly Property JobType As EDBJob
         Get
             Return EDBJob.EJAdmin
         End Get
