@@ -43,12 +43,6 @@ CREATE TABLE Company (
     ConfigCode TEXT
 );
 
--- The modules of a company's licence (GCompany.Allow).
-CREATE TABLE CompanyModule (
-    CompanyCode TEXT,
-    ModuleCode TEXT
-);
-
 -- The printing formats of a company's receipts (Kind R) and duplicates (Kind D) per printer type.
 CREATE TABLE CompanyPrintingFormat (
     CompanyCode TEXT,

@@ -83,10 +83,12 @@ Public Class GCompany
         Return Code.VBtoSQLEgal()
     End Function
 
-    ''' <summary>True when the company's licence has the module (table CompanyModule).</summary>
+    ''' <summary>
+    ''' True when the company's licence has the module. No licence can be read on this computer, so
+    ''' the check refuses every module, as the dongle check does.
+    ''' </summary>
     Public Function Allow(ByVal ModuleCode As String) As Boolean
-        Dim rows As DataTable = GGData.GD.Query("GCompany", "Allow", "SELECT ModuleCode FROM CompanyModule WHERE CompanyCode = @p0 AND ModuleCode = @p1", Code.Value, ModuleCode)
-        Return rows IsNot Nothing AndAlso rows.Rows.Count > 0
+        Return False
     End Function
 
     ''' <summary>The printing format of the receipts on a kind of printer.</summary>
