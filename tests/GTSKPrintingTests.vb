@@ -230,6 +230,7 @@ Public Class GTSKPrintingTests
         Assert.True(r.TraceRequest)
         DMain.TreatRequest(r)
         Assert.StartsWith("Send:", r.TraceData.Single())
+        Assert.Contains(" Send:", File.ReadAllText(m_Root.Combine("TRACE", "GTSKPrinting.log")))
 
         Assert.Equal(1, TestRoot.AnsweringDialogs(Sub() DMain.frmPrinting.mnuPrinter_Click(DMain.MyNotifyIcon.ContextMenu.MenuItems(0), EventArgs.Empty)))
         Assert.True(File.Exists(m_Root.Combine("DEVICE", "PRINTER1", "OUT", "TEST.txt")))

@@ -214,4 +214,16 @@ Partial Public Class GUISaleTests
         Assert.Equal({"No card in the reader"}, messages)
         Assert.Contains("Quantity=1", Ejected("C1"))
     End Sub
+
+    <Fact>
+    Public Sub ACardWrittenAndPutBackIsReadAgainForAnotherReload()
+        CardReader()
+        InTheReader("D1", 0, "DEB", "Credit=10")
+        Dim putBack As Action(Of Form) = Sub(question)
+                                             File.Move(m_Root.Combine("DEVICE", "MAGCARD", "OUT", "D1.TXT"), m_Root.Combine("DEVICE", "MAGCARD", "IN", "CARD.TXT"))
+                                             AnswerYes(question)
+                                         End Sub
+        OnTheSaleScreen(Sub(sale) sale.cmdMagneticCard.PerformClick(), Reloading("20"), putBack, Reloading("5"), AnswerNo)
+        Assert.Contains("Credit=35", File.ReadAllLines(m_Root.Combine("DEVICE", "MAGCARD", "IN", "CARD.TXT")))
+    End Sub
 End Class

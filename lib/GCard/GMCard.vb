@@ -136,6 +136,7 @@ Public Class GMCard
             Return False
         End If
         Dim lines As New List(Of String) From {CardNumber, "CardType=" & CInt(Card.CardType), "OwnerCompanyCode=" & CStr(Card.OwnerCompanyCode)}
+        lines.AddRange(File.ReadLines(CardFile).Where(Function(line) line.Split("="c)(0).Trim() = "ContractCode"))
         For Each line As Object In Card.WriteData()
             lines.Add(CStr(line))
         Next

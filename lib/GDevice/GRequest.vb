@@ -99,6 +99,7 @@ Public Class GRequest
 
     Public Sub AddTraceData(ByVal Text As String)
         TraceData.Add(Text)
+        If TraceRequest Then GGDevice.TraceWithRequest(GBasicCS.TraceLevel.INFORMATION, Text, Me)
     End Sub
 
     Public Sub DeleteAllRTicketsCodes()
