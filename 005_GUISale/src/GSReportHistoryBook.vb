@@ -92,9 +92,9 @@ Friend Class GSReportHistoryBook
          ' headers.
          .FFormulas(CShort(lIndex + 13)) = "FOPayment='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 1)) & "'"
          .FFormulas(CShort(lIndex + 14)) = "FORepayment='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 1)) & "'"
-         .FFormulas(CShort(lIndex + 15)) = "FOCancel='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 2)) & "'"
+         .FFormulas(CShort(lIndex + 15)) = "FOCancel='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 4)) & "'"
          .FFormulas(CShort(lIndex + 16)) = "FOLinkTicket=''"
-         .FFormulas(CShort(lIndex + 17)) = "FOVoucher='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 4)) & "'"
+         .FFormulas(CShort(lIndex + 17)) = "FOVoucher='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 2)) & "'"
          .FFormulas(CShort(lIndex + 18)) = "FOVoucherLinkTicket=''"
          .FFormulas(CShort(lIndex + 19)) = "FOCancelLinkTicket=''"
          .FFormulas(CShort(lIndex + 20)) = "FOVoucherCancel='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(7, 5)) & "'"
