@@ -118,13 +118,18 @@ Public Class GICBedDayTests
     End Sub
 
     <Fact>
-    Public Sub InitFailsWithoutItsIniOrMessageFile()
+    Public Sub InitFailsWithoutItsIniOrMessageFileAndSaysWhich()
+        Dim shown As New List(Of String)
         For Each missing As String In {m_Root.Combine("INI", "GICBedDay.ini"), m_Root.Combine("Message", "GICBedDay.MSG")}
             Dim kept As String = File.ReadAllText(missing)
             File.Delete(missing)
             GICBedDay.GGlobal.InitOK = False
-            Assert.Equal(1, TestRoot.Answering(Sub() Assert.False(New GGICBedDay().Init(m_Company)), Sub(box) box.Close()))
+            Assert.Equal(1, TestRoot.Answering(Sub() Assert.False(New GGICBedDay().Init(m_Company)), Sub(box)
+                                                                                                      shown.Add(GUISaleTests.MessageBoxText(box))
+                                                                                                      box.Close()
+                                                                                                  End Sub))
             File.WriteAllText(missing, kept)
         Next
+        Assert.Equal({"Cannot read the message file name in the configuration file GICBedDay.ini", "Cannot read the message file GICBedDay"}, shown)
     End Sub
 End Class

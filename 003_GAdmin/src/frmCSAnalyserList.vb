@@ -402,6 +402,9 @@ Friend Class frmCSAnalyserList
 		
 		nbErr = 0
 		
+		' Mono takes the Refresh button's anchor (Top, Right) before the tab page has the window's
+		' size: put it at the page's right.
+		cmdRefresh.Left = _SSTab_TabPage0.ClientSize.Width - cmdRefresh.Width - 5
 		InitTDBGrid()
 		' LoadMessage names the file tab through TABFILE, so it must run while that tab still
 		' exists, before non-administrators lose it below.

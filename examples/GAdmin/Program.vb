@@ -99,7 +99,9 @@ Module Program
                 ok = GADM.ControlSale.ReceiveControlSale(company) AndAlso ListControl(GADM)
             Case "controldelete" ' controldelete <internal ref>: the row, and the till's control row of its session
                 Dim row As GCCashState = Nothing
-                ok = ListControl(GADM, a(0), row) AndAlso row IsNot Nothing AndAlso GADM.ControlSale.DeleteCCashState(company, row)
+                ok = ListControl(GADM, a(0), row)
+                If ok AndAlso row Is Nothing Then GADM.Error.InitWithString("Control row not found", GBasic.GDeclaration.EErrorLevel.EError, "Program", "controldelete", a(0))
+                ok = ok AndAlso row IsNot Nothing AndAlso GADM.ControlSale.DeleteCCashState(company, row)
             Case "deskhere" ' deskhere <desk>: whether the desk's accounting data comes to this desk
                 Console.WriteLine("Transmitted here {0}, auxiliary central {1}", GADM.ControlSale.IsCashDeskTranmittedHere(company, New GBString(a(0))), GADM.ControlSale.IsCentralAux)
                 ok = True

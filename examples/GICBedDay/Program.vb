@@ -9,7 +9,7 @@ Module Program
         Dim periodEnd As New GBDate(Date.Parse(args(2), Globalization.CultureInfo.InvariantCulture))
         Dim GI As GGInvoicing = New GIGlobal().GI
         Dim plugin As New GGICBedDay()
-        If Not plugin.Init(company) Then Return 1
+        If Not plugin.Init(company) Then Return Fail(If(plugin.Error_Renamed.message.Message = "", New GData.GDGlobal().GD.Error, plugin.Error_Renamed))
         Dim followup As New GContractFollowup()
         If Not plugin.FindContractFollowup(company, customer, followup) OrElse Not followup.Generate() Then Return Fail(New GData.GDGlobal().GD.Error)
         Console.WriteLine("{0}, contract {1}: bed days beyond the contract {2:0.00}, invoiced {3:0.00}; sales {4:0.00}, invoiced {5:0.00}; left to invoice {6:0.00}",

@@ -35,7 +35,7 @@ Partial Public Class GGBasic
     ''' <summary>Text of an init failure, given before any message file can be read.</summary>
     Public Shared Function MessageForInit(ByVal message As EInitMessages) As String
         Select Case message
-            Case EInitMessages.EimCannotReadMsgPrtConfig, EInitMessages.EFIMDefaultMessage
+            Case EInitMessages.EimCannotReadMsgPrtConfig, EInitMessages.EFIMMessage
                 Return "Cannot read the message file name in the configuration file"
             Case EInitMessages.EIMFileNotFound
                 Return "File not found:"

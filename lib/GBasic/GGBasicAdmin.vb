@@ -35,7 +35,9 @@ Partial Public Class GGBasic
 
     ''' <summary>True when the folder exists (and, with WriteAccess, takes a new file).</summary>
     Public Function DirIsAccessible(ByVal Folder As String, Optional ByVal WriteAccess As Boolean = False) As Boolean
-        Return New GDirectory() With {.Root = Folder}.IsAccessible(WriteAccess)
+        If New GDirectory() With {.Root = Folder}.IsAccessible(WriteAccess) Then Return True
+        [Error].InitWithString(If(Directory.Exists(Folder), "Cannot write into the folder", "Folder not found"), EErrorLevel.EError, "GGBasic", "DirIsAccessible", Folder, "", 0, "")
+        Return False
     End Function
 
     ''' <summary>True when the file exists; ShowError says so when it does not.</summary>

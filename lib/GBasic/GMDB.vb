@@ -21,6 +21,7 @@ Public Class GMDB
             Result = m_Database.Query(Sql, Values)
             Return True
         Catch ex As Exception
+            Call New GBGlobal().GB.Error.InitWithString(ex.Message, EErrorLevel.EError, "GMDB", "ExecuteQueryWithResult", Sql, "", 0, "")
             Return False
         End Try
     End Function
@@ -48,6 +49,7 @@ Public Class GMDB
             m_Database.Execute(Sql, Values)
             Return True
         Catch ex As Exception
+            Call New GBGlobal().GB.Error.InitWithString(ex.Message, EErrorLevel.EError, "GMDB", "ExecuteQuery", Sql, "", 0, "")
             Return False
         End Try
     End Function

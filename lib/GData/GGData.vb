@@ -36,7 +36,7 @@ Partial Public Class GGData
         End Get
     End Property
 
-    ''' <summary>The folder of the files that the stations share (photos); GPath until the admin tool sets it.</summary>
+    ''' <summary>The folder of the files that the stations share (photos, the shared databases); GB.GSharedPath until the admin tool sets it.</summary>
     Public Property GSharedPath As String = ""
 
     ''' <summary>The season and sale settings (table Config).</summary>
@@ -112,7 +112,7 @@ Partial Public Class GGData
         config.Init(GB.ConcatDirectoryFile(GB.GPath, "INI\GData.ini"))
         config.ReadString("Database", "GData", "GData", dsnName, False)
         If dsnName <> "" Then m_DSN = dsnName
-        If GSharedPath = "" Then GSharedPath = GB.GPath
+        If GSharedPath = "" Then GSharedPath = GB.GSharedPath
         If Not ConnectDB() Then Return False
         GViewSupport.m_ViewPermissionSupports = Nothing ' read again from the data opened
 
