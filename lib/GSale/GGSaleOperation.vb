@@ -205,9 +205,9 @@ Partial Public Class GGSale
         Return True
     End Function
 
-    ''' <summary>The first main line of a transaction still to print; FindNextSOperationToEdit gives the next ones.</summary>
+    ''' <summary>The first main line, or link line printed apart, of a transaction still to print; FindNextSOperationToEdit gives the next ones.</summary>
     Public Function FindFirstSOperationToEdit(ByVal TransactionCode As Integer, ByRef SOperation As GSOperation) As Boolean
-        StartCursor(ECursor.ToEdit, Query("GGSale", "FindFirstSOperationToEdit", SessionSql & " AND TransactionCode = @p2 AND NumberOfPrinted = -1 AND OperationType IN (@p3, @p4, @p5, @p6) ORDER BY InternalRef", m_SCashState.CompanyCode.Value, m_SCashState.InternalRef.Value, TransactionCode, CInt(EOperation.EOPSale), CInt(EOperation.EOPAutomaticReturn), CInt(EOperation.EOPCancellation), CInt(EOperation.EOPAutomaticReturnCancellation)))
+        StartCursor(ECursor.ToEdit, Query("GGSale", "FindFirstSOperationToEdit", SessionSql & " AND TransactionCode = @p2 AND NumberOfPrinted = -1 AND (OperationType IN (@p3, @p4, @p5, @p6) OR OperationType IN " & QueryLinkOperations() & ") ORDER BY InternalRef", m_SCashState.CompanyCode.Value, m_SCashState.InternalRef.Value, TransactionCode, CInt(EOperation.EOPSale), CInt(EOperation.EOPAutomaticReturn), CInt(EOperation.EOPCancellation), CInt(EOperation.EOPAutomaticReturnCancellation)))
         Return FindNextSOperationToEdit(SOperation)
     End Function
 
