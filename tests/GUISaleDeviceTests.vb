@@ -49,7 +49,7 @@ Partial Public Class GUISaleTests
                             sale.TapeProcess("Payment")
                             sale.cmdAdd.PerformClick()
                             PrintTheQueue(sale)
-                        End Sub, TakingThePhoto)
+                        End Sub, ChoosingTheMedium("C"), TakingThePhoto)
         Dim info As String = CStr(m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'PHO'"))
         Assert.Equal(info & ".jpg", Path.GetFileName(temporary.Single()))
         ' Kept in the shared photo folder.
@@ -64,7 +64,7 @@ Partial Public Class GUISaleTests
         OnTheSaleScreen(Sub(sale)
                             SellAndPay(sale, "DAY")
                             PrintTheQueue(sale)
-                        End Sub, TakingThePhoto)
+                        End Sub, ChoosingTheMedium("C"), TakingThePhoto)
         Dim serial As String = CStr(m_Root.Scalar(m_Session, "SELECT Info FROM SSaleMoreInfo WHERE Code = 'CTNUM'"))
         Assert.True(File.Exists(Path.Combine(UpgradeSupport.GD.GSharedPath, "Photo", "Control", "1_" & serial & "_" & Date.Today.ToString("yyyyMMdd") & ".jpg")))
     End Sub

@@ -17,4 +17,40 @@ Partial Public Class GUISaleTests
                         End Sub)
         Assert.Equal("DAY 1 1|INS 1 2", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(TicketCode || ' ' || NumberOfPrinted || ' ' || NumFirstTicket, '|') FROM SOperation WHERE TicketCode <> ''")))
     End Sub
+
+    <Fact>
+    Public Sub TheDialogOfTheDetailsIsDisposedOnceClosed()
+        ' Left to Mono's finalizer, a dialog that had an owner ends the till.
+        Dim detail As Form = Nothing
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            ChooseRow(sale, 1)
+                            sale.TapeProcess("Detail")
+                        End Sub, Sub(form)
+                                     detail = form
+                                     form.Close()
+                                 End Sub)
+        Assert.True(detail.IsDisposed)
+    End Sub
+
+    ''' <summary>The medium of the photo chosen in its window: A the automat, C the camera.</summary>
+    Friend Shared Function ChoosingTheMedium(ByVal medium As String) As Action(Of Form)
+        Return Sub(form)
+                   Dim choice As frmPhSupport = DirectCast(form, frmPhSupport)
+                   choice.lstPhSupport.SelectedIndex = If(medium = "A", 0, 1)
+                   choice.cmdOK.PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub ThePhotoIsTakenOnTheMediumChosenAndTheAutomatTakesItsOwn()
+        APhotoToTake()
+        OnTheSaleScreen(Sub(sale)
+                            Sell(sale, "DAY")
+                            Sell(sale, "DAY")
+                        End Sub, ChoosingTheMedium("A"), ChoosingTheMedium("C"), TakingThePhoto)
+        ' Both lines are sold; only the second one keeps a photo at the till.
+        Assert.Equal(2L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
+        Assert.Equal("3", m_Root.Scalar(m_Session, "SELECT group_concat(CAST(SOperation_InternalRef AS INTEGER)) FROM SSaleMoreInfo WHERE Code = 'PHO'"))
+    End Sub
 End Class

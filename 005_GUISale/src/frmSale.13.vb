@@ -508,12 +508,14 @@ Partial Friend Class frmSale
         If bDisplayOnly = True Then
             Dim fDetailLink As New frmDetailLinkTicket
             fDetailLink.ShowDialog()
+            fDetailLink.Dispose()
             Refresh()
         Else
             ' The choice dialog opens only when at least one optional link was found.
             If NbOptional <> 0 Then
                 Dim fLinkTicket As New frmLinkTicket
                 fLinkTicket.ShowDialog()
+                fLinkTicket.Dispose()
                 Refresh()
             End If
         End If
@@ -626,7 +628,12 @@ Partial Friend Class frmSale
                                 If ClientPhotoExists Then
                                     SMPhoto.ShowPhoto(SOperation, SSaleMoreInfo, True)
                                 Else
-                                    If SMPhoto.ECamera Then
+                                    ' The cashier chooses the medium; the automat takes its photo itself.
+                                    Dim fPhSupport As New frmPhSupport
+                                    fPhSupport.ShowDialog()
+                                    fPhSupport.Dispose()
+                                    If fPhSupport.PhSupport = "A" Then SSaleMoreInfo.Info.Value = ""
+                                    If SMPhoto.ECamera And fPhSupport.PhSupport = "C" Then
                                         SMPhoto.ShowPhoto(SOperation, SSaleMoreInfo, False)
                                         Refresh()
                                     End If
@@ -642,6 +649,7 @@ Partial Friend Class frmSale
                             Dim fMoreInfo As New frmMoreInfo
                             fMoreInfo.IsUpdate = False
                             fMoreInfo.ShowDialog()
+                            fMoreInfo.Dispose()
                             Refresh()
                         End If
                         ' AddTicket False ends the whole entry at once.

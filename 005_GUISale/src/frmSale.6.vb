@@ -37,6 +37,7 @@ Partial Friend Class frmSale
 					Dim DetailForm As New frmDetail
 					DetailForm.InternalRef = TDBGridSale.Columns.Item(0).CellText(Index)
 					DetailForm.ShowDialog()
+					DetailForm.Dispose()
 					Refresh()
 					UpgradeSupport.GUIGUIGlobal_definst.GU.SetFocus(mskQuantity)
 				End If
@@ -122,6 +123,7 @@ Partial Friend Class frmSale
 						Dim CancelTransactionForm As New frmCancelTransaction
 						CancelTransactionForm.TransactionCode = CInt(TDBGridSale.Columns.Item(1).CellText(CurPos))
 						CancelTransactionForm.ShowDialog()
+						CancelTransactionForm.Dispose()
 						Refresh()
 						' Re-applying the current mode resets the input fields after the cancel
 						' dialog.
@@ -366,6 +368,7 @@ Partial Friend Class frmSale
 							If ChangeForm.PriceGroupWasUpdatedWithSuccess Then
 								UpdateGrid(True)
 							End If
+							ChangeForm.Dispose()
 						End If
 					End If
 					SetFocusOperationType()
