@@ -53,4 +53,14 @@ Partial Public Class GUISaleTests
         Assert.Equal(2L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode = 'DAY'"))
         Assert.Equal("3", m_Root.Scalar(m_Session, "SELECT group_concat(CAST(SOperation_InternalRef AS INTEGER)) FROM SSaleMoreInfo WHERE Code = 'PHO'"))
     End Sub
+
+    <Fact>
+    Public Sub TheSearchByTransactionOpensWithNothingToSearch()
+        Dim searchOn As Boolean = True
+        OnTheSaleScreen(Sub(sale)
+                            sale.mnuSearchTransaction_Click(Nothing, Nothing)
+                            searchOn = Opened(Of frmSearchTransaction)().cmdSearch.Enabled
+                        End Sub)
+        Assert.False(searchOn)
+    End Sub
 End Class

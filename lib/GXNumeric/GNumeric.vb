@@ -160,5 +160,7 @@ Public Class GNumeric
 
     Public Sub EndInit() Implements ISupportInitialize.EndInit
         m_Initializing = False
+        ' The text that the form set as it loaded raises Change once, as each change does.
+        OnValueChanged()
     End Sub
 End Class
