@@ -141,11 +141,15 @@ Partial Public Class GUISaleTests
     Public Sub ASkiTimeTicketGivenBackByItsBarCodePaysPartOfTheTransactionAtOnce()
         CardReader()
         InTheReader("9", 3, "")
+        Dim toPay As String = ""
         OnTheSaleScreen(Sub(sale)
                             Sell(sale, "DAY")
                             sale.TapeProcess("BarCodeTemposki")
+                            toPay = sale.lblTotalAmount.Text
                         End Sub, GivingBack("B1"))
-        Assert.Equal("3 7.5|0 -7.5", m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation WHERE TicketLabel = 'B1' OR TicketCode = 'PAY'"))
+        ' The credit line counts neither as a sale nor as a payment: 45.00 less the 7.50 of the debit line.
+        Assert.Contains("37.50", toPay)
+        Assert.Equal("6 7.5|0 -7.5", m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation WHERE TicketLabel = 'B1' OR TicketCode = 'PAY'"))
     End Sub
 
     <Fact>

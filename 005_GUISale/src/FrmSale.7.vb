@@ -78,6 +78,9 @@ Partial Friend Class frmSale
 				' cancellation.
 				If (GSaleGSLGlobal_definst.GSL.IsSaleOperation(OperationType) Or GSaleGSLGlobal_definst.GSL.IsVoucherOperation(OperationType)) And (Not GSaleGSLGlobal_definst.GSL.IsCancelOperation(OperationType)) Then
 					OK = GSaleGSLGlobal_definst.GSL.FindLastOperation(SOperationTmp)
+					' Before anything is sold in a new transaction, its header stands for the payment
+					' (Cash) that closed the transaction before.
+					If SOperationTmp.OperationType = GSale.GDeclaration.EOperation.VenteInit Then SOperationTmp.OperationType = GSale.GDeclaration.EOperation.Cash
 
 					Select Case OperationType
 						Case GSale.GDeclaration.EOperation.Sale, GSale.GDeclaration.EOperation.DepositSale

@@ -15,8 +15,9 @@ Public Module GDeclaration
     ''' lines (link tickets and deposits, which point to their main line): sale 0 (link 7),
     ''' voucher of a contract customer 4 (link 10), cancel 8 (link 9), voucher cancel 11 (link
     ''' 12). A cancel keeps a positive amount. 2 is a payment, 3 the change given back (a negative
-    ''' payment), 6 the line that starts each transaction, 13 a cash line without ticket. The other
-    ''' names of a value are the names the callers give it.
+    ''' payment), 6 the line that starts each transaction (and a credit line of a ski-time ticket,
+    ''' counted neither as a sale nor as a payment), 13 a cash line without ticket. The other names
+    ''' of a value are the names the callers give it.
     ''' </summary>
     Public Enum EOperation
         EOPSale = 0
@@ -95,7 +96,6 @@ Public Module GDeclaration
         EOPReturn = EOPChange
         EOperationRefund = EOPChange
         EOperationCancelPayment = EOPChange
-        EOperationCreditAvoir = EOPChange
         ' Voucher of a contract customer, order entry (4).
         EOReturn = EOPAutomaticReturn
         EReturn = EOPAutomaticReturn
@@ -119,6 +119,7 @@ Public Module GDeclaration
         EOPBalanceTicketSale = EOPStar
         EOTOrderBookDeposit = EOPStar
         EOperationCreditTemposki = EOPStar
+        EOperationCreditAvoir = EOPStar
         EOperationPayOnAccount = EOPStar
         ESOTransaction = EOPStar
         ' Link of a sale: link ticket or deposit (7).

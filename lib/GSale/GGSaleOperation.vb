@@ -450,9 +450,8 @@ Partial Public Class GGSale
                                                    Dim operation As New GSOperation()
                                                    Dim operations, supports As Short
                                                    operation.Read(row)
-                                                   If Not operation.DeleteWithRepeat(operations, supports, False) Then Return False
+                                                   If Not operation.DeleteWithInfos(operations, supports, False) Then Return False
                                                    total += operations
-                                                   Exit For
                                                Next
                                                Return True
                                            End Function)

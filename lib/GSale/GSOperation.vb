@@ -244,11 +244,39 @@ Public Class GSOperation
     End Function
 
     ''' <summary>
-    ''' Removes the operation and every operation of its transaction entered after it, with their
-    ''' supports, extra information and errors.
+    ''' Removes the operation with its link lines and deposits (as DeleteWithInfos) and numbers the
+    ''' operations entered after it, with what is kept under their keys, on from the lines before
+    ''' it, so that the session's references run on with no gap.
     ''' </summary>
     Public Function DeleteWithRepeat(ByRef NbOperation As Short, ByRef NbSupport As Short, ByVal GCommit As Boolean) As Boolean
-        Return DeleteOperations("TransactionCode = @p3 AND InternalRef >= @p2", NbOperation, NbSupport, GCommit, CompanyCode.Value, SCashState_InternalRef.Value, InternalRef, TransactionCode)
+        Dim later As DataTable = Engine.Query("GSOperation", "DeleteWithRepeat", "SELECT InternalRef FROM SOperation WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND InternalRef > @p2 AND MainInternalRef <> @p2 AND CautionInternalRef <> @p2 ORDER BY InternalRef", CompanyCode.Value, SCashState_InternalRef.Value, InternalRef)
+        If later Is Nothing Then Return False
+        Dim operations, supports As Short
+        Dim ok As Boolean = Engine.Write(GCommit, Function()
+                                                      If Not DeleteWithInfos(operations, supports, False) Then Return False
+                                                      Dim NewRef As Double = InternalRef
+                                                      For Each row As DataRow In later.Rows
+                                                          Dim Refs() As Object = {CompanyCode.Value, SCashState_InternalRef.Value, GBConvert.FieldNumber(row(0)), NewRef}
+                                                          For Each sql As String In {"UPDATE SOperation SET InternalRef = @p3" & KeySql,
+                                                                                     "UPDATE SOperation SET MainInternalRef = @p3 WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND MainInternalRef = @p2",
+                                                                                     "UPDATE SOperation SET CautionInternalRef = @p3 WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND CautionInternalRef = @p2"}
+                                                              If Not Engine.Execute("GSOperation", "DeleteWithRepeat", sql, Refs) Then Return False
+                                                              Engine.ExecuteShared(sql, Refs)
+                                                          Next
+                                                          For Each table As String In OwnedTables
+                                                              Dim sql As String = "UPDATE " & table & " SET SOperation_InternalRef = @p2 WHERE SCashState_InternalRef = @p0 AND SOperation_InternalRef = @p1"
+                                                              If Not Engine.Execute("GSOperation", "DeleteWithRepeat", sql, SCashState_InternalRef.Value, Refs(2), NewRef) Then Return False
+                                                              If table = "SSaleMoreInfo" Then Engine.ExecuteShared(sql, SCashState_InternalRef.Value, Refs(2), NewRef)
+                                                          Next
+                                                          NewRef += 1
+                                                      Next
+                                                      Return True
+                                                  End Function)
+        If ok Then
+            NbOperation = operations
+            NbSupport = supports
+        End If
+        Return ok
     End Function
 
     ' ---- Link lines and deposits ----
