@@ -23,8 +23,6 @@ Partial Public Class GUISaleTests
 
     <Fact>
     Public Sub ALineOfThePaidTransactionIsCancelledBeforeAnythingIsSold()
-        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
-        File.WriteAllText(settings, File.ReadAllText(settings).Replace("CancelTime=00:00:00", "CancelTime=00:10:00"))
         Dim toPay As String = ""
         OnTheSaleScreen(Sub(sale)
                             SellAndPay(sale, "DAY")
