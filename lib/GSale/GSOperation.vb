@@ -163,6 +163,9 @@ Public Class GSOperation
 
     Private Const KeySql As String = " WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND InternalRef = @p2"
 
+    ''' <summary>The operation @p2 with its link lines and deposits.</summary>
+    Private Const WithInfosSql As String = "(InternalRef = @p2 OR (InternalRef > @p2 AND (MainInternalRef = @p2 OR CautionInternalRef = @p2)))"
+
     ''' <summary>The statements that remove the operation and everything kept under its key.</summary>
     Private Shared ReadOnly OwnedTables() As String = {"SSaleSupport", "SSaleMoreInfo", "SPaymentMoreInfo", "SError"}
 
@@ -205,8 +208,8 @@ Public Class GSOperation
                                      End Function)
     End Function
 
-    ''' <summary>Removes operations of the session and everything kept under their keys; Count gets how many.</summary>
-    Private Function DeleteOperations(ByVal Where As String, ByRef NbOperation As Short, ByRef NbSupport As Short, ByVal GCommit As Boolean, ByVal ParamArray Values() As Object) As Boolean
+    ''' <summary>Removes operations of the session and everything kept under their keys; Count gets how many. With NumberOn the operations after them take the freed references.</summary>
+    Private Function DeleteOperations(ByVal Where As String, ByRef NbOperation As Short, ByRef NbSupport As Short, ByVal GCommit As Boolean, ByVal NumberOn As Boolean, ByVal ParamArray Values() As Object) As Boolean
         Dim refs As DataTable = Engine.Query("GSOperation", "Delete", "SELECT InternalRef FROM SOperation WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND " & Where, Values)
         If refs Is Nothing Then Return False
         Dim operations As Short = 0
@@ -226,7 +229,7 @@ Public Class GSOperation
                                                           Engine.ExecuteShared("DELETE FROM SOperation" & KeySql, operationKey)
                                                           operations += 1S
                                                       Next
-                                                      Return True
+                                                      Return Not NumberOn OrElse NumberOnLaterOperations()
                                                   End Function)
         If ok Then
             NbOperation = operations
@@ -240,7 +243,7 @@ Public Class GSOperation
     ''' information and errors. NbOperation and NbSupport get how many operations and supports went.
     ''' </summary>
     Public Function DeleteWithInfos(ByRef NbOperation As Short, ByRef NbSupport As Short, ByVal GCommit As Boolean) As Boolean
-        Return DeleteOperations("(InternalRef = @p2 OR (InternalRef > @p2 AND (MainInternalRef = @p2 OR CautionInternalRef = @p2)))", NbOperation, NbSupport, GCommit, CompanyCode.Value, SCashState_InternalRef.Value, InternalRef)
+        Return DeleteOperations(WithInfosSql, NbOperation, NbSupport, GCommit, False, CompanyCode.Value, SCashState_InternalRef.Value, InternalRef)
     End Function
 
     ''' <summary>
@@ -249,34 +252,30 @@ Public Class GSOperation
     ''' it, so that the session's references run on with no gap.
     ''' </summary>
     Public Function DeleteWithRepeat(ByRef NbOperation As Short, ByRef NbSupport As Short, ByVal GCommit As Boolean) As Boolean
-        Dim later As DataTable = Engine.Query("GSOperation", "DeleteWithRepeat", "SELECT InternalRef FROM SOperation WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND InternalRef > @p2 AND MainInternalRef <> @p2 AND CautionInternalRef <> @p2 ORDER BY InternalRef", CompanyCode.Value, SCashState_InternalRef.Value, InternalRef)
+        Return DeleteOperations(WithInfosSql, NbOperation, NbSupport, GCommit, True, CompanyCode.Value, SCashState_InternalRef.Value, InternalRef)
+    End Function
+
+    ''' <summary>Once the operation is removed, gives the operations of the session after it the next references from its own.</summary>
+    Private Function NumberOnLaterOperations() As Boolean
+        Dim later As DataTable = Engine.Query("GSOperation", "DeleteWithRepeat", "SELECT InternalRef FROM SOperation WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND InternalRef > @p2 ORDER BY InternalRef", CompanyCode.Value, SCashState_InternalRef.Value, InternalRef)
         If later Is Nothing Then Return False
-        Dim operations, supports As Short
-        Dim ok As Boolean = Engine.Write(GCommit, Function()
-                                                      If Not DeleteWithInfos(operations, supports, False) Then Return False
-                                                      Dim NewRef As Double = InternalRef
-                                                      For Each row As DataRow In later.Rows
-                                                          Dim Refs() As Object = {CompanyCode.Value, SCashState_InternalRef.Value, GBConvert.FieldNumber(row(0)), NewRef}
-                                                          For Each sql As String In {"UPDATE SOperation SET InternalRef = @p3" & KeySql,
-                                                                                     "UPDATE SOperation SET MainInternalRef = @p3 WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND MainInternalRef = @p2",
-                                                                                     "UPDATE SOperation SET CautionInternalRef = @p3 WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND CautionInternalRef = @p2"}
-                                                              If Not Engine.Execute("GSOperation", "DeleteWithRepeat", sql, Refs) Then Return False
-                                                              Engine.ExecuteShared(sql, Refs)
-                                                          Next
-                                                          For Each table As String In OwnedTables
-                                                              Dim sql As String = "UPDATE " & table & " SET SOperation_InternalRef = @p2 WHERE SCashState_InternalRef = @p0 AND SOperation_InternalRef = @p1"
-                                                              If Not Engine.Execute("GSOperation", "DeleteWithRepeat", sql, SCashState_InternalRef.Value, Refs(2), NewRef) Then Return False
-                                                              If table = "SSaleMoreInfo" Then Engine.ExecuteShared(sql, SCashState_InternalRef.Value, Refs(2), NewRef)
-                                                          Next
-                                                          NewRef += 1
-                                                      Next
-                                                      Return True
-                                                  End Function)
-        If ok Then
-            NbOperation = operations
-            NbSupport = supports
-        End If
-        Return ok
+        Dim NewRef As Double = InternalRef
+        For Each row As DataRow In later.Rows
+            Dim Refs() As Object = {CompanyCode.Value, SCashState_InternalRef.Value, GBConvert.FieldNumber(row(0)), NewRef}
+            For Each sql As String In {"UPDATE SOperation SET InternalRef = @p3" & KeySql,
+                                       "UPDATE SOperation SET MainInternalRef = @p3 WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND MainInternalRef = @p2",
+                                       "UPDATE SOperation SET CautionInternalRef = @p3 WHERE CompanyCode = @p0 AND SCashState_InternalRef = @p1 AND CautionInternalRef = @p2"}
+                If Not Engine.Execute("GSOperation", "DeleteWithRepeat", sql, Refs) Then Return False
+                Engine.ExecuteShared(sql, Refs)
+            Next
+            For Each table As String In OwnedTables
+                Dim sql As String = "UPDATE " & table & " SET SOperation_InternalRef = @p2 WHERE SCashState_InternalRef = @p0 AND SOperation_InternalRef = @p1"
+                If Not Engine.Execute("GSOperation", "DeleteWithRepeat", sql, SCashState_InternalRef.Value, Refs(2), NewRef) Then Return False
+                If table = "SSaleMoreInfo" Then Engine.ExecuteShared(sql, SCashState_InternalRef.Value, Refs(2), NewRef)
+            Next
+            NewRef += 1
+        Next
+        Return True
     End Function
 
     ' ---- Link lines and deposits ----
