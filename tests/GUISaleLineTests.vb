@@ -6,17 +6,18 @@ Partial Public Class GUISaleTests
     <Fact>
     Public Sub ALineDeletedTakesOnlyItselfAndTheNextLineSoldFollowsTheLast()
         OnTheSaleScreen(Sub(sale)
-                            ' Day passes for one, two and three; the first is deleted before the third is sold.
-                            For Each quantity As String In {"1", "2", "3"}
-                                If quantity = "3" Then
-                                    ChooseRow(sale, 1)
-                                    sale.cmdDelete.PerformClick()
-                                End If
-                                sale.ActiveControl = sale.txtTicketCode
-                                sale.txtTicketCode.Text = "DAY"
-                                sale.mskQuantity.Text = quantity
-                                sale.cmdAdd.PerformClick()
-                            Next
+                            Dim sellDays As Action(Of String) = Sub(quantity)
+                                                                    sale.ActiveControl = sale.txtTicketCode
+                                                                    sale.txtTicketCode.Text = "DAY"
+                                                                    sale.mskQuantity.Text = quantity
+                                                                    sale.cmdAdd.PerformClick()
+                                                                End Sub
+                            ' Day passes for one and two; the first is deleted before a third for three is sold.
+                            sellDays("1")
+                            sellDays("2")
+                            ChooseRow(sale, 1)
+                            sale.cmdDelete.PerformClick()
+                            sellDays("3")
                         End Sub)
         Assert.Equal("2 2|3 3", m_Root.Scalar(m_Session, "SELECT group_concat(CAST(InternalRef AS INTEGER) || ' ' || Quantity, '|') FROM SOperation WHERE TicketCode = 'DAY'"))
     End Sub

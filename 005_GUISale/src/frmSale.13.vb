@@ -631,9 +631,10 @@ Partial Friend Class frmSale
                                     ' The cashier chooses the medium; the automat takes its photo itself.
                                     Dim fPhSupport As New frmPhSupport
                                     fPhSupport.ShowDialog()
+                                    Dim PhSupport As String = fPhSupport.PhSupport
                                     fPhSupport.Dispose()
-                                    If fPhSupport.PhSupport = "A" Then SSaleMoreInfo.Info.Value = ""
-                                    If SMPhoto.ECamera And fPhSupport.PhSupport = "C" Then
+                                    If PhSupport = "A" Then SSaleMoreInfo.Info.Value = ""
+                                    If SMPhoto.ECamera And PhSupport = "C" Then
                                         SMPhoto.ShowPhoto(SOperation, SSaleMoreInfo, False)
                                         Refresh()
                                     End If
