@@ -190,6 +190,24 @@ Partial Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheKeycardFollowUpListsThePassagesOfTheChipAskedAndNothingWithoutAnAnswer()
+        Gates()
+        m_Root.Execute("DB/GSDControl.MDB", "INSERT INTO Passage VALUES ('1', 'A1', '2026-12-01 09:00:00', 'Gate 1', 'P1'), ('1', 'A1', '2026-12-02 09:00:00', 'Gate 2', 'P1'), ('1', 'B2', '2026-12-02 10:00:00', 'Gate 3', 'P2')")
+        Dim passages As String = Nothing
+        ' The menu's report is refused by the company's licence (SControlData): the test begins behind it.
+        Dim follow As Action = Sub() UpgradeSupport.GWGSDControlGWGSDCGlobal_definst.GWGSDC.ShowReport(GGlobal.UI.CompanyCode, GWGSDControl.GDeclaration.EReportControlName.EFollowKeycard)
+        Assert.Equal(3, OnTheSaleScreen(Sub(sale)
+                                            follow()
+                                            follow()
+                                        End Sub, Typing("A1"),
+                                        Sub(list)
+                                            passages = String.Join("|", AllControls(list).OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Gate").Value))
+                                            list.Close()
+                                        End Sub, Typing(""), CloseBox))
+        Assert.Equal("Gate 2|Gate 1", passages)
+    End Sub
+
+    <Fact>
     Public Sub TheRefundTakesTheClientContractCustomerAndVoucherChosenInItsSaleContext()
         Gates("SSRefund", "SCRMClientManagement")
         m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 1, 0, 0)")

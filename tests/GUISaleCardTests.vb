@@ -126,6 +126,20 @@ Partial Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub TheTransactionAfterASkiTimeCardCreditStartsOnItsOwnAndAsksOnlyItsSales()
+        CardReader()
+        InTheReader("7", 3, "")
+        Dim toPay As String = ""
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdTempoSki.PerformClick()
+                            Sell(sale, "DAY")
+                            Sell(sale, "DAY")
+                            toPay = sale.lblTotalAmount.Text
+                        End Sub, GivingBack("B1"))
+        Assert.Contains("90.00", toPay)
+    End Sub
+
+    <Fact>
     Public Sub ASkiTimeCardPaysTheTicketOfTheTransactionFromItsCredit()
         CardReader()
         InTheReader("8", 3, "", "Avoir=50")
@@ -149,7 +163,7 @@ Partial Public Class GUISaleTests
                         End Sub, GivingBack("B1"))
         ' The credit line counts neither as a sale nor as a payment: 45.00 less the 7.50 of the debit line.
         Assert.Contains("37.50", toPay)
-        Assert.Equal("6 7.5|0 -7.5", m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation WHERE TicketLabel = 'B1' OR TicketCode = 'PAY'"))
+        Assert.Equal("13 7.5|0 -7.5", m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation WHERE TicketLabel = 'B1' OR TicketCode = 'PAY'"))
     End Sub
 
     <Fact>

@@ -15,9 +15,9 @@ Public Module GDeclaration
     ''' lines (link tickets and deposits, which point to their main line): sale 0 (link 7),
     ''' voucher of a contract customer 4 (link 10), cancel 8 (link 9), voucher cancel 11 (link
     ''' 12). A cancel keeps a positive amount. 2 is a payment, 3 the change given back (a negative
-    ''' payment), 6 the line that starts each transaction (and a credit line of a ski-time ticket,
-    ''' counted neither as a sale nor as a payment), 13 a cash line without ticket. The other names
-    ''' of a value are the names the callers give it.
+    ''' payment), 6 the line that starts each transaction, 13 a cash line without ticket (the credit
+    ''' line of a ski-time ticket given back), counted neither as a sale nor as a payment. The other
+    ''' names of a value are the names the callers give it.
     ''' </summary>
     Public Enum EOperation
         EOPSale = 0
@@ -119,7 +119,6 @@ Public Module GDeclaration
         EOPBalanceTicketSale = EOPStar
         EOTOrderBookDeposit = EOPStar
         EOperationCreditTemposki = EOPStar
-        EOperationCreditAvoir = EOPStar
         EOperationPayOnAccount = EOPStar
         ESOTransaction = EOPStar
         ' Link of a sale: link ticket or deposit (7).
@@ -172,6 +171,7 @@ Public Module GDeclaration
         EODirectPayment = EOPCashPu
         EODepense = EOPCashPu
         EOperationCashManagement = EOPCashPu
+        EOperationCreditAvoir = EOPCashPu
         ' A card withdrawal.
         EOPPrelevement = EOperationWithdrawal
     End Enum

@@ -157,9 +157,9 @@ Partial Public Class GGSale
         Return OperationType
     End Function
 
-    ''' <summary>The amount of an operation as it weighs in the sales: a cancel counts against, a payment not at all.</summary>
+    ''' <summary>The amount of an operation as it weighs in the sales: a cancel counts against; a payment, a transaction's first line and a cash line without ticket not at all.</summary>
     Private Function SaleAmount(ByVal OperationType As EOperation, ByVal Amount As Double) As Double
-        If IsPaymentOperation(OperationType) OrElse OperationType = EOperation.EOPStar Then Return 0
+        If IsPaymentOperation(OperationType) OrElse OperationType = EOperation.EOPStar OrElse OperationType = EOperation.EOPCashPu Then Return 0
         Return If(IsCancelOperation(OperationType), -Amount, Amount)
     End Function
 
