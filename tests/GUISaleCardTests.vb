@@ -115,18 +115,7 @@ Partial Public Class GUISaleTests
     End Function
 
     <Fact>
-    Public Sub ASkiTimeCardIsCreditedWithTheUnusedValueOfATicketGivenBack()
-        CardReader()
-        InTheReader("7", 3, "")
-        OnTheSaleScreen(Sub(sale) sale.cmdTempoSki.PerformClick(), GivingBack("B1"))
-        ' Half of the 15.00 left unused on B1.
-        Assert.Equal("15.0 7.5", m_Root.Scalar(m_Session, "SELECT TicketPrice || ' ' || Amount FROM SOperation WHERE TicketLabel = 'B1'"))
-        Assert.Contains("Avoir=7.5", Ejected("7"))
-        Assert.Equal("7", m_Root.Scalar("DB/GTempo.MDB", "SELECT CardNumber FROM TempoTicket WHERE CreditDate IS NOT NULL"))
-    End Sub
-
-    <Fact>
-    Public Sub TheTransactionAfterASkiTimeCardCreditStartsOnItsOwnAndAsksOnlyItsSales()
+    Public Sub ASkiTimeCardIsCreditedWithTheUnusedValueOfATicketGivenBackAndTheNextTransactionAsksOnlyItsSales()
         CardReader()
         InTheReader("7", 3, "")
         Dim toPay As String = ""
@@ -137,6 +126,10 @@ Partial Public Class GUISaleTests
                             toPay = sale.lblTotalAmount.Text
                         End Sub, GivingBack("B1"))
         Assert.Contains("90.00", toPay)
+        ' Half of the 15.00 left unused on B1.
+        Assert.Equal("15.0 7.5", m_Root.Scalar(m_Session, "SELECT TicketPrice || ' ' || Amount FROM SOperation WHERE TicketLabel = 'B1'"))
+        Assert.Contains("Avoir=7.5", Ejected("7"))
+        Assert.Equal("7", m_Root.Scalar("DB/GTempo.MDB", "SELECT CardNumber FROM TempoTicket WHERE CreditDate IS NOT NULL"))
     End Sub
 
     <Fact>
