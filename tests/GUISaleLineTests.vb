@@ -7,10 +7,8 @@ Partial Public Class GUISaleTests
     Public Sub ALineDeletedTakesOnlyItselfAndTheNextLineSoldFollowsTheLast()
         OnTheSaleScreen(Sub(sale)
                             Dim sellDays As Action(Of String) = Sub(quantity)
-                                                                    sale.ActiveControl = sale.txtTicketCode
-                                                                    sale.txtTicketCode.Text = "DAY"
                                                                     sale.mskQuantity.Text = quantity
-                                                                    sale.cmdAdd.PerformClick()
+                                                                    Sell(sale, "DAY")
                                                                 End Sub
                             ' Day passes for one and two; the first is deleted before a third for three is sold.
                             sellDays("1")
