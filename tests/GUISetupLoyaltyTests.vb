@@ -61,8 +61,8 @@ Public Class GUISetupLoyaltyTests
     <Fact>
     Public Sub InstallCopiesFilesCreatesSiteAndShortcut()
         Dim form As frmWelcome = OpenForm()
-        ' An empty and a non-numeric answer are asked again.
-        Assert.Equal(3, Deploy(form, "", "abc", "8081"))
+        ' A non-numeric answer and a port out of range are asked again.
+        Assert.Equal(3, Deploy(form, "abc", "70000", "8081"))
 
         Assert.True(File.Exists(Path.Combine(ServicePath, "web.config")))
         Assert.True(File.Exists(Path.Combine(ServicePath, "bin", "README.txt")))
@@ -79,6 +79,15 @@ Public Class GUISetupLoyaltyTests
         Assert.Contains("Create WebSite <Loyalty> on port 8081", log)
         Assert.EndsWith("Setup completed" & vbCrLf, log)
         Assert.False(form.cmdDeploy.Enabled)
+        form.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CancelAtThePortStopsTheInstall()
+        Dim form As frmWelcome = OpenForm()
+        Assert.Equal(1, Deploy(form, ""))
+        Assert.False(File.Exists(Path.Combine(m_Root, "Windows", "System32", "inetsrv", "config", "applicationHost.config")))
+        Assert.EndsWith("Setup failed" & vbCrLf, File.ReadAllText(Path.Combine(m_Root, "Log", "GUISetupLoyalty.log")))
         form.Close()
     End Sub
 
@@ -140,8 +149,10 @@ Public Class GUISetupLoyaltyTests
     <Fact>
     Public Sub WithoutIISManagerDeployAndAdminAreDisabled()
         Directory.Delete(IISManagerFolder, True)
+        Directory.CreateDirectory(ServicePath)
         Dim form As frmWelcome = OpenForm()
         Assert.Contains("Error : IIS is not installed on this computer", form.txtTrace.Text)
+        Assert.Equal("", form.lblWelcome.Text)
         Assert.False(form.cmdDeploy.Enabled)
         Assert.False(form.cmdLunchIISAdmin.Enabled)
         form.Close()

@@ -38,7 +38,7 @@ Public Class frmWelcome
             mode = ESetupMode.EError
         End If
 
-        If Directory.Exists(GetWebServicePath()) Then
+        If mode <> ESetupMode.EError AndAlso Directory.Exists(GetWebServicePath()) Then
             mode = ESetupMode.EUpdate
         End If
 
@@ -101,7 +101,8 @@ Public Class frmWelcome
 
             Do
                 portValue = InputBox("Please set a port number for the loyalty website", "loyalty website creation", "1980")
-            Loop While (portValue = "" OrElse Not Integer.TryParse(portValue, port) OrElse port <= 0)
+                If portValue = "" Then Throw New OperationCanceledException("Website creation cancelled")
+            Loop While (Not Integer.TryParse(portValue, port) OrElse port <= 0 OrElse port > 65535)
 
             Trace("Create WebSite <Loyalty> on port " & port)
             ' "*:port:" binds every IP address on that port with no host name. The site root is
@@ -224,9 +225,9 @@ Public Class frmWelcome
                 Trace("Copy file to " & destFileName)
             End If
         Catch ex As Exception
-            ' Errors are logged and swallowed, so setup goes on and can still report "Setup
-            ' completed".
+            ' Errors are logged and rethrown, so setup stops and reports "Setup failed".
             Trace(ex.Message)
+            Throw
         End Try
     End Sub
 
