@@ -48,6 +48,7 @@ Public Class GBackup
         ' on every path that gets this far. The early returns above happen before this point,
         ' so they leave connections untouched.
         GADMI.DisconnectAll()
+        Try
 
         ok = True
         ' [Enum].GetValues returns members sorted by value, so tasks always run in ascending
@@ -94,7 +95,9 @@ Public Class GBackup
             End Try
         End If
 
+        Finally
         GADMI.ConnectAll()
+        End Try
 
         Return ok
 
@@ -121,6 +124,7 @@ Public Class GBackup
         GADMI.DisconnectDB()
 
         Dim ok As Boolean = True
+        Try
         For Each content As EBackupContent In [Enum].GetValues(GetType(EBackupContent))
             If IsContent(contentToRestore, content) Then
                 Dim task As BackupTask = GetTask(content)
@@ -157,8 +161,10 @@ Public Class GBackup
             End If
         End If
 
+        Finally
         GADMI.ConnectAll()
         GADMI.ConnectDB()
+        End Try
 
         Return ok
 
@@ -512,7 +518,9 @@ Public Class GBackup
                 LogFile.Log(TraceLevel.LEVEL_GDEBUG, String.Format("Change UNC ItemName for [{0}]", ItemName))
                 ' Entries are cut to start at DB/, matching the season data path used by
                 ' Restore.
-                ItemName = ItemName.Substring(ItemName.IndexOf("DB/"))
+                If ItemName.IndexOf("DB/") >= 0 Then
+                    ItemName = ItemName.Substring(ItemName.IndexOf("DB/"))
+                End If
             End If
         End Sub
 
@@ -627,6 +635,8 @@ Public Class GBackup
                             Return SaveSQLServerDB(dsn, content, path, SQLServerBackupDirectory)
                         End If
                 End Select
+                LogFile.Log(TraceLevel.LEVEL_GWARNING, String.Format("Invalid DSN type [{0}]", dsn.Name() & " " & CStr(dsn.Type)))
+                Return TaskResultEnum.NothingDone
             End If
         End Function
 
@@ -846,9 +856,9 @@ Public Class GBackup
         Public Overrides Function Archive(ByVal companyCode As String, ByVal season As GSeason, ByVal path As String) As TaskResultEnum
             Dim result As TaskResultEnum = ArchiveDatabase(GGCLientGGCGlobal_definst.GGC.GetDSN(companyCode), EBackupContent.CRM, season, path)
 
-            ' A NothingDone from the database does not stop the photo step. From here on the
-            ' photo step alone decides the result, so the CRM flag can still be recorded.
-            If result = TaskResultEnum.Failure Then
+            ' A NothingDone from the database also stops the task, so the CRM flag is recorded
+            ' only when the database was archived.
+            If result <> TaskResultEnum.Success Then
                 Return result
             End If
 
