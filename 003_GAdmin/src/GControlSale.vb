@@ -208,6 +208,7 @@ Public Class GControlSale
             ' IsAjusted mirrors the reaffected flag, not the adjusted one.
             CCashState.IsAjusted = CCashState.Status.HasFlag(GSale.GDeclaration.ECashStateStatus.ECSSReaffected)
             If (Not CCashState.AddNew) Then
+                rs.Close()
                 Return False
             End If
             rs.MoveNext()
@@ -542,6 +543,7 @@ Public Class GControlSale
         ' rsImp reads the local control database and rs reads the imported file. Both use the same
         ' filter on the company and the desk named in the ZIP.
         If (Not MDBCS.ExecuteQueryWithResult(Req, rsImp, lCount)) Then
+            MDBDAOImp.Dispose()
             Return False
         End If
 
@@ -550,6 +552,8 @@ Public Class GControlSale
             " AND CashDeskCode" & CashDeskZIP.VBtoSQLEgal() & _
             " ORDER BY InternalRef"
         If (Not MDBDAOImp.ExecuteQueryWithResult(Req, rs, lCount)) Then
+            rsImp.Close()
+            MDBDAOImp.Dispose()
             Return False
         End If
         Dim irTarget As String
