@@ -66,8 +66,8 @@ Public Class GGAdmin
       End If
       ' FindConfig only succeeds when the Config table holds exactly one row.
       If ok Then ok = MADMConfig.FindConfig(ADMConfig)
-      ' InitOK is set whatever ok is, so a later call skips every step and returns True.
-      InitOK = True
+      ' InitOK is set only when every step succeeded, so a later call runs the steps again after a failure.
+      InitOK = ok
     End If
 
     Init = ok
