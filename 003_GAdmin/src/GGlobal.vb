@@ -39,7 +39,7 @@ Module GGlobal
     CleanInvoicing = GBasicGBGlobal_definst.GB.MakeDirectory(GBasicGBGlobal_definst.GB.Temp)
     If CleanInvoicing Then
       DBPath = GBasicGBGlobal_definst.GB.Temp & "\GInvoicing.mdb"
-      CopyFile(GBasicGBGlobal_definst.GB.G7Path & "\ModelDB\GInvoicing.mdb", DBPath)
+      CleanInvoicing = CopyFile(GBasicGBGlobal_definst.GB.G7Path & "\ModelDB\GInvoicing.mdb", DBPath)
     End If
 
     If CleanInvoicing Then CleanInvoicing = DBDAO.Init(DBPath, False)
@@ -75,10 +75,10 @@ Module GGlobal
       CleanInvoicing = DBDAO.ExecuteQuery(query)
       LogFile.LogStatus(GBasicCS.TraceLevel.TLVerbose, "Restore LetterConfig", CleanInvoicing)
     End If
+    ' The DAO connection is closed before the rebuilt file is copied over path.
+    DBDAO.Dispose()
     If CleanInvoicing Then
-      ' The DAO connection is closed before the rebuilt file is copied over path.
-      DBDAO.Dispose()
-      CopyFile(DBPath, path)
+      CleanInvoicing = CopyFile(DBPath, path)
     End If
   End Function
 

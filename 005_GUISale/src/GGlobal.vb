@@ -256,6 +256,7 @@ Friend Module GGlobal
         Dim CDMCodes As New Collection
         Dim strResult As String = ""
         Dim bDisco As Boolean
+        Dim SaleFailed As Boolean
         Dim OpLocCode As Short
         Dim strUserID As GBasic.GBString = New GBasic.GBString
 
@@ -296,9 +297,11 @@ Friend Module GGlobal
         End If
         If Ok Then
             Ok = UpgradeSupport.GSaleGSLGlobal_definst.GSL.GetSCashState(UI.CompanyCode, OpDate, CashdeskCode, CashierCode, operCode, OpLocCode)
+            SaleFailed = Not Ok
         End If
         If Ok Then
             Ok = UpgradeSupport.GSaleGSLGlobal_definst.GSL.LockDatabase
+            SaleFailed = Not Ok
         End If
         If Ok Then
             ' The model is looked up with the company and model codes from the cash state just
@@ -331,7 +334,11 @@ Friend Module GGlobal
             UI.CompanyLabel.Value = UI.Company.Name.Value
             Application.Run(frmSale.DefInstance)
         Else
-            GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
+            If SaleFailed Then
+                GUI.GErrorMessage.Display(UpgradeSupport.GSaleGSLGlobal_definst.GSL.Error, True, "", "", Nothing)
+            Else
+                GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
+            End If
             UpgradeSupport.GSaleGSLGlobal_definst.GSL.UnLockDatabase()
             If bDisco Then
                 UI.CashDesk.Disconnect(1)
