@@ -547,7 +547,7 @@ Error_:
                 flagOK = file.Copy(dest & "\" & dirName & "\GInvoicing.mdb", True)
                 flagOK = GGlobal.CleanInvoicing(dest & "\" & dirName & "\GInvoicing.mdb")
             End If
-            flagSubDir = dirEnum.FindNextSubDirectory(dirName)
+            flagSubDir = dirEnum.FindNextSubDirectoryWithoutPath(dirName)
         End While
 
         Return flagOK
@@ -1040,6 +1040,7 @@ Error_:
             srcgInvoicing.Dispose()
             DSNtmp.Delete(False)
         Else
+            srcgInvoicing.Dispose()
             flagOK = False
         End If
 

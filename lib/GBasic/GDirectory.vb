@@ -17,28 +17,24 @@ Public Class GDirectory
     End Function
 
     Private m_SubDirectories As Queue(Of String)
-    Private m_WithoutPath As Boolean
 
     ''' <summary>The first sub-folder of the folder (its full path); False when there is none.</summary>
     Public Function FindFirstSubDirectory(ByRef Name As String) As Boolean
         m_SubDirectories = New Queue(Of String)(If(Directory.Exists(Root), Directory.GetDirectories(Root).OrderBy(Function(d) d), Enumerable.Empty(Of String)()))
-        m_WithoutPath = False
         Return FindNextSubDirectory(Name)
     End Function
 
-    ''' <summary>The next sub-folder of the folder, in the form that the first of the walk gave; False after the last.</summary>
+    ''' <summary>The next sub-folder of the folder (its full path); False after the last.</summary>
     Public Function FindNextSubDirectory(ByRef Name As String) As Boolean
         If m_SubDirectories Is Nothing OrElse m_SubDirectories.Count = 0 Then Return False
         Name = m_SubDirectories.Dequeue()
-        If m_WithoutPath Then Name = Path.GetFileName(Name)
         Return True
     End Function
 
-    ''' <summary>As FindFirstSubDirectory, the name of the sub-folder only (and so the next ones).</summary>
+    ''' <summary>As FindFirstSubDirectory, the name of the sub-folder only.</summary>
     Public Function FindFirstSubDirectoryWithoutPath(ByRef Name As String) As Boolean
         If Not FindFirstSubDirectory(Name) Then Return False
         Name = Path.GetFileName(Name)
-        m_WithoutPath = True
         Return True
     End Function
 
