@@ -230,7 +230,7 @@ Public Class GMReset
                 Counter = Counter + 1
                 If Counter > 2 Then
                     If GADMI.Error.ErrNumber = -2147217802 Then
-                        [Continue] = (MsgBox(GADMI.Error.message.Message, MsgBoxStyle.Exclamation) = MsgBoxResult.Ok)
+                        [Continue] = (MsgBox(GADMI.Error.message.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel) = MsgBoxResult.Ok)
                     Else
                         [Continue] = False
                     End If
@@ -269,7 +269,7 @@ Public Class GMReset
                     Counter = Counter + 1
                     If Counter > 2 Then
                         If GADMI.Error.ErrNumber = -2147217802 Then
-                            [Continue] = (MsgBox(GADMI.Error.message.Message, MsgBoxStyle.Exclamation) = MsgBoxResult.Ok)
+                            [Continue] = (MsgBox(GADMI.Error.message.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel) = MsgBoxResult.Ok)
                         Else
                             [Continue] = False
                         End If
