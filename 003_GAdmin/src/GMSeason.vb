@@ -117,8 +117,10 @@ Friend Class GMSeason
         SQLText = "DELETE FROM Season"
         SQLText = SQLText & " WHERE Code" & Code.VBtoSQLEgal
         If GCommit Then RetValue = MDB.BeginTransaction
-        RetValue = MDB.ExecuteQuery(SQLText)
-        If GCommit Then MDB.EndTransaction(RetValue)
+        If RetValue Then
+            RetValue = MDB.ExecuteQuery(SQLText)
+            If GCommit Then MDB.EndTransaction(RetValue)
+        End If
         LogFile.LogStatus(TraceLevel.Info, String.Format("Delete season ({0})", Code.Value), RetValue)
         DeleteSeason = RetValue
     End Function
@@ -135,9 +137,12 @@ Friend Class GMSeason
         SQLText = "UPDATE Season SET Status=" & GDeclaration.EStatus.Closed
         SQLText = SQLText & " WHERE Code" & Code.VBtoSQLEgal
         SQLText = SQLText & " AND Status=" & GDeclaration.EStatus.Current
+        RetValue = True
         If GCommit Then RetValue = MDB.BeginTransaction
-        RetValue = MDB.ExecuteQuery(SQLText)
-        If GCommit Then MDB.EndTransaction(RetValue)
+        If RetValue Then
+            RetValue = MDB.ExecuteQuery(SQLText)
+            If GCommit Then MDB.EndTransaction(RetValue)
+        End If
         LogFile.LogStatus(TraceLevel.Info, "Update season status", RetValue)
         CloseCurrent = RetValue
     End Function
