@@ -149,6 +149,7 @@ Friend Class frmAccountAnalyser
 		frmDetail.CSIRef = CSIRef
 		frmDetail.Icon = Me.Icon
 		frmDetail.ShowDialog()
+		frmDetail.Dispose()
 		
 		Cursor = System.Windows.Forms.Cursors.Default
 	End Sub

@@ -102,6 +102,7 @@ Friend Class frmCSAnalyserList
 		If Ret Then
 			SCSID.CompanyCode = NewCompinyCode
 			SCSID.ShowDialog()
+			SCSID.Dispose()
 			' The closing is disconnected only after it was loaded and the detail form has been
 			' closed.
 			UpgradeSupport.GSaleGSLGlobal_definst.GSL.DisconnectSCashState()
