@@ -323,6 +323,9 @@ Friend Class frmCSAnalyserDetail
         ' AnalyseAsc depends on nbOp and on the grid rows written here, including COPTYPE of the
         ' synthetic rows, so this call must run first.
         AnalyseDesc()
+        On Error Resume Next
+        GetResult.Close()
+        On Error GoTo 0
         AnalyseAsc()
 
         TDBGrid.Refresh()
@@ -629,6 +632,7 @@ Friend Class frmCSAnalyserDetail
         Dim SContractCustomerCode As New GBasic.GBString
         Dim STransactionCode As Integer
         Dim SInternalRef As String
+        Dim nbRows As Integer
 
         'Reset values
         SInternalRef = ""
@@ -641,6 +645,7 @@ Friend Class frmCSAnalyserDetail
         ' row count), so the grid row total saved from AnalyseDesc is put back here. It includes
         ' the synthetic transaction rows.
         nbOp = i
+        nbRows = nbOp
         ' The grid was filled in descending order, so this ascending pass walks the grid rows from
         ' the bottom up. Row i must stay in step with the record just read.
         i = nbOp - 1
@@ -692,6 +697,7 @@ Friend Class frmCSAnalyserDetail
             i -= 1
             Result = FindNextSOperation(GetResult(), SOperation)
         Loop
+        nbOp = nbRows
     End Sub
 
     '
