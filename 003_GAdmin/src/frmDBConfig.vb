@@ -239,7 +239,7 @@ Friend Class frmDBConfig
 
 		fraDBPotoPath.Visible = ShowPotoPath
 		' The backup row appears only for a SQL Server DSN of an external job.
-		fraBackupLocation.Visible = (DSN.Type = GBasic.GDeclaration.EDBDriverType.EDBSQLServer And Component.JobType = GBasic.GDeclaration.EDBJob.EBExternal)
+		fraBackupLocation.Visible = (Not DSN Is Nothing AndAlso (DSN.Type = GBasic.GDeclaration.EDBDriverType.EDBSQLServer And Component.JobType = GBasic.GDeclaration.EDBJob.EBExternal))
 		Call LoadMessage()
 		Call UpdateContext()
 		formLoaded = True
