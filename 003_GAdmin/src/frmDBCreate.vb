@@ -132,6 +132,7 @@ Friend Class frmDBCreate
             If tlcRes.Length > 0 Then
                 txtDatabaseName.Text = tlcRes(0).ToString
             End If
+            tlcSQL.Disconnect()
         End If
         Me.Cursor = System.Windows.Forms.Cursors.Default
         If Not tlcFoundServer Then
@@ -191,6 +192,7 @@ Friend Class frmDBCreate
                         ' show it.
                         UpgradeSupport.GBasicGBGlobal_definst.GB.Error.Init(GGlobal.MMessage, CInt(GGDeclaration.EMesType.ETypeMsgSQLServer), CInt(GGDeclaration.EMsgSQLServer.EMsgDatabaseNotExist), GBasic.GDeclaration.EErrorLevel.ENoError, "", "", txtDatabaseName.Text, "", 0, "")
                     End If
+                    tlcSQL.Disconnect()
                 End If
 
         End Select
@@ -240,7 +242,7 @@ Friend Class frmDBCreate
 
         If tlcFoundServer Then
             tlcFoundServer = tlcSQL.CreateDatabase(txtDatabaseName.Text, txtScriptPath.Text, DBFilename)
-            LogFile.LogStatus(GBasicCS.TraceLevel.tlTraceLevel3, String.Format("Database creation finished", txtDatabaseName.Text), tlcFoundServer)
+            LogFile.LogStatus(GBasicCS.TraceLevel.tlTraceLevel3, String.Format("Database creation finished [{0}]", txtDatabaseName.Text), tlcFoundServer)
         End If
         tlcSQL.Disconnect()
         CreateDB = tlcFoundServer
