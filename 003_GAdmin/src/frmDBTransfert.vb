@@ -109,6 +109,7 @@ Friend Class frmDBTransfert
 			If DatabaseNames.Length > 0 Then
                 txtDatabaseName.Text = DatabaseNames(0).ToString()
 			End If
+            SQLServer.Disconnect()
 		End If
 
         Cursor = System.Windows.Forms.Cursors.Default
@@ -374,7 +375,7 @@ Friend Class frmDBTransfert
             On Error Resume Next
             Dim tabledf As DAO.TableDef
             For Each tabledf In MDB.Base.TableDefs
-                If tabledf.Name = sourceTableName Then
+                If tabledf.Name = targetTableName Then
                     TargetTableDef = tabledf
                     Exit For
                 End If
@@ -432,16 +433,17 @@ Friend Class frmDBTransfert
             ' (SourceTableName empty). Linked tables go through the row-by-row branch.
             ExitOK = (SourceTableDef.SourceTableName = "" And TargetTableDef.SourceTableName = "")
             If ExitOK = True Then
-                strSQL = "INSERT INTO targetTableName (" & Fields & ") SELECT " & Fields & " FROM sourceTableName"
+                strSQL = "INSERT INTO [" & targetTableName & "] (" & Fields & ") SELECT " & Fields & " FROM [" & sourceTableName & "]"
                 ExitOK = MDB.BeginTransaction()
                 If ExitOK = True Then
                     On Error Resume Next
-                    MDB.ExecuteQuery(strSQL)
+                    ExitOK = False
+                    ExitOK = MDB.ExecuteQuery(strSQL)
                     On Error GoTo 0
 
-                    ExitOK = MDB.EndTransaction(ExitOK)
+                    ExitOK = MDB.EndTransaction(ExitOK) And ExitOK
 
-                    If ChkDelete.Checked Then
+                    If ExitOK = True And ChkDelete.Checked Then
                         strSQL = "SELECT COUNT(*) AS Num FROM " & sourceTableName
                         ExitOK = MDB.ExecuteQueryWithResult(strSQL, rsResultSet, SourceTableNumber)
                         ExitOK = ExitOK And SourceTableNumber = 1
@@ -607,7 +609,7 @@ Friend Class frmDBTransfert
             TraceMessage(Retour)
             ' The maximum is one above RecordCount because Value starts at 1. An empty table then
             ' gives Maximum 1 and Value 1, which is still a valid range.
-            progressData.Maximum = SourceTableDef.RecordCount + 1
+            progressData.Maximum = Math.Max(SourceTableDef.RecordCount, 0) + 1
             progressData.Value = 1
             Step_Renamed = 1
 
@@ -709,7 +711,7 @@ Friend Class frmDBTransfert
                                     If IsDBNull(rsResultSet.Fields(Index).Value) Then
                                         strSQL &= "NULL"
                                     Else
-                                        strSQL &= rsResultSet.Fields(Index).Value
+                                        strSQL &= Convert.ToString(rsResultSet.Fields(Index).Value, System.Globalization.CultureInfo.InvariantCulture)
                                     End If
                                 Case DAO.DataTypeEnum.dbDouble
                                     Dim GBDbl As GBasic.GBDouble = New GBasic.GBDouble
@@ -736,9 +738,14 @@ Friend Class frmDBTransfert
                                 ' NULL.
                                 Case DAO.DataTypeEnum.dbLongBinary
                                     strSQL = strSQL & "NULL"
-                                Case DAO.DataTypeEnum.dbCurrency, DAO.DataTypeEnum.dbBinary, DAO.DataTypeEnum.dbGUID, DAO.DataTypeEnum.dbVarBinary
-                                    strSQL = strSQL & ""
-                                    Debugger.Break()
+                                Case DAO.DataTypeEnum.dbCurrency
+                                    strSQL &= Convert.ToString(rsResultSet.Fields(Index).Value, System.Globalization.CultureInfo.InvariantCulture)
+                                Case DAO.DataTypeEnum.dbGUID
+                                    Dim GuidVal As Object = rsResultSet.Fields(Index).Value
+                                    If TypeOf GuidVal Is Byte() Then GuidVal = New Guid(CType(GuidVal, Byte())).ToString()
+                                    strSQL &= "'" & Convert.ToString(GuidVal).Trim("{"c, "}"c) & "'"
+                                Case DAO.DataTypeEnum.dbBinary, DAO.DataTypeEnum.dbVarBinary
+                                    strSQL &= "0x" & BitConverter.ToString(CType(rsResultSet.Fields(Index).Value, Byte())).Replace("-", "")
                             End Select
                         End If
                         If Index <> rsResultSet.Fields.Count - 1 Then strSQL = strSQL & ", "
@@ -790,6 +797,8 @@ Friend Class frmDBTransfert
                     TraceError()
                 End If
 
+            ElseIf ExitOK = True AndAlso rsResultSet IsNot Nothing Then
+                rsResultSet.Close()
             End If
             rsResultSet = Nothing
         End If
