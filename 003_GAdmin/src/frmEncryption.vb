@@ -93,10 +93,13 @@ Friend Class frmEncryption
 
     Private Sub cmdLoadFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLoadFile.Click
         Me.Cursor = Cursors.WaitCursor
-        Call LoadFile(txtPath.Text)
         ' LoadFile already ran UpdateContext with the previous state, so it is called again once
-        ' EFOLoad is set.
-        lastOperation = EFileOperation.EFOLoad
+        ' the new state is set.
+        If LoadFile(txtPath.Text) Then
+            lastOperation = EFileOperation.EFOLoad
+        Else
+            lastOperation = EFileOperation.EFONone
+        End If
         Call UpdateContext()
         Me.Cursor = Cursors.Default
     End Sub
@@ -165,7 +168,7 @@ Friend Class frmEncryption
         Dim status As Boolean
 
         txtFile.Text = ""
-        status = GB.FileIsAccessible(path)
+        status = GB.FileIsAccessible(path, True)
         If status = False Then
             Return False
         End If
