@@ -660,7 +660,8 @@ Public Class GContractFollowup
                     If ContractCustomer.InvoicingWithGroup.Value Then
                         ' With group invoicing, only tickets in the customer's group-ticket
                         ' collection count.
-                        InGroup = TCGroup.FindItem(Trim(MDBRSTmp2.rdoColumns("TicketCode").Value) & Trim(Str(MDBRSTmp2.rdoColumns("TicketMinUnit").Value))) Is Nothing = False
+                        GroupCode = TCGroup.FindItem(Trim(MDBRSTmp2.rdoColumns("TicketCode").Value) & Trim(Str(MDBRSTmp2.rdoColumns("TicketMinUnit").Value)))
+                        InGroup = GroupCode Is Nothing = False
                     End If
 
                     If InGroup Then
@@ -798,6 +799,10 @@ Public Class GContractFollowup
         Retour = True
 
         Retour = Invoice.Validate(GCommit)
+        If Retour = False Then
+            ValidateInvoice = False
+            Exit Function
+        End If
         Dim Inv As New GInvoicing.GInvoice
         If GI.FindInvoiceWithContractCustomer(Invoice.ContractCustomer_CompanyCode, Invoice.ContractCustomer_Code, Nothing, GInvoicing.GDeclaration.EInvoiceType.EInvoice, Inv) = True Then
             ValidateInvoice = True
