@@ -13,8 +13,8 @@ Public Class GGICBedDay
 
         R = True
 
-        ' Setup runs once per process. Once the shared flag is set, later calls on any instance
-        ' skip this block and return True.
+        ' Setup runs until it succeeds once per process. Once the shared flag is set, later calls
+        ' on any instance skip this block and only look up the company.
         If GGlobal.InitOK = False Then
             With GBasicGBGlobal_definst.GB
                 R = .Init(True)
@@ -50,7 +50,10 @@ Public Class GGICBedDay
                 End If
             End If
 
-            GGlobal.InitOK = True
+            If R = True Then GGlobal.InitOK = True
+        Else
+            Error_Renamed = GBasicGBGlobal_definst.GB.Error
+            R = GDataGDGlobal_definst.GD.FindCompany(CompanyCode, Company)
         End If
 
         Init = R
@@ -77,12 +80,14 @@ Public Class GGICBedDay
         Return R
     End Function
     ''' <summary>
-    ''' Each new instance replaces the shared Config and MMessage and becomes GGlobal.GICBDI.
+    ''' Until setup has succeeded, each new instance replaces the shared Config and MMessage; every new instance becomes GGlobal.GICBDI.
     ''' </summary>
     Private Sub Class_Initialize_Renamed()
         'Create Objects
-        GGlobal.Config = New GBasic.GConfig
-        GGlobal.MMessage = New GBasic.GMMessage
+        If GGlobal.InitOK = False Then
+            GGlobal.Config = New GBasic.GConfig
+            GGlobal.MMessage = New GBasic.GMMessage
+        End If
         Company = New GData.GCompany
 
         'Initialization
