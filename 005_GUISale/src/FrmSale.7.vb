@@ -350,6 +350,7 @@ Partial Friend Class frmSale
 				SClient.CustomerName.Value = frmChoiceClient.ChoicedClient.CustomerName.Value
 			End If
 
+			frmChoiceClient.Dispose()
 			frmChoiceClient = Nothing
 
 		ElseIf Not SMClient.InitClient(TransactionCode, SClient) And Not SMRental.InitClient(TransactionCode, SClient) Then
@@ -391,6 +392,7 @@ Partial Friend Class frmSale
 				SClient.Comment.Value = frmCustomerCapture.CustomerCapture.Comment.Value
 			End If
 
+			frmCustomerCapture.Dispose()
 			frmCustomerCapture = Nothing
 
 		End If
