@@ -98,7 +98,7 @@ Friend Class GGUISale
         C = UpgradeSupport.GBasicGBGlobal_definst.GB.Init(True)
         If C Then
             C = UpgradeSupport.GGPLApplication_definst.Init
-            C = UpgradeSupport.GUIGUIGlobal_definst.GU.Init
+            If C Then C = UpgradeSupport.GUIGUIGlobal_definst.GU.Init
             ' Adjustment mode shows the GUIAdj splash. Every other mode shows the GUISale one.
             If GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMadj Then
                 UpgradeSupport.GUIGUIGlobal_definst.GU.ShowSplash(GPLApplication.ApplicationEnum.GUIAdj)
