@@ -98,7 +98,7 @@ Friend Module GGlobal
                 ' Skips seven characters, the word "config" plus one separator, so "config ABC M1"
                 ' gives company "ABC" and cash desk model "M1". With no second word the model code
                 ' is empty.
-                strTemp = Right(strCommand, Len(strCommand) - 7)
+                strTemp = Mid(strCommand, 8)
                 intBlankPost2 = InStr(1, strTemp, " ")
                 If intBlankPost2 Then
                     GDCompanyCode.Value = Left(strTemp, intBlankPost2 - 1)
@@ -210,6 +210,11 @@ Friend Module GGlobal
                     If Not vw.Value AndAlso _
                         MsgBox(FindMsg(ELabel.HSH2ServerNoAnswer_1) + vbNewLine + _
                                    FindMsg(ELabel.HSH2ServerNoAnswer_2), MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+                        If UI.NoCare = False Then
+                            GDevice.GTskPrinting.StopTskPrinting(False)
+                        End If
+
+                        GDriverFactory.GReaderFactory.DisposeReaders()
                         Exit Sub
                     End If
                 End If
@@ -359,7 +364,7 @@ Friend Module GGlobal
 
         ' With no model code, no cash desk is connected and the configuration screen opens for the
         ' company alone.
-        If GDCDMCode.Value <> "" Then
+        If Ok AndAlso GDCDMCode.Value <> "" Then
             Ok = UpgradeSupport.GDataGDGlobal_definst.GD.FindCashDeskModel(GDCompanyCode, GDCDMCode, UI.CashDeskModel)
 
             If Ok Then
