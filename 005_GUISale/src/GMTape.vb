@@ -98,7 +98,9 @@ Friend Class GMTape
                     Tape.Code = Val(Mid(TLong(i), Index + 1, Len(TLong(i)) - Index - 1))
                     Tape.TEnabled = True
                     Tape.Section = Section
-                    Tapes.Add(Tape, Trim(Str(Tape.Code)) & Trim(Str(Tape.Mask)))
+                    If Not GBasicGBGlobal_definst.GB.ExistColItem(Tapes, Trim(Str(Tape.Code)) & Trim(Str(Tape.Mask))) Then
+                        Tapes.Add(Tape, Trim(Str(Tape.Code)) & Trim(Str(Tape.Mask)))
+                    End If
                 End If
             Next i
         End If
@@ -114,15 +116,18 @@ Friend Class GMTape
         Sql = Sql & " WHERE Code" & GGlobal.UI.Company.ConfigCodeToSQLEgal(True)
         Sql = Sql & " ORDER BY Code"
         If GDataGDGlobal_definst.GD.ExecuteQueryWithResult(Sql, rs, NbRows) Then
-            If NbRows Then
-                Do While Not rs.EOF
-                    ' Each company's section is named by its trimmed code. Its entries start with
-                    ' T for tickets or PG for price groups.
-                    LoadTapeTicketPG(rs.rdoColumns("tCode").Value)
-                    rs.MoveNext()
-                Loop
-            End If
-            rs.Close()
+            Try
+                If NbRows Then
+                    Do While Not rs.EOF
+                        ' Each company's section is named by its trimmed code. Its entries start with
+                        ' T for tickets or PG for price groups.
+                        LoadTapeTicketPG(rs.rdoColumns("tCode").Value)
+                        rs.MoveNext()
+                    Loop
+                End If
+            Finally
+                rs.Close()
+            End Try
         End If
         ' Company sections load before the general "Tape" section, so a company assignment wins a
         ' shared key combination. Only this last load decides the result.
