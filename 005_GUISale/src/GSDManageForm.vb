@@ -187,6 +187,7 @@ Public Class GSDManageForm
 
         ' Permissions from the last operation must be set before any Display call reads them.
         ' ResetControls hides every input first, then the Display calls choose what to show.
+        bRaiseEvent = False
         InitSaleCurrentContext()
         ResetControls()
 
@@ -322,7 +323,7 @@ Public Class GSDManageForm
         End If
 
         'Here the Client is linked to the currently selected Contract Customer 
-        Return (B2C.ContractCustomer_Code.Value = SC.B2B.Code.Value) And (B2C.ContractCustomer_CompanyCode.Value = SC.B2B.CompanyCode.Value)
+        Return (Not SC.B2B Is Nothing) AndAlso (B2C.ContractCustomer_Code.Value = SC.B2B.Code.Value) And (B2C.ContractCustomer_CompanyCode.Value = SC.B2B.CompanyCode.Value)
     End Function
 
     ''' <summary>
@@ -702,8 +703,8 @@ Public Class GSDManageForm
     End Sub
 
     Private Sub UpdateContext()
-        ' Validity is checked against the trimmed text box, not SC.Voucher.
-        GUIGUIGlobal_definst.GU.IsFieldValid(Not SC.B2BHasVoucher OrElse (MyControls.txtVoucher.Text.Trim <> ""), MyControls.lblVoucher)
+        ' Validity is checked against SC.Voucher, which holds the trimmed text box or the shown voucher.
+        GUIGUIGlobal_definst.GU.IsFieldValid(SC.IsVoucherOK, MyControls.lblVoucher)
         GUIGUIGlobal_definst.GU.IsFieldValid(Not (SC.PriceGroup Is Nothing), MyControls.lblPriceGroup)
     End Sub
 
