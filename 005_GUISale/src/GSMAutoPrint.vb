@@ -53,6 +53,7 @@ Friend Class GSMAutoPrint
 		frm.SupportCode = SupportCode
 		
 		frm.ShowDialog()
+		frm.Dispose()
 		
 		frm = Nothing
 		
@@ -251,7 +252,7 @@ Friend Class GSMAutoPrint
 	
 	Private Function ReadPaymentOperationFromFile(ByRef File As GBasic.GConfig, ByRef Section As String, ByRef TmpSOperation As GSale.GSOperation) As Boolean
 
-        InitDefaultSaleOperation(TmpSOperation)
+        InitDefaultPaymentOperation(TmpSOperation)
 
         ReadPaymentOperationFromFile = GSaleGSLGlobal_definst.GSL.ReadSOperationFromFile(File, Section, TmpSOperation, Culture)
 
