@@ -341,9 +341,12 @@ Friend Class GSMClient
 	End Sub
 	
 	Private Sub Class_Terminate_Renamed()
-		If IsLoyaltyCardAllowed Then
-			Call StopGTSKQuery()
-		End If
+		Call StopGTSKQuery()
+	End Sub
+	
+	Protected Overrides Sub Finalize()
+		Class_Terminate_Renamed()
+		MyBase.Finalize()
 	End Sub
 	
 	Public Function InitClient(ByRef TransactionCode As Integer, ByRef SClient As GSClient) As Boolean
@@ -934,8 +937,8 @@ Friend Class GSMClient
 					.ClientCompanyCode.Value = GGCLientGGCGlobal_definst.GGC.Client.CompanyCode.Value
 				End If
 			End With
-			bOK = GDataGDGlobal_definst.GD.FindTaxRate(Ticket.CompanyCode, Ticket.TaxCode, New GBasic.GBDate(Now), NewSOperation.TaxRate)
-			bOK = MGUISale.AddNewUpdateSOperation(NewSOperation, GDeclaration.EAddNewUpdateSOperation.EAddNewMode, False)
+			Call GDataGDGlobal_definst.GD.FindTaxRate(Ticket.CompanyCode, Ticket.TaxCode, New GBasic.GBDate(Now), NewSOperation.TaxRate)
+			bOK = bOK AndAlso MGUISale.AddNewUpdateSOperation(NewSOperation, GDeclaration.EAddNewUpdateSOperation.EAddNewMode, False)
 			If bOK And GGCLientGGCGlobal_definst.GGC.Client IsNot Nothing AndAlso GGCLientGGCGlobal_definst.GGC.Client.CurrentBadgeHisto IsNot Nothing Then
 				' Once a deposit line exists for the card, its unpaid flag is cleared and saved.
 				If GGCLientGGCGlobal_definst.GGC.Client.CurrentBadgeHisto.UnpaidCard.Value Then
@@ -1067,7 +1070,8 @@ Friend Class GSMClient
 						' Taken before the ticket is added. It is the reference passed to
 						' EditTickets for the operation added by MultiAddTicketOperation.
 						OperationRef = SOperation.InternalRef + 1
-						Call MultiAddTicketOperation(OutList("TicketCode"), PriceGroup, Support.Code.Value)
+						bOK = MultiAddTicketOperation(OutList("TicketCode"), PriceGroup, Support.Code.Value)
+						If Not bOK Then Exit For
 						' Only the final pass is flagged as last. With 5 cards, IsLast is True
 						' only when i = 5.
 						IsLast.Value = (i = TicketQuantity)
