@@ -25,6 +25,7 @@ Friend Class GSMDisplay
 			GUI.GErrorMessage.Display(GBasicGBGlobal_definst.GB.Error, True, "", "", Nothing)
 			' Dropping the driver makes Display, Clear and Dispose do nothing after a failed
 			' start.
+			DisplayDriver.Dispose()
 			DisplayDriver = Nothing
 			Init = False
 			Exit Function
