@@ -136,7 +136,7 @@ Friend Class GSMFreeTime
             ' The model is looked up by ticket code followed by usage, then loaded again by its
             ' own code below. If either lookup fails, management stays Nothing, an error is shown
             ' and add-ons and repayment are disabled.
-            If CType(loyaltyCard, GFreeTime.GGFreeTime).FindManagementModelFromTicket(GGlobal.UI.CompanyCode, GData.GDeclaration.ECardType.ECFreeTime, New GBasic.GBString(psft.TicketCode & psft.TicketUsage.ToString()), management) Then
+            If Not loyaltyCard Is Nothing AndAlso CType(loyaltyCard, GFreeTime.GGFreeTime).FindManagementModelFromTicket(GGlobal.UI.CompanyCode, GData.GDeclaration.ECardType.ECFreeTime, New GBasic.GBString(psft.TicketCode & psft.TicketUsage.ToString()), management) Then
                 scontractName.Value = management.Code.Value
             End If
             If result And scontractName.Value <> "" Then   ' If we found the code of the management Model we find the management model to initailize the price group of the contract
