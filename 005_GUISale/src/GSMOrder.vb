@@ -236,6 +236,7 @@ Friend Class GSMOrder
                                     SMAutoPrint.Run(False, NbFiles, MMessage.FindMessage(71, EGSMOrder.EEditing), GGC.CConfig.OrderPrintingSupport.Value)
                                     Call ShowOrderList(frm, CompanyCode, Mode)
                                     ShowOrderList=True
+                                    Exit function
                                 End If
                             End If
                         End If
@@ -497,7 +498,7 @@ Friend Class GSMOrder
         SOperation.Amount.Value=SOOrder.Amount.Value
         SOperation.TaxRate.Value=SOOrder.TaxRate.Value
         SOperation.PriceGroupCode.Value=SOOrder.PriceGroupCode.Value
-        SOperation.ClientCompanyCode.Value=SOOrder.CompanyCode.Value
+        SOperation.ClientCompanyCode.Value=SOOrder.ClientCompanyCode.Value
         SOperation.ClientCode.Value=SOOrder.Client_Code.Value
         SOperation.OrderCompanyCode.Value=SOOrder.OrderCompanyCode.Value
         SOperation.OrderCode.Value=SOOrder.Order_Code.Value
@@ -779,8 +780,8 @@ Friend Class GSMOrder
             ' caller. ShowPaymentList sets it just before CreatePaymentFiles.
             Rate = IIf(EncashingPaymentOrder, 1, -1)
         End if
-        If TmpPaymentType.PrincipalCurrency.Value Then TmpCurrency = GD.MainCurrency Else ContinueOK=GD.FindCurrency(TmpPaymentOrder.Currency_CompanyCode, TmpPaymentOrder.CurrencyCode, TmpCurrency)
-        If CreditPaymentType.PrincipalCurrency.Value Then MainCurr= GD.MainCurrency Else ContinueOK=GD.FindCurrency(CreditPaymentType.DefaultCurrency_CompanyCode, CreditPaymentType.DefaultCurrency, MainCurr)
+        If TmpPaymentType.PrincipalCurrency.Value Then TmpCurrency = GD.MainCurrency Else ContinueOK=ContinueOK AndAlso GD.FindCurrency(TmpPaymentOrder.Currency_CompanyCode, TmpPaymentOrder.CurrencyCode, TmpCurrency)
+        If CreditPaymentType.PrincipalCurrency.Value Then MainCurr= GD.MainCurrency Else ContinueOK=ContinueOK AndAlso GD.FindCurrency(CreditPaymentType.DefaultCurrency_CompanyCode, CreditPaymentType.DefaultCurrency, MainCurr)
         ' Converts the main-currency amount toward the credit payment type's currency, which is
         ' held in MainCurr despite the name.
         If ContinueOK Then ContinueOK=GD.MainCurrency.Convert(TmpPaymentOrder.Amount.Value, MainCurr, TmpAmountMainCurr)
