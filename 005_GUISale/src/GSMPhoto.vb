@@ -184,9 +184,10 @@ Friend Class GSMPhoto
                 Dim pathFilePhotoLocal As String = System.IO.Path.Combine(pathPhotoLocal, photoName)
                 Try
                     IO.Directory.CreateDirectory(pathPhotoLocal)
-                    ' The local copy never overwrites. A failure here is silently dropped.
+                    ' The local copy never overwrites. A failure here is reported to the user.
                     IO.File.Copy(tempPhoto, pathFilePhotoLocal, False)
-                Catch
+                Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                 End Try
             End If
         End If
@@ -327,7 +328,8 @@ Friend Class GSMPhoto
                     Try
                         IO.Directory.CreateDirectory(pathPhotoLocal)
                         IO.File.Copy(tempPhoto, pathFilePhotoLocal, True)
-                    Catch
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                     End Try
                 End If
             End If
