@@ -57,8 +57,7 @@ Friend Class GSMRental
 		Result = False
 		If (IsRentalAllowed = True And SOperation.OperationType <> EOperation.EOPPayment) And SOperation.OperationType <> EOperation.EOPReturn Then
 			If GGCLientGGCGlobal_definst.GGC.Client Is Nothing = True Then
-				Result = GSaleGSLGlobal_definst.GSL.FindLastOperation(LastOperation)
-                If LastOperation.OperationType = EOperation.EOPPrelevement Then
+                If GSaleGSLGlobal_definst.GSL.FindLastOperation(LastOperation) = True AndAlso LastOperation.OperationType = EOperation.EOPPrelevement Then
                     Result = True
                 End If
             Else
@@ -90,7 +89,7 @@ Friend Class GSMRental
             With GGlobal.MGUISale
 
                 ' These three collections are filled in step under the key "CTNUM" by SCodeRental.
-                ' They are set to Nothing again at the end of every call.
+                ' They are set to Nothing again when the screen closes.
                 .MoreInfoCodes = New GBasic.GCollectionString
 				.MoreInfoValues = New GBasic.GCollectionGBString
                 .MoreInfoStores = New GBasic.GCollectionBoolean
@@ -162,10 +161,10 @@ Friend Class GSMRental
                 End If
             End With
 
+            GGlobal.MGUISale.MoreInfoCodes = Nothing
+            GGlobal.MGUISale.MoreInfoValues = Nothing
+            GGlobal.MGUISale.MoreInfoStores = Nothing
         End If
-        GGlobal.MGUISale.MoreInfoCodes = Nothing
-        GGlobal.MGUISale.MoreInfoValues = Nothing
-		GGlobal.MGUISale.MoreInfoStores = Nothing
 		
 		ShowMainRental = Result
 		
@@ -321,6 +320,7 @@ Friend Class GSMRental
 		End If
         Dim ExchangeQuery As String
         Dim RentalSelect As String
+        Dim PriorResult As Boolean = Result
         ' This runs whatever Result is. Finished exchange rows are copied to RentalHisto and
         ' deleted only if the copy succeeded. WithPayment is always True here, so only rows that
         ' are both really paid and calculated are moved.
@@ -342,7 +342,7 @@ Friend Class GSMRental
             End If
         Next Rental
 
-        ReturnRental = Result
+        ReturnRental = Result And PriorResult
 	End Function
 	
 	
