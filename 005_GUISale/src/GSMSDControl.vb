@@ -461,7 +461,7 @@ Friend Class GSMSDControl
             Exit Sub
         End If
 
-        frmSale.DefInstance.SetStatusBarText(MMessage.FindMessage(30, EGSMSDControl.EWaitRecycle))
+        frmSale.DefInstance.SetStatusBarText(MMessage.FindMessage(45, EGSMSDControl.EWaitRecycle))
 
         R = New GDevice.GRequest
         R.RequestType = GDevice.GDeclaration.ERequestType.ERERecycle
@@ -523,6 +523,8 @@ Friend Class GSMSDControl
                             Case Else
                                 Exit Do
                         End Select
+                    Else
+                        Exit Do
                     End If
                 Loop
 
