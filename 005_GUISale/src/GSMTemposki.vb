@@ -468,6 +468,8 @@ ErrorTrap:
             If AddCreditOperation Then
                 ' On incrémente le numéro de facture s'il fallait le faire :
                 SOperation.InternalRef = SOperation.InternalRef + 1
+            Else
+                Exit For
             End If
         Next
         ' On valide la transaction :
