@@ -102,6 +102,7 @@ Friend Class frmAdjustment
 
         ' Returns with nothing changed when the date dialog sets cal.
         If UI.cal = True Then
+            UI.Dispose()
             Exit Sub
         End If
 
@@ -139,6 +140,8 @@ Friend Class frmAdjustment
             Call GUI.GErrorMessage.Display(GSaleGSLGlobal_definst.GSL.Error, True)
         End If
 
+        UI.Dispose()
+
     End Sub
 
     Private Sub cmdCreateEmpty_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCreateEmpty.Click
@@ -157,6 +160,7 @@ Friend Class frmAdjustment
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
+        UI.Dispose()
 
     End Sub
 
@@ -182,6 +186,7 @@ Friend Class frmAdjustment
         Dim GoodDate As Boolean
         Dim SCombo As Short
         Dim ConnectDone As Boolean
+        Dim SaleFailed As Boolean
 
         GoodDate = True
 
@@ -227,9 +232,12 @@ Friend Class frmAdjustment
                 ' Resetting means reloading the initial state, marking it closed and writing it
                 ' back before the session is opened.
                 GoodDate = GSaleGSLGlobal_definst.GSL.GetInitSCashState(CompanyCode, CurrentAccountingDate, CashierCode, CashDeskModelCode, CashDeskCode, PositionNumber)
-                GSaleGSLGlobal_definst.GSL.SCashState.Status = GSale.GDeclaration.ECashStateStatus.CSSClosed
-                GoodDate = GSaleGSLGlobal_definst.GSL.SCashState.Update(True, False)
+                If GoodDate Then
+                    GSaleGSLGlobal_definst.GSL.SCashState.Status = GSale.GDeclaration.ECashStateStatus.CSSClosed
+                    GoodDate = GSaleGSLGlobal_definst.GSL.SCashState.Update(True, False)
+                End If
             End If
+            SaleFailed = Not GoodDate
 
             If GoodDate Then
                 GoodDate = GDataGDGlobal_definst.GD.FindCashDeskModel(GSaleGSLGlobal_definst.GSL.SCashState.CompanyCode, GSaleGSLGlobal_definst.GSL.SCashState.CashDeskModelCode, GGlobal.UI.CashDeskModel)
@@ -266,7 +274,11 @@ Friend Class frmAdjustment
                 Me.Cursor = System.Windows.Forms.Cursors.Default
                 Me.Close()
             Else
-                GUI.GErrorMessage.Display(GDataGDGlobal_definst.GD.Error, True)
+                If SaleFailed Then
+                    GUI.GErrorMessage.Display(GSaleGSLGlobal_definst.GSL.Error, True)
+                Else
+                    GUI.GErrorMessage.Display(GDataGDGlobal_definst.GD.Error, True)
+                End If
                 GSaleGSLGlobal_definst.GSL.UnLockDatabase()
                 If ConnectDone Then
                     GGlobal.UI.CashDesk.Disconnect(1)
