@@ -81,12 +81,12 @@ Friend Class frmAutoPrint
     End Sub
 
     Private Sub frmAutoPrint_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
-        lblStatus.Text = msgWaiting
         AutoPrint = True
         FormActivated = False
         cmdStop.Enabled = StopEnabled
 
         LoadMessage()
+        lblStatus.Text = msgWaiting
     End Sub
 
     Private Sub TreatAllFromFile(ByRef FilePath As String)
@@ -248,8 +248,9 @@ Friend Class frmAutoPrint
         Else
             AutoPrint = False
         End If
-        ' Printing needs at least one recorded sale, sale mode, printing enabled and NoCare off.
-        If SaleOperationList.Count > 0 And Not GGlobal.UI.NoCare And GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale And GGlobal.UI.PrintEnabled Then
+        ' Printing needs a committed file with at least one recorded sale, sale mode, printing
+        ' enabled and NoCare off.
+        If InTransaction And SaleOperationList.Count > 0 And Not GGlobal.UI.NoCare And GGlobal.UI.CurrentMode = GDeclaration.EUISaleMode.EUISMSale And GGlobal.UI.PrintEnabled Then
 	
             For Key = 1 To SaleOperationList.Count
                 LocalSOperation = CType(SaleOperationList.Item(Key), GSOperation)
