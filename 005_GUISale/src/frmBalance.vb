@@ -50,8 +50,8 @@ Friend Class frmBalance
 		LblValueDifference.Text = UpgradeSupport.GDataGDGlobal_definst.GD.MainCurrency.FormatCurr(TotComm)
 		LblValueBalance.Text = UpgradeSupport.GDataGDGlobal_definst.GD.MainCurrency.FormatCurr(TotBalance)
 		
-		' Exact Double comparison, so any rounding remainder turns the balance red.
-		If TotBalance <> 0 Then
+		' Compared in the currency format, so a rounding remainder that shows as zero stays black.
+		If UpgradeSupport.GDataGDGlobal_definst.GD.MainCurrency.FormatCurr(System.Math.Abs(TotBalance)) <> UpgradeSupport.GDataGDGlobal_definst.GD.MainCurrency.FormatCurr(0) Then
 			LblValueBalance.ForeColor = System.Drawing.ColorTranslator.FromOle(RGB(255, 0, 0))
 			LblBalance.ForeColor = System.Drawing.ColorTranslator.FromOle(RGB(255, 0, 0))
 		Else
