@@ -118,7 +118,7 @@ Friend Class frmCancel
         Close()
     End Sub
     Private Sub frmCancel_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
-        If GGlobal.SConfig.CancelTime <> "00:00:00" Then
+        If GGlobal.SConfig.CancelTime = "00:00:00" Then
             txtNumFirstTicket.Focus()
         Else
             mskDate.Focus()
