@@ -66,7 +66,7 @@ Partial Friend Class frmChoiceClient
     '******************************************************************************************
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         ' Escape also runs this handler because cmdCancel is the form's CancelButton; closing by
-        ' the title bar leaves Cancel False.
+        ' the title bar leaves Cancel True.
         Cancel = True
         Me.Close()
     End Sub
@@ -131,7 +131,7 @@ Partial Friend Class frmChoiceClient
     '******************************************************************************************
     Private Sub frmChoiceClient_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         ' Reset on each load in case the same instance is shown again.
-        Cancel = False
+        Cancel = True
         LoadMessage()
         LoadList()
     End Sub
