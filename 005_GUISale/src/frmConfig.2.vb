@@ -57,7 +57,7 @@ Partial Friend Class frmConfig
 			Else
 				' Keeps only the first 52 characters, the padded caption. This drops the bracket
 				' and suffix, so the row then parses to code 0 and mask 0.
-				LabelOther = LabelOther.Substring(0, 52)
+				LabelOther = Mid(LabelOther, 1, 52)
 				Microsoft.VisualBasic.Compatibility.VB6.SetItemString(lstTapeOther, lstTapeOther.SelectedIndex, LabelOther)
 			End If
 			' Assigning the item to itself makes the ListBox redraw the changed text.
@@ -85,7 +85,7 @@ Partial Friend Class frmConfig
 		Dim strCaption, strOther As String
 		' nFirst is the index of the first tape for which IsTapeConfig is true. If no tape
 		' matches, nFirst stays 0.
-		MaxRef = MTape.Tapes.Count - 1
+		MaxRef = MTape.Tapes.Count
 		For i = 1 To MaxRef
 			tap = MTape.Tapes.Item(i)
 			If IsTapeConfig(tap) Then
@@ -149,7 +149,10 @@ Partial Friend Class frmConfig
 		bok = fltTicket.ShowDialog
 		If bok = System.Windows.Forms.DialogResult.OK Then
 			MsajTape(cmd, Mask, Index, fltTicket.nSelTyp, fltTicket.strSelAllocation)
+			fltTicket.Dispose()
 			fltTicket = Nothing
+		Else
+			fltTicket.Dispose()
 		End If
 	End Sub
     Private Sub cmdF_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdF.Click
@@ -279,8 +282,7 @@ CmdDelete_ClickErr:
 		Exit Sub
 	End Sub
 	Private Sub cmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSave.Click
-		' With Resume Next, a statement that raises an error is skipped and saving goes on with
-		' the next one.
+		' Any error is reported and ends the save, leaving the dialog open.
 		On Error GoTo CmdSave_ClickErr
 		Dim strFile As String
 		Dim strAlwaysCaption As String
@@ -379,11 +381,11 @@ CmdDelete_ClickErr:
                     If dlg.FileName = UI.CashDeskModel.Code.Value & ".ini" Then
                         strFile = strFile & "\CashDeskModel\"
                         Call GBasicGBGlobal_definst.GB.MakeDirectory((strFile))
-                        strFile = strFile & "\CashDeskModel\" & UI.CashDeskModel.Code.Value & ".ini"
+                        strFile = strFile & UI.CashDeskModel.Code.Value & ".ini"
                     Else
                         strFile = strFile & "\User\"
                         Call GBasicGBGlobal_definst.GB.MakeDirectory((strFile))
-                        strFile = strFile & "\User\" & UI.Cashier.Code.Value & ".ini"
+                        strFile = strFile & UI.Cashier.Code.Value & ".ini"
                     End If
 
                     ' An existing cashier or model file is deleted before SaveSConfig writes it.
@@ -403,13 +405,14 @@ CmdDelete_ClickErr:
 					Me.Close()
 				End If
 			End If
+			dlg.Dispose()
 		Else
 			If GGlobal.GDCDMCode.Value <> "" Then
 				strFile = strFile & "\CashDeskModel\"
 				If Not System.IO.Directory.Exists(strFile) Then
 					MkDir(strFile)
 				End If
-				strFile = strFile & "\CashDeskModel\" & UI.CashDeskModel.Code.Value & ".ini"
+				strFile = strFile & UI.CashDeskModel.Code.Value & ".ini"
 				If Dir(strFile) <> "" Then
 					Kill(strFile)
 				End If
@@ -426,6 +429,6 @@ CmdDelete_ClickErr:
 		Exit Sub
 		
 CmdSave_ClickErr: 
-        Resume Next
+        MsgBox(Err.Description, MsgBoxStyle.Exclamation)
 	End Sub
 End Class
