@@ -328,7 +328,7 @@ Partial Friend Class frmConfig
         ' filter or the message order shifts every label. The loop stops as soon as messages run
         ' out.
         mOneTapeFound = True
-        For NbFF = 1 To GGlobal.MTape.Tapes.Count - 1
+        For NbFF = 1 To GGlobal.MTape.Tapes.Count
             T = CType(GGlobal.MTape.Tapes.Item(NbFF), GTape)
             If IsTapeConfig(T) Then
                 If mOneTapeFound Then
@@ -394,7 +394,7 @@ Partial Friend Class frmConfig
         Dim NumK As Short
         Dim Msk As Short
         ' Charge cbo des touches personnalisables
-        For I = 0 To cboNewTape.Items.Count - 1
+        For I = cboNewTape.Items.Count - 1 To 0 Step -1
             NumKeyS = Compatibility.VB6.GetItemString(cboNewTape, I)
             PosPound = InStr(1, NumKeyS, "#")
             PosComa = InStr(1, NumKeyS, ",")
