@@ -221,9 +221,9 @@ DoOKCreateCashStateError:
                             If Not GGlobal.SCashStateControl.AddNew(True) Then GoTo LocalErr
                         End If
                         UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindNextOperation(GGlobal.SOperation)
-                        ' Or evaluates both config calls. This step fails when both of them return
-                        ' False, or when the tape fails to load.
-                        If Not (GGlobal.SConfig.Init(szErrorMessage) Or GGlobal.SConfig.LoadSConfig(szErrorMessage)) Or (Not GGlobal.MTape.Load()) Then GoTo LocalErr
+                        ' OrElse stops at the first failing step. All three must succeed, in
+                        ' the order Init, LoadSConfig, then the tape.
+                        If Not GGlobal.SConfig.Init(szErrorMessage) OrElse Not GGlobal.SConfig.LoadSConfig(szErrorMessage) OrElse Not GGlobal.MTape.Load() Then GoTo LocalErr
                         ' The comparison ignores case and surrounding blanks.
                         If VB.UCase(VB.Trim(UpgradeSupport.GBasicGBGlobal_definst.GB.GPath)) = VB.UCase(VB.Trim(UpgradeSupport.GBasicGBGlobal_definst.GB.GCurrentPath)) Then
                             If Not GGlobal.SCashDesk.CheckAgainstPiracy Then
