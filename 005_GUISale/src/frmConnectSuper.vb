@@ -26,6 +26,7 @@ Public Class frmConnectSuper
         ' bConnectOK stays False unless both checks below pass, so Cancel, Escape or closing the
         ' window all return False.
         ShowConnect = MyForm.bConnectOK
+        MyForm.Dispose()
     End Function
 	
 	Private Sub frmConnect_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
