@@ -86,7 +86,9 @@ Partial Friend Class frmDetail
 
     Private Sub cmdPrint_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPrint.Click
         ' Printing keeps the same font family so the padded columns stay aligned on paper.
-        GUI.GGUI.PrintText(txtDetail.Text, New Font(txtDetail.Font.Name, 10), Nothing, False)
+        Using printFont As New Font(txtDetail.Font.Name, 10)
+            GUI.GGUI.PrintText(txtDetail.Text, printFont, Nothing, False)
+        End Using
 
     End Sub
 
@@ -116,8 +118,6 @@ Partial Friend Class frmDetail
     Private Sub frmDetail_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim sDetail As String = ""
 
-        LoadMessage()
-
 
         ' Printing is offered only when at least one printer is installed; otherwise the button
         ' stays disabled.
@@ -137,6 +137,7 @@ Partial Friend Class frmDetail
             End If
             txtDetail.Text = sDetail
         End If
+        LoadMessage()
 
     End Sub
 
@@ -606,7 +607,7 @@ QuitSError:
                     ' d'un numéro de carte et d'un vaucher
                     If (pos3 <> 0) And (pos4 <> 0) Then
                         'on a les deux
-                        externalreff = Strings.Left(srow, Len(srow) - pos4 - 1) 'extenalref est avant la parenthese
+                        externalreff = Strings.Left(srow, pos3 - 1) 'extenalref est avant le diese
                         srow = Strings.Right(srow, Len(srow) - pos3) 'on retire alors tout ce qui est avant le voucher
                         pos4 = InStr(srow, "(")
                         voucher.Value = Mid(srow, pos4 + 1, Len(externalreff))  'le voucher est juste après la parenthese jusqu'à la longeur de externalref
