@@ -29,6 +29,7 @@ Public Class frmDuplicate
         End If
 
         ShowMe = Form.bValidOK
+        Form.Dispose()
 
     End Function
 
@@ -52,7 +53,7 @@ Public Class frmDuplicate
         End If
 
         '! Last ticket number
-        RefNumLastTicket = RefNumFirstTicket + m_SOpe.Quantity - 1
+        RefNumLastTicket = RefNumFirstTicket + Math.Abs(m_SOpe.Quantity) - 1
 
         gnumFirstTicket.Text = RefNumFirstTicket.ToString
         gnumLastTicket.Text = RefNumLastTicket.ToString
