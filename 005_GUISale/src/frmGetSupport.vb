@@ -70,6 +70,7 @@ Friend Class frmGetSupport
         ' The list holds at least one item here, so the dialog opens with a selection.
         SFGetSupport.lstSupports.SelectedIndex = 0
         SFGetSupport.ShowDialog()
+        SFGetSupport.Dispose()
     End Sub
 
 
@@ -96,6 +97,7 @@ Friend Class frmGetSupport
         End If
 
         SFGetSupport.ShowDialog()
+        SFGetSupport.Dispose()
         SFGetSupport = Nothing
     End Sub
 
