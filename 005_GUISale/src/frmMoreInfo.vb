@@ -282,7 +282,7 @@ Fin:
                     Req = " SELECT LTRIM(rtrim(Code)) AS tCode, Code+' '+Label AS CodeLabel"
                     Req = Req & " FROM InfoListItem"
                     Req = Req & " WHERE InfoList_Code" & frmSale.DefInstance.MoreInfo.InfoListCode.VBtoSQLEgal
-                    Req = Req & " AND CompanyCode" & frmSale.DefInstance.MoreInfo.CompanyCode.VBtoSQLEgal
+                    Req = Req & " AND CompanyCode" & frmSale.DefInstance.MoreInfo.InfoList_CompanyCode.VBtoSQLEgal
                     Req = Req & " ORDER BY Code"
             End Select
             ' Items show CodeLabel, and SelectedValue is tCode, the trimmed code, so it compares

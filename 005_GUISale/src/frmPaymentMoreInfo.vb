@@ -233,7 +233,7 @@ Friend Class frmPaymentMoreInfo
         mySQL = "SELECT LTRIM(rtrim(Code)) AS tCode, Code+' '+Label AS CodeLabel"
         mySQL = mySQL + " FROM InfoListItem"
         mySQL = mySQL + " WHERE InfoList_Code" & mi.InfoListCode.VBtoSQLEgal()
-        mySQL = mySQL + " AND CompanyCode" & mi.CompanyCode.VBtoSQLEgal
+        mySQL = mySQL + " AND CompanyCode" & mi.InfoList_CompanyCode.VBtoSQLEgal
         mySQL = mySQL + " ORDER BY Code"
 
         GList = New GUI.GDBList(lstMoreInfo, GDataGDGlobal_definst.GD.DSN, mySQL, "CodeLabel", "tCode")
