@@ -170,6 +170,8 @@ Friend Class frmSDCancel
         'Calculer Price
         If bLockPrice Then
             'No price update
+            'Check Voucher
+            bAllOK = bAllOK And MF.SC.IsVoucherOK
         Else
             bTicketPriceOk = True
             Dim bIsPriceGroupMode As Boolean
