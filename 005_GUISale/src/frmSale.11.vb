@@ -663,9 +663,11 @@ Partial Friend Class frmSale
                     ' A zero Tape gives no shortcut and no tape entry.
                     If MyTapeLine.Code Then
 
-                        ' Code plus Mask is the collection key, so two payment types with the same
-                        ' shortcut and case make Add fail.
-                        GGlobal.MTape.Tapes.Add(MyTapeLine, Trim(Str(MyTapeLine.Code)) & Trim(Str(MyTapeLine.Mask)), Nothing, Nothing)
+                        ' Code plus Mask is the collection key, so of two payment types with the
+                        ' same shortcut and case only the first gets a tape entry.
+                        If Not GBasicGBGlobal_definst.GB.ExistColItem(GGlobal.MTape.Tapes, Trim(Str(MyTapeLine.Code)) & Trim(Str(MyTapeLine.Mask))) Then
+                            GGlobal.MTape.Tapes.Add(MyTapeLine, Trim(Str(MyTapeLine.Code)) & Trim(Str(MyTapeLine.Mask)), Nothing, Nothing)
+                        End If
                     End If
 
                     iCount = iCount + 1
