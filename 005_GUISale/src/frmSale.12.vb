@@ -236,8 +236,8 @@ Partial Friend Class frmSale
 			End If
 		End If
 		SError.Label.Value = Trim(SError.Label.Value)
-		If VB.Left(SError.Label.Value, 1) = vbCrLf Then
-			SError.Label.Value = Mid(SError.Label.Value, 2)
+		If VB.Left(SError.Label.Value, 2) = vbCrLf Then
+			SError.Label.Value = Mid(SError.Label.Value, 3)
 		End If
 		Call SOperation.AddNewSError(SError, True)
 	End Sub
