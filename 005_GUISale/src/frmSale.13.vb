@@ -263,9 +263,9 @@ Partial Friend Class frmSale
                                     End With
                                 End If
                                 NumOrderGB.Value += 1
-                                ' Writes one CTNUM per linked unit, but stops as soon as the order
-                                ' number passes LinkQuantity.
-                                If NumOrderGB.Value > FirstSOperation.LinkQuantity Then
+                                ' Writes one CTNUM per linked unit, up to LinkQuantity, or up to the last
+                                ' unit of this main ticket for links not printed apart.
+                                If NumOrderGB.Value > FirstSOperation.LinkQuantity * IIf(FirstSOperation.MainInternalRef > 0 And FirstSOperation.NumberOfPrinted = -2, NumOrder, 1) Then
                                     Exit For
                                 End If
                             Next number
@@ -424,7 +424,7 @@ Partial Friend Class frmSale
                 .LinkQuantity = LinkQuantity
                 .Code.Value = Ticket.Code.Value
                 .MinUnit = Ticket.MinUnit
-                .MoreInfoLink.Value = LPrintedApart.Value
+                .MoreInfoLink.Value = MoreInfo.Value
                 If LMandatory.Value Then
                     ' A mandatory link takes the main ticket's usage when the link ticket allows
                     ' it; otherwise it uses MinUnit and multiplies the quantity instead, e.g.
@@ -556,8 +556,8 @@ Partial Friend Class frmSale
             CanSell = Ticket.FindFirstLinkMoreInfoInPG(MyPriceGroup, MoreInfo, Save, Obligatory, StartDate, EndDate, UsageMin, UsageMax, Always)
 
             While CanSell = True
-                ' Candidates must be of an allowed type, reach UsageMin and be valid today.
-                If MoreInfoTypeIsAllowed(MoreInfo.MIType) = True AndAlso SOperation.Usage >= UsageMin AndAlso DateVerif(StartDate, EndDate) = True Then
+                ' Candidates must be of an allowed type, lie between UsageMin and UsageMax and be valid today.
+                If MoreInfoTypeIsAllowed(MoreInfo.MIType) = True AndAlso SOperation.Usage >= UsageMin AndAlso SOperation.Usage <= UsageMax AndAlso DateVerif(StartDate, EndDate) = True Then
                     SMoreInfo = New GSLinkMoreInfo
                     SMoreInfo.Code.Value = MoreInfo.Code.Value
                     SMoreInfo.Obligatory.Value = Obligatory.Value
@@ -655,6 +655,7 @@ Partial Friend Class frmSale
                         End If
                         ' AddTicket False ends the whole entry at once.
                         If AddTicket = False Then
+                            GSaleGSLGlobal_definst.GSL.StopEditingSSaleMoreInfos()
                             Return
                         ElseIf SSaleMoreInfo.Info.Value <> "" Then
                             If MoreInfo.Format.Value <> "" Then
@@ -691,9 +692,9 @@ Partial Friend Class frmSale
                     ' Stop once every code has been settled for all tickets.
                     If SelectedMoreInfos.Count = 0 Then Exit For
                 Next
-                GSaleGSLGlobal_definst.GSL.StopEditingSSaleMoreInfos()
             End If
         End If
+        GSaleGSLGlobal_definst.GSL.StopEditingSSaleMoreInfos()
     End Sub
 
     Private Function DateVerif(ByVal StartDate As GBDate, ByVal EndDate As GBDate) As Boolean
