@@ -433,15 +433,15 @@ Partial Friend Class frmSale
                     mskStartValidityDate.Text = SOperation.StartValidityDate.DateFormatString
                     Exit Sub
                 End If
+            End If
 
-                SOperation.StartValidityDate.Value = mskStartValidityDate.Text
+            SOperation.StartValidityDate.Value = mskStartValidityDate.Text
 
-                If SOperation.TicketCode.Value <> "" Then
-                    ' Str(3) yields " 3", so Trim is needed. Ticket code "AB" with usage 3 is
-                    ' re-submitted as "AB3". Nothing is re-submitted while no ticket code is
-                    ' chosen.
-                    UpdateTicketCode(SOperation.TicketCode.Value & Trim(Str(SOperation.Usage)), False, False)
-                End If
+            If SOperation.TicketCode.Value <> "" Then
+                ' Str(3) yields " 3", so Trim is needed. Ticket code "AB" with usage 3 is
+                ' re-submitted as "AB3". Nothing is re-submitted while no ticket code is
+                ' chosen.
+                UpdateTicketCode(SOperation.TicketCode.Value & Trim(Str(SOperation.Usage)), False, False)
             End If
         End If
     End Sub
@@ -567,5 +567,6 @@ Partial Friend Class frmSale
         ' Shown modally; the sale form waits until it closes.
         Dim F As New frmServers()
         F.ShowDialog()
+        F.Dispose()
     End Sub
 End Class
