@@ -230,6 +230,8 @@ Partial Friend Class frmSale
                     ' confirmed.
                     If AddNewPaymentMoreInfo() = System.Windows.Forms.DialogResult.OK Then
                         OK = GGlobal.MGUISale.AddNewUpdateSOperation(GGlobal.SOperation, GDeclaration.EAddNewUpdateSOperation.EAddNewMode, True)
+                    Else
+                        OK = False
                     End If
                 End If
             Case GSale.GDeclaration.EOperation.EOAnnulation, GSale.GDeclaration.EOperation.EODuplicata, GSale.GDeclaration.EOperation.EOGratuity, GSale.GDeclaration.EOperation.EOPayment
@@ -519,6 +521,8 @@ Partial Friend Class frmSale
                 If OK Then
                     If AddNewPaymentMoreInfo() = System.Windows.Forms.DialogResult.OK Then
                         OK = GGlobal.MGUISale.AddNewUpdateSOperation(GGlobal.SOperation, GDeclaration.EAddNewUpdateSOperation.EAddNewMode, True)
+                    Else
+                        OK = False
                     End If
                 End If
         End Select
