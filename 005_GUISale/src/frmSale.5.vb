@@ -34,6 +34,7 @@ Partial Friend Class frmSale
 						Else 
 							' If the deposit operation cannot be found, the numbering falls back
 							' to the main operation.
+							CautionSOperation = New GSale.GSOperation
 							If Not UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindSOperation(EditSOper.CautionInternalRef, CautionSOperation) Then
 								CautionSOperation = MainSOperation
 							End If
@@ -59,6 +60,7 @@ Partial Friend Class frmSale
 						If EditSOper.CautionInternalRef = MainSOperation.InternalRef Then
 							CautionSOperation = MainSOperation
 						Else 
+							CautionSOperation = New GSale.GSOperation
 							If Not UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindSOperation(EditSOper.CautionInternalRef, CautionSOperation) Then
 								CautionSOperation = MainSOperation
 							End If
