@@ -325,7 +325,7 @@ Partial Friend Class frmSale
                 mskQuantity.Text = Trim(Str(MinQuantity))
                 mskQuantity.SelectionStart = 0
                 mskQuantity.SelectionLength = Len(mskQuantity.Text)
-            ElseIf MaxQuantity <> -1 AndAlso Trim(Str(CDbl(mskQuantity.Text))) > MaxQuantity Then
+            ElseIf MaxQuantity <> -1 AndAlso mskQuantity.Text <> "-" AndAlso Trim(Str(CDbl(mskQuantity.Text))) > MaxQuantity Then
                 ' A quantity above MaxQuantity is undone by restoring the last accepted quantity.
                 mskQuantity.Text = Trim(Str(SOperation.Quantity))
                 mskQuantity.SelectionStart = 0
