@@ -11,7 +11,7 @@ Friend Class frmSearchClient
     '             the client during the specified period.
     '****************************************************************
 
-    Private OldClient As New GGCLient.GClient
+    Private OldClient As GGCLient.GClient = UpgradeSupport.GGCLientGGCGlobal_definst.GGC.Client
     ''' <summary>
     ''' Drives whether Next is enabled through UpdateContext; it is set only when a search returns
     ''' more than one record.
@@ -216,10 +216,10 @@ Friend Class frmSearchClient
 
             End If
 
-            'Update the context
-            UpdateContext()
         End If
 
+        'Update the context
+        UpdateContext()
     End Sub
 
     Private Sub frmSearchClient_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
