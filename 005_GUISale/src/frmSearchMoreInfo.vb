@@ -98,6 +98,8 @@ Friend Class frmSearchMoreInfo
 		On Error Resume Next
 		SearchResult.Close()
 		On Error GoTo 0
+		Search = False
+		Call UpdateContext()
 		
 		Dim Found As Boolean = UpgradeSupport.GSaleGSLGlobal_definst.GSL.FindSSaleMoreInfoWithInfo(SMoreInfo, SValue, SearchResult, SearchNbr)
 		
