@@ -130,6 +130,8 @@ Partial Friend Class frmSearchPayment
 			' positions the grid.
 			If SearchNbr > 1 Then
 				Search = True
+			Else
+				Search = False
 			End If
 			indice = 0
 			IntRef = SearchResult.Fields("InternalRef").Value
@@ -194,7 +196,7 @@ Partial Friend Class frmSearchPayment
 		If GComboPayment.Text = "" Then
 			stSQL = "SELECT DISTINCT LTRIM(rtrim(Code)) AS GCCode, Code+' '+Label AS GCLabel"
 			stSQL = stSQL & " FROM MoreInfo,PaymentTypeMoreInfo,TmpCDMCompany "
-			stSQL = stSQL & " WHERE MoreInfo_CompanyCode = CompanyCode"
+			stSQL = stSQL & " WHERE MoreInfo_CompanyCode = PaymentTypeMoreInfo.CompanyCode"
 			stSQL = stSQL & " AND MoreInfo_Code = code "
 			stSQL = stSQL & " AND MoreInfo.CompanyCode=TmpCDMCompany.Company_Code "
 		Else
