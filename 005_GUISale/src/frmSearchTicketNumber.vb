@@ -97,7 +97,7 @@ Friend Class frmSearchTicketNumber
         Dim MySelectString As New GBasic.GBString
         Dim Num As Integer
 
-        If CmbValue.Text <> "" And IsNumeric(CmbValue.Text) Then
+        If CmbValue.Text <> "" And Integer.TryParse(CmbValue.Text, Num) Then
             ' Purge SearchResult
             On Error Resume Next
             ' SearchResult is Nothing before the first search, so errors from Close are ignored
