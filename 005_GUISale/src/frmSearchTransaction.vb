@@ -96,6 +96,7 @@ Friend Class frmSearchTransaction
         On Error Resume Next
 
         SearchResult.Close()
+        On Error GoTo 0
         If GnumAmount.Text <> "" Then
             Amount = New GBasic.GBDouble
             Amount.Value = CDbl(GnumAmount.Text)
