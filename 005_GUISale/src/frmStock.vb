@@ -214,6 +214,7 @@ Friend Class frmStock
 		' Error_Renamed is True on success and False on failure. Its last value is what
 		' EndTransaction receives.
 		Error_Renamed = True
+		LineOK = True
 		Me.List.Update()
 		Me.TDBStock.Update()
 		Error_Renamed = UpgradeSupport.GSaleGSLGlobal_definst.GSL.BeginTransaction()
@@ -236,7 +237,7 @@ Friend Class frmStock
 				Pap = DPapers.Item(i)
 				' In usage mode, each paper's SStock rows are deleted and rebuilt from its X
 				' array.
-				Error_Renamed = UpgradeSupport.GSaleGSLGlobal_definst.GSL.DeleteAllSStock(Pap.CompanyCode, Pap.PaperCode, False)
+				If Error_Renamed Then Error_Renamed = UpgradeSupport.GSaleGSLGlobal_definst.GSL.DeleteAllSStock(Pap.CompanyCode, Pap.PaperCode, False)
 				If Error_Renamed Then
 					Error_Renamed = FindX(Pap.CompanyCode.Value & Pap.PaperCode.Value, X)
 					If Error_Renamed Then
@@ -260,10 +261,10 @@ Friend Class frmStock
 								On Error GoTo 0
 								
 								Error_Renamed = SStock.AddNew(False)
-								' Outside adjustment mode, SLastPaperNumber is always written. In
-								' adjustment mode it is written only when the UI cash desk is the
-								' one of the current cash state.
-								If UI.CurrentMode <> GDeclaration.EUISaleMode.EUISMadj Or UI.CashDesk.Code.Value = UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.CashDeskCode.Value Then
+								' Once the row is added, outside adjustment mode SLastPaperNumber is
+								' always written. In adjustment mode it is written only when the UI
+								' cash desk is the one of the current cash state.
+								If Error_Renamed AndAlso (UI.CurrentMode <> GDeclaration.EUISaleMode.EUISMadj Or UI.CashDesk.Code.Value = UpgradeSupport.GSaleGSLGlobal_definst.GSL.SCashState.CashDeskCode.Value) Then
 									
 									sql = "SELECT LNumber FROM SLastPaperNumber"
 									sql = sql & " WHERE PaperCompanyCode" & Pap.CompanyCode.VBtoSQLEgal
@@ -284,6 +285,7 @@ Friend Class frmStock
 										Else
 											Error_Renamed = LSNumber.AddNew(False)
 										End If
+										rs.Close()
 									End If
 								End If
 							End If
@@ -312,7 +314,7 @@ Friend Class frmStock
 					
 					Pap = DPapers.Item(i)
 					' For each paper, the management rows are deleted and rebuilt from Y.
-					Error_Renamed = UpgradeSupport.GSaleGSLGlobal_definst.GSL.DeleteAllSPaperManagement(Pap.CompanyCode, Pap.PaperCode, False)
+					If Error_Renamed Then Error_Renamed = UpgradeSupport.GSaleGSLGlobal_definst.GSL.DeleteAllSPaperManagement(Pap.CompanyCode, Pap.PaperCode, False)
 					If Error_Renamed Then Error_Renamed = FindY(Pap.CompanyCode.Value & Pap.PaperCode.Value, Y)
 					If Error_Renamed Then
 						
@@ -323,7 +325,7 @@ Friend Class frmStock
 							' cash state's are removed, so skipping them here keeps them from
 							' being written a second time.
 							If Not CStr(Y.Value(Number, 0)) = "" Then
-								Error_Renamed = ControlPaperStock(Number, Pap.PaperCode, LineOK)
+								If Error_Renamed Then Error_Renamed = ControlPaperStock(Number, Pap.PaperCode, LineOK)
 								If Error_Renamed Then
 									
 									SSPaperOperation = New GSPaperOperation
@@ -413,8 +415,8 @@ Friend Class frmStock
 				reply = GMessageBox.Display
 				If reply = MsgBoxResult.Yes Then
 					' NbrP counts the remaining supply rows and drives the bookmark and button
-					' state. It is decreased before the row is removed.
-					NbrP = NbrP - 1
+					' state. It is set from the current rows before the row is removed.
+					NbrP = Y.NumberOfRows - 1
 					If NbrP <> 0 Then Me.TDBStock.Update()
 					Y.Delete(1, number)
 					temp_1 = NbrP
@@ -822,7 +824,7 @@ L0:
 	Function FindY(ByRef Key As String, ByRef Y As GXArray) As Boolean
 		On Error GoTo L0
 		Y = Ys.Item(Key)
-        If Y.NumberOfRows > 0 Then Me.List.Bookmark = 0
+        If Y.NumberOfRows > 0 Then Me.TDBStock.Bookmark = 0
 		FindY = True
 		Exit Function
 		
@@ -908,14 +910,15 @@ L0:
 			
 			' A rejected line is cleared in both Y and the grid, so the user has to enter it
 			' again.
+			Dim shownRow As Boolean = (TDBStock.Bookmark = StRow) AndAlso Not CurPaper Is Nothing AndAlso CurPaper.PaperCode.Value = Code.Value
 			If Not linkok Then
 				GMessageBox.Exclamation(e1 & " (" & Pap.Label.Value & ")", GGlobal.MMessage.FindMessage(46, 0))
 				Y.Value(StRow, CSTNUM) = ""
-				TDBStock.Columns(CSTNUM).Value = ""
+				If shownRow Then TDBStock.Columns(CSTNUM).Value = ""
 				Y.Value(StRow, CENNUM) = ""
-				TDBStock.Columns(CENNUM).Value = ""
+				If shownRow Then TDBStock.Columns(CENNUM).Value = ""
 				Y.Value(StRow, CQUATY) = ""
-				TDBStock.Columns(CQUATY).Value = ""
+				If shownRow Then TDBStock.Columns(CQUATY).Value = ""
 				TDBStock.Refresh()
 			End If
 		
@@ -971,11 +974,11 @@ L0:
 				If Not linkok Then
 					GMessageBox.Exclamation(e2 & " (" & Pap.Label.Value & ")", GGlobal.MMessage.FindMessage(46, 0))
 					Y.Value(StRow, CSTNUM) = ""
-					TDBStock.Columns(CSTNUM).Value = ""
+					If shownRow Then TDBStock.Columns(CSTNUM).Value = ""
 					Y.Value(StRow, CENNUM) = ""
-					TDBStock.Columns(CENNUM).Value = ""
+					If shownRow Then TDBStock.Columns(CENNUM).Value = ""
 					Y.Value(StRow, CQUATY) = ""
-					TDBStock.Columns(CQUATY).Value = ""
+					If shownRow Then TDBStock.Columns(CQUATY).Value = ""
 					TDBStock.Refresh()
 	            End If
 	        End If
@@ -1112,7 +1115,7 @@ L0:
                         Dim rs As DAO.Recordset = Nothing
                         error_renamed = MDB.ExecuteQueryWithResult(sqlI, rs, n)
                         If error_renamed Then
-                            If CInt(rs.Fields("Quantity").Value) >= CInt(Me.X.Value(StRow, CQTY)) Then
+                            If n > 0 AndAlso CInt(rs.Fields("Quantity").Value) >= CInt(Me.X.Value(StRow, CQTY)) Then
                                 linkok = True
                             Else
                                 linkok = False
