@@ -43,7 +43,7 @@ Friend Class frmSupport
                                          ByRef AllOkWasSelected As Boolean) As GPrintSupport
         ' This overload always shows the All OK button. AllOkWasSelected is written only when the
         ' dialog returns OK, so on cancel the caller's value is left unchanged.
-        Dim T As New frmSupport
+        Using T As New frmSupport
 
         If GSaleGSLGlobal_definst.GSL.IsCancelOperation(sope.OperationType) Then
             T.Text = FindMsg(EELabel.TitleCancellationMedium) & Indicator
@@ -64,6 +64,7 @@ Friend Class frmSupport
             AllOkWasSelected = T._allOkWasSelected
             Return DirectCast(T.lstSupport.SelectedItem, GData.GPrintSupport)
         End If
+        End Using
     End Function
 
     ''' <summary>
@@ -76,7 +77,7 @@ Friend Class frmSupport
             title = GGlobal.MMessage.FindMessage(20, EELabel.TitleIssuingMedium)
         End If
 
-        Dim T As New frmSupport
+        Using T As New frmSupport
         T.Text = title
         T._supports = supports
         T._defaultSupport = defaultSupport
@@ -88,6 +89,7 @@ Friend Class frmSupport
             frmSale.DefInstance.Refresh()
             Return DirectCast(T.lstSupport.SelectedItem, GData.GPrintSupport)
         End If
+        End Using
     End Function
 
 #End Region
