@@ -254,6 +254,7 @@ Public Class GSaleManager
                     CodeListSQl = CodeListSQl & ")"
                 End If
                 If RS IsNot Nothing Then RS.Close()
+                If CodeListSQl = "" Then CodeListSQl = " IS NULL"
                 OutQuery = " SELECT LTRIM(rtrim(PriceGroup_Code)) AS tCode,PriceGroup_Code+' '+ PriceGroup_Label AS CodeLabel"
                 OutQuery = OutQuery & " FROM TmpCDMPriceGroup"
                 OutQuery = OutQuery & " WHERE TmpCDMPriceGroup.PriceGroup_CompanyCode" & MContract.CompanyCode.VBtoSQLEgal
@@ -320,6 +321,7 @@ Public Class GSaleManager
                 End If
                 If RS IsNot Nothing Then RS.Close()
 
+                If CodeListSQl = "" Then CodeListSQl = " IS NULL"
                 OutQuery = "SELECT LTRIM(rtrim(PriceGroup_Code)) AS tCode,PriceGroup_Code+' '+ PriceGroup_Label As CodeLabel"
                 OutQuery = OutQuery & " FROM TmpCDMPriceGroup"
                 OutQuery = OutQuery & " WHERE TmpCDMPriceGroup.PriceGroup_CompanyCode" & MContract.CompanyCode.VBtoSQLEgal
