@@ -81,6 +81,20 @@ Partial Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AMinusTypedAloneInTheQuantityUnderTheMostOfACardWaitsForItsNumber()
+        CardReader()
+        m_Root.Execute("DB/GAction.MDB", "UPDATE ActionManagementModel SET MaxQuantity = 5 WHERE Code = 'CRED'")
+        InTheReader("C1", 1, "CRED", "Amount=0")
+        Dim typed As String = ""
+        OnTheSaleScreen(Sub(sale)
+                            sale.cmdMagneticCard.PerformClick()
+                            sale.mskQuantity.Text = "-"
+                            typed = sale.mskQuantity.Text
+                        End Sub, Reloading(""))
+        Assert.Equal("-", typed)
+    End Sub
+
+    <Fact>
     Public Sub ADebitCardPaysTheTransactionByADebitLineAndIsWrittenAndGivenBack()
         CardReader()
         InTheReader("D1", 0, "DEB", "Credit=50")

@@ -38,6 +38,16 @@ Partial Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub AFreeTimeCardWithoutItsCardComponentSaysSoAndSellsNothing()
+        FreeTimeCard("", "SSFreeTimeAddOn")
+        m_Root.Execute("DB/GCard.MDB", "DELETE FROM CardComponent WHERE CardType = 4")
+        Dim messages As New List(Of String)
+        OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Noting(messages))
+        Assert.Single(messages)
+        Assert.Equal(0L, m_Root.Scalar(m_Session, "SELECT COUNT(*) FROM SOperation WHERE TicketCode <> ''"))
+    End Sub
+
+    <Fact>
     Public Sub AHalfDayAddOnOfAFreeTimeCardWhoseInsuranceIsLostSellsTheInsuranceAgainWithIt()
         FreeTimeCard("VIP=1;Account2=0", "SSFreeTimeAddOn")
         OnTheSaleScreen(Sub(sale) sale.TapeProcess("ViewTicket"), Pressing("&Half day"))

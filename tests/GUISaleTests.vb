@@ -412,6 +412,17 @@ Public Class GUISaleTests
     End Sub
 
     <Fact>
+    Public Sub OfTwoEntriesOnOneKeyTheFirstIsKept()
+        Dim settings As String = m_Root.Combine("LocalIni", "GUISale.ini")
+        File.WriteAllText(settings, File.ReadAllText(settings) & "[1]" & vbLf & "T DAY1=(0,112)" & vbLf & "PG PUB=(0,112)" & vbLf)
+        OnTheSaleScreen(Sub(sale)
+                            Press(sale, Keys.F1)
+                            sale.cmdAdd.PerformClick()
+                        End Sub)
+        Assert.Equal("DAY 45.0", m_Root.Scalar(m_Session, "SELECT TicketCode || ' ' || Amount FROM SOperation WHERE TicketCode <> ''"))
+    End Sub
+
+    <Fact>
     Public Sub EscStepsBackThroughTheCustomerTheEntryTheLinesAndThePaymentsAndQuitIsRefused()
         m_Root.Execute("DB/GData.MDB", "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0)")
         Dim lines As Func(Of String) = Function() CStr(m_Root.Scalar(m_Session, "SELECT group_concat(OperationType || ' ' || Amount, '|') FROM SOperation"))
@@ -670,11 +681,11 @@ Public Class GUISaleTests
         Assert.Equal("B", CStr(m_Root.Scalar(m_Session, "SELECT group_concat(Info) FROM SSaleMoreInfo WHERE Code = 'LVL'")))
     End Sub
 
-    <Fact>
-    Public Sub APaymentTakesTheExtraInformationOfItsType()
-        ' A cash payment asks the till drawer, from a list.
-        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'DRW', 'Drawer', 0, '1', 'DRAWERS', 0, 1);" &
-            "INSERT INTO InfoListItem VALUES ('1', 'DRAWERS', '6', 'Left'), ('1', 'DRAWERS', '7', 'Right');" &
+    <Theory, InlineData("1"), InlineData("2")>
+    Public Sub APaymentTakesTheExtraInformationOfItsType(ByVal listCompany As String)
+        ' A cash payment asks the till drawer, from a list kept by company listCompany.
+        m_Root.Execute("DB/GData.MDB", "INSERT INTO MoreInfo (CompanyCode, Code, Label, MIType, InfoList_CompanyCode, InfoList_Code, ProcessType, Visible) VALUES ('1', 'DRW', 'Drawer', 0, '" & listCompany & "', 'DRAWERS', 0, 1);" &
+            "INSERT INTO InfoListItem VALUES ('" & listCompany & "', 'DRAWERS', '6', 'Left'), ('" & listCompany & "', 'DRAWERS', '7', 'Right');" &
             "INSERT INTO PaymentTypeMoreInfo VALUES ('1', 'CASH', 1, '1', 'DRW', 0)")
         OnTheSaleScreen(Sub(sale)
                             SellAndPay(sale, "DAY")
@@ -925,13 +936,17 @@ Public Class GUISaleTests
         Assert.Matches("PAP +Ticket paper +3 +2 +0 +1", control)
     End Sub
 
-    <Fact>
-    Public Sub ASupplyOfPaperToTheCashDeskIsEnteredWithinItsAllotmentAndReported()
-        ' The point of sale is geographic and keeps its own stock of the paper PAPS, numbers 1 to 500.
+    ''' <summary>The point of sale is geographic and keeps its own stock of the paper PAPS, numbers 1 to 500.</summary>
+    Private Sub DeskPaper()
         m_Root.Execute("DB/GData.MDB", "UPDATE CashDeskModel SET Geographic = 1;" &
             "INSERT INTO Paper VALUES ('1', 'PAPS', 'Desk paper', 1, 1);" &
             "UPDATE PrintSupport SET Paper_CompanyCode = '1', Paper_Code = 'PAPS' WHERE Support_Code = 'TKT';" &
             "INSERT INTO CashDeskModelPaper VALUES ('1', 'PV', 'PAPS', 1, 500, 500)")
+    End Sub
+
+    <Fact>
+    Public Sub ASupplyOfPaperToTheCashDeskIsEnteredWithinItsAllotmentAndReported()
+        DeskPaper()
         OnTheSaleScreen(Sub(sale)
                             Assert.True(sale.mnuAppro.Enabled)
                             sale.mnuAppro_Click(Nothing, Nothing)
@@ -947,6 +962,26 @@ Public Class GUISaleTests
         Assert.Equal("PAPS 101 200 100", m_Root.Scalar(local, "SELECT PaperCode || ' ' || StartNum || ' ' || EndNum || ' ' || Quantity FROM SPaperOperation"))
         Assert.Equal(100L, m_Root.Scalar(m_Session, "SELECT Quantity FROM SPaperManagement"))
         Assert.Matches("PAPS +101 +200 +100", File.ReadAllText(Directory.GetFiles(m_Root.Combine("REPORT"), "SStockSendOnDesk*").Single()))
+    End Sub
+
+    <Fact>
+    Public Sub ASupplyOfPaperWithARangeOutsideItsAllotmentIsRefusedWhole()
+        DeskPaper()
+        Dim messages As New List(Of String)
+        ' The range added last, 450-600, is checked first.
+        OnTheSaleScreen(Sub(sale) sale.mnuAppro_Click(Nothing, Nothing),
+                        Sub(form)
+                            Dim stock As frmStock = DirectCast(form, frmStock)
+                            stock.CmndAddPap.PerformClick()
+                            stock.TDBStock.Columns(1).Value = "101"
+                            stock.TDBStock.Columns(2).Value = "200"
+                            stock.CmndAddPap.PerformClick()
+                            stock.TDBStock.Columns(1).Value = "450"
+                            stock.TDBStock.Columns(2).Value = "600"
+                            stock.cmdOK.PerformClick()
+                        End Sub, Noting(messages), Sub(form) form.Close())
+        Assert.Single(messages)
+        Assert.Equal(0L, m_Root.Scalar(m_Root.Combine("LocalDB", "S1", "GUISale.MDB"), "SELECT COUNT(*) FROM SPaperOperation"))
     End Sub
 
     <Fact>
