@@ -7,7 +7,7 @@ Imports GAdmin
 ''' transmissions (other desks) that the states are checked against.
 ''' </summary>
 Partial Public Class GAdminTests
-    Private ReadOnly m_C1 As New GBString("C1")
+    Private ReadOnly m_CashDesk As New GBString("C1")
 
     ''' <summary>
     ''' The host's part of the control jobs, once the till's database of the season is there (its
@@ -72,7 +72,7 @@ Partial Public Class GAdminTests
         m_Root.Execute("DB/GAccount.MDB", "INSERT INTO CashState VALUES ('1', 'R3', '2026-01-09', 'AA', 'PV', 'C1', 2, 21)")
         Dim control As GControlSale = Connected("('R1', 'C1', 0, '2026-01-10 00:00:00', 0, 90), ('R2', 'C1', 1, '2026-01-10 00:00:00', 1, 135), ('R3', 'C1', 1, '2026-01-09 00:00:00', 1, 45)")
         Assert.True(IO.File.Exists(m_Root.Combine("LocalDB", "S1", "GControlSale.mdb"))) ' from the model, on first use
-        Assert.True(control.InitControlSale(m_Company, m_C1, False))
+        Assert.True(control.InitControlSale(m_Company, m_CashDesk, False))
         Assert.Equal("R1:1 R2:3 R3:4", Listed())
         Assert.Equal("R1:0/0 R2:1/1 R3:21/2", Listed("Status || '/' || PositionNumber")) ' the accounts' own
     End Sub
@@ -83,7 +83,7 @@ Partial Public Class GAdminTests
         Directory.CreateDirectory(m_Root.Combine("LocalDB", "S1"))
         m_Root.Execute("LocalDB/S1/GTransmission.MDB", "CREATE TABLE AccountState (CompanyCode TEXT, InternalRef TEXT, PositionNumber INTEGER, AccountingDate DATETIME);" &
             "INSERT INTO AccountState VALUES ('1', 'R3', 2, '2026-01-11')")
-        Assert.True(Connected("('R2', 'C1', 1, '2026-01-10 00:00:00', 1, 135), ('R3', 'C1', 1, '2026-01-09 00:00:00', 1, 45)").InitControlSale(m_Company, m_C1, True))
+        Assert.True(Connected("('R2', 'C1', 1, '2026-01-10 00:00:00', 1, 135), ('R3', 'C1', 1, '2026-01-09 00:00:00', 1, 45)").InitControlSale(m_Company, m_CashDesk, True))
         Assert.Equal("R2:2 R3:4", Listed())
         Assert.Equal("R2:1/1 R3:5/2", Listed("Status || '/' || PositionNumber"))
     End Sub
@@ -94,13 +94,13 @@ Partial Public Class GAdminTests
         Dim control As GControlSale = Connected()
         Dim received As GCCashState = Stopped("R6", "C2")
         Assert.True(received.AddNew())
-        Assert.True(control.UpdateReceivedCashStates(m_Company, m_C1))
+        Assert.True(control.UpdateReceivedCashStates(m_Company, m_CashDesk))
         Assert.Equal("R6:2", Listed()) ' its shift file is not here
         Directory.CreateDirectory(m_Root.Combine("DB", "1", "20260110"))
         IO.File.WriteAllText(m_Root.Combine("DB", "1", "20260110", "1-AA-PV-C2-1.mdb"), "")
-        Assert.True(control.InitControlSale(m_Company, m_C1, False))
+        Assert.True(control.InitControlSale(m_Company, m_CashDesk, False))
         Assert.Equal("R6:3", Listed())
-        Assert.True(control.InitControlSale(m_Company, m_C1, True))
+        Assert.True(control.InitControlSale(m_Company, m_CashDesk, True))
         Assert.Equal("", Listed())
     End Sub
 
@@ -110,10 +110,10 @@ Partial Public Class GAdminTests
             "('1', 'R5', 'AA', 'C2', 'PV', '2026-01-10', '2026-01-10 09:00:00', 0, 0), ('1', 'R6', 'AA', 'C2', 'PV', '2026-01-10', '2026-01-10 07:00:00', 1, 1), ('1', 'R7', 'AA', 'C1', 'PV', '2026-01-10', '2026-01-10 07:00:00', 0, 0);" &
             "INSERT INTO SOperation (CompanyCode, SCashState_InternalRef, InternalRef, OperationType, Amount) VALUES ('1', 'R5', 1, 0, 45)")
         Dim control As GControlSale = Connected()
-        Assert.True(control.UpdateWithSharedDb(m_Company, m_C1))
+        Assert.True(control.UpdateWithSharedDb(m_Company, m_CashDesk))
         Assert.Equal("R5:45 R6:0", Listed("CAST(TurnOver AS INTEGER)")) ' R7 is this desk's own, kept by its till
         m_Root.Execute("DB/GSale.MDB", "INSERT INTO SOperation (CompanyCode, SCashState_InternalRef, InternalRef, OperationType, Amount) VALUES ('1', 'R5', 2, 0, 90)")
-        Assert.True(control.UpdateWithSharedDb(m_Company, m_C1))
+        Assert.True(control.UpdateWithSharedDb(m_Company, m_CashDesk))
         Assert.Equal("R5:135 R6:0", Listed("CAST(TurnOver AS INTEGER)"))
     End Sub
 
@@ -121,8 +121,8 @@ Partial Public Class GAdminTests
     Public Sub ControlListSentToTheDriveComesBackFromIt()
         Directory.CreateDirectory(m_Root.Combine("DRIVE"))
         Dim control As GControlSale = Connected("('R1', 'C1', 0, '2026-01-10 00:00:00', 0, 90), ('R2', 'C1', 1, '2026-01-10 00:00:00', 1, 135)")
-        Assert.True(control.InitControlSale(m_Company, m_C1, False))
-        Assert.True(control.SendControlSale(m_Company, m_C1))
+        Assert.True(control.InitControlSale(m_Company, m_CashDesk, False))
+        Assert.True(control.SendControlSale(m_Company, m_CashDesk))
         Assert.True(IO.File.Exists(m_Root.Combine("DRIVE", "1-C1.ZIP")))
         m_Root.Execute("LocalDB/S1/GControlSale.mdb", "DELETE FROM CCashState WHERE InternalRef = 'R2'; UPDATE CCashState SET TurnOver = 1")
         Assert.True(control.ReceiveControlSale(m_Company))
@@ -142,7 +142,7 @@ Partial Public Class GAdminTests
         Assert.Equal("The drive is empty.", GADM.Error.message.Message)
         Dim season As String = m_Root.Combine("INI", "GSeason.ini")
         IO.File.WriteAllText(season, "[Season]" & vbCrLf & "Code=S9" & vbCrLf)
-        Assert.True(control.SendControlSale(m_Company, m_C1))
+        Assert.True(control.SendControlSale(m_Company, m_CashDesk))
         Assert.False(control.ReceiveControlSale(m_Company))
         Assert.Equal("The list belongs to another season.", GADM.Error.message.Message)
         IO.File.WriteAllText(season, "[Season]" & vbCrLf & "Code=S1" & vbCrLf)
@@ -157,7 +157,7 @@ Partial Public Class GAdminTests
     <Fact>
     Public Sub ControlDeleteTakesTheRowAndTheTillsControlRowOfTheSession()
         Dim control As GControlSale = Connected("('R1', 'C1', 0, '2026-01-10 00:00:00', 0, 90), ('R2', 'C1', 1, '2026-01-10 00:00:00', 1, 135)")
-        Assert.True(control.InitControlSale(m_Company, m_C1, False))
+        Assert.True(control.InitControlSale(m_Company, m_CashDesk, False))
         Assert.True(control.DeleteCCashState(m_Company, Stopped("R2", "C1")))
         Assert.Equal("R1:1", Listed())
         Assert.Equal("R1", m_Root.Scalar("LocalDB/S1/GUISale.MDB", "SELECT group_concat(InternalRef) FROM SCashStateControl"))
