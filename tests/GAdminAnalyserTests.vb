@@ -30,7 +30,7 @@ Partial Public Class GAdminTests
 
     ''' <summary>The rows of a grid, the given columns of each joined by " | ".</summary>
     Private Shared Function Rows(ByVal grid As C1TrueDBGrid, ByVal ParamArray columns() As Integer) As String()
-        Return Enumerable.Range(0, CType(grid, DataGridView).Rows.Count).Select(Function(r) String.Join(" | ", columns.Select(Function(c) Convert.ToString(grid.Columns(c).CellValue(r))))).ToArray()
+        Return Enumerable.Range(0, grid.Rows.Count).Select(Function(r) String.Join(" | ", columns.Select(Function(c) Convert.ToString(grid.Columns(c).CellValue(r))))).ToArray()
     End Function
 
     ''' <summary>Lets the window work (its loading on activation, its current row) until the condition holds.</summary>
@@ -149,7 +149,7 @@ Partial Public Class GAdminTests
                            End Sub,
                            Sub(f)
                                Dim detail As frmCSAnalyserDetail = CType(f, frmCSAnalyserDetail)
-                               WorkUntil(Function() CType(detail.TDBGrid, DataGridView).Rows.Count > 1)
+                               WorkUntil(Function() detail.TDBGrid.Rows.Count > 1)
                                detailRows = Rows(detail.TDBGrid, 3, 6, 7, 9)
                                detail.Close()
                            End Sub)
