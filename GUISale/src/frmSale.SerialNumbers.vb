@@ -263,9 +263,9 @@ Partial Friend Class frmSale
                                     End With
                                 End If
                                 NumOrderGB.Value += 1
-                                ' Writes one CTNUM per linked unit, up to LinkQuantity, or up to the last
-                                ' unit of this main ticket for links not printed apart.
-                                If NumOrderGB.Value > FirstSOperation.LinkQuantity * IIf(FirstSOperation.MainInternalRef > 0 And FirstSOperation.NumberOfPrinted = -2, NumOrder, 1) Then
+                                ' Writes one CTNUM per linked unit: every unit of this main ticket for links not
+                                ' printed apart, otherwise up to LinkQuantity.
+                                If NumOrderGB.Value > FirstSOperation.LinkQuantity And Not (FirstSOperation.MainInternalRef > 0 And FirstSOperation.NumberOfPrinted = -2) Then
                                     Exit For
                                 End If
                             Next number
