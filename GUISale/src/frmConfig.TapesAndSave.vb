@@ -147,12 +147,10 @@ Partial Friend Class frmConfig
 		Dim bok As DialogResult
 		fltTicket.CompanyCode = GcboCompany.BoundText
 		bok = fltTicket.ShowDialog
+		fltTicket.Dispose()
 		If bok = System.Windows.Forms.DialogResult.OK Then
 			MsajTape(cmd, Mask, Index, fltTicket.nSelTyp, fltTicket.strSelAllocation)
-			fltTicket.Dispose()
 			fltTicket = Nothing
-		Else
-			fltTicket.Dispose()
 		End If
 	End Sub
     Private Sub cmdF_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdF.Click
