@@ -106,7 +106,6 @@ Friend Class frmSearchTicketNumber
             On Error GoTo 0
 
             If GDataGDGlobal_definst.GD.GDConfig.UseControlTicketNumber.Value Then
-                Num = CmbValue.Text
                 If GSaleGSLGlobal_definst.GSL.FindSOperationWithNumControlTicket(Num, SearchResult, SearchNbr) Then
                     If SearchNbr > 1 Then
                         Search = True
@@ -121,7 +120,6 @@ Friend Class frmSearchTicketNumber
                     frmSale.DefInstance.GridPosition(InternalRef)
                 End If
             Else
-                Num = CmbValue.Text
                 If GSaleGSLGlobal_definst.GSL.FindSOperationWithNumTicket(Num, SearchResult, SearchNbr) Then
                     If SearchNbr > 1 Then
                         Search = True
