@@ -889,6 +889,11 @@ Public Class GUISaleTests
                             ' The stock server lost, then back.
                             File.Move(stock, stock & ".away")
                             sale.mnuServers.PerformClick()
+                            PrintTheQueue(sale)
+                            ' Asked again once AA has lost the right, the stock is no longer kept.
+                            m_Root.Execute("DB/GData.MDB", "DELETE FROM CashierRight WHERE RightCode = 'SSTK'")
+                            Assert.False(GGlobal.SMStock.AllowStock())
+                            SellAndPay(sale, "DAY")
                         End Sub, Sub(form)
                                      Dim servers As frmServers = DirectCast(form, frmServers)
                                      servers.listViewServers.Items.Cast(Of ListViewItem)().Single(Function(item) item.Text = "Stock server").Selected = True

@@ -12,8 +12,7 @@ Friend Class GSMStock
     Private isStockAllowed As Boolean = False
     Public Function AllowStock() As Boolean
         Dim bResult As Boolean = False
-        ' Without the "SSTK" right the flag keeps its initial False value and the function returns
-        ' False.
+        ' Without the "SSTK" right the flag is set False and the function returns False.
         If GGlobal.UI.Cashier.Allow("SSTK") Then
             bResult = GStock.GGStock.Init
             If bResult Then
@@ -25,8 +24,8 @@ Friend Class GSMStock
                 ' A preferred stock list with no stock in it counts as stock not allowed.
                 bResult = bResult AndAlso (stockList.Count > 0)
             End If
-            isStockAllowed = bResult
         End If
+        isStockAllowed = bResult
         Return bResult
     End Function
 
