@@ -286,4 +286,20 @@ Partial Public Class GUISaleTests
                                                                      End Sub)
         Assert.Equal(GSDManageForm.FindMsg(GSDManageForm.MsgEnum.ECannotSelectB2CBecauseOfLinkedB2B) & " False", refused)
     End Sub
+
+    <Fact>
+    Public Sub AClientLinkedToAnotherContractCustomerThanTheOneTheModelLocksIsRefusedInTheRefund()
+        ' The model locks the hotel of the sale; the hostel's client chosen in the refund is refused.
+        Gates("SSRefund", "SCRMClientManagement")
+        m_Root.Execute("DB/GData.MDB", "UPDATE CashDeskModel SET LockContractCustomer = 1;" &
+            "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CashDeskPayment, NumberOfVoucher, OrderEntry, ContractType) VALUES ('1', 'HC', 'Hotel', 1, 0, 0, 0), ('1', 'HD', 'Hostel', 1, 0, 0, 0)")
+        m_Root.Execute("DB/GGCLient.MDB", "INSERT INTO Client (CompanyCode, Code, Name, SurName, Valid, NPAI, ContractCustomer_CompanyCode, ContractCustomer_Code) VALUES ('1', '010000002', 'Anne', 'Martin', 1, 0, '1', 'HD')")
+        OnTheSaleScreen(Sub(sale)
+                            sale.GComboContractCustomer.BoundText = "HC"
+                            sale.TapeProcess("ViewTicket")
+                        End Sub, Choosing("Refund", "Day pass"),
+                        Sub(form) DirectCast(form, frmSDRefund).cmdChangeB2C.PerformClick(), ChoosingClient("Martin"),
+                        CloseBox, Sub(form) DirectCast(form, frmSDRefund).cmdOK.PerformClick())
+        Assert.Equal("HC", m_Root.Scalar(m_Session, "SELECT ContractCustomerCode FROM SOperation WHERE TicketCode <> '' AND ClientCode <> '010000002'"))
+    End Sub
 End Class

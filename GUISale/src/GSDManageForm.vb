@@ -327,11 +327,16 @@ Public Class GSDManageForm
     End Function
 
     ''' <summary>
-    ''' A client with a link replaces the B2B, while a client without one leaves it unchanged.
+    ''' A client with a link replaces the B2B, while a client without one leaves it unchanged. When
+    ''' B2B is fixed, a client linked to another contract customer is refused, as in InitContext.
     ''' Removing a linked client clears the B2B only when B2B is editable.
     ''' </summary>
     Private Sub UpdateB2C(ByVal NewB2C As GGCLient.GClient)
         Dim oldB2C As GGCLient.GClient = SC.B2C
+        If Not CheckB2CWithLinkedB2B(NewB2C) Then
+            MsgBox(FindMsg(MsgEnum.ECannotSelectB2CBecauseOfLinkedB2B), MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
         SC.B2C = NewB2C
         DisplayB2C()
 
