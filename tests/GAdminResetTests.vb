@@ -99,6 +99,15 @@ Partial Public Class GAdminTests
     End Sub
 
     <Fact>
+    Public Sub ResetSaleFailsWhenATransmissionStateCannotBeCleared()
+        SalesData()
+        m_Root.Execute("LocalDB/S1/GTransmission.MDB", "DROP TABLE AccountState")
+        Assert.True(Start())
+        Accounts()
+        Assert.False(New GMReset().ResetSale("1", "C1"))
+    End Sub
+
+    <Fact>
     Public Sub ResetSaleFailsWhenTheAccountingOrTheInvoicingCannotBeReset()
         SalesData()
         Assert.True(Start())

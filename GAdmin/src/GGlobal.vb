@@ -91,11 +91,10 @@ Module GGlobal
       query = "DELETE FROM AccountState"
       CleanTransmission = DBDAO.ExecuteQuery(query)
       query = "DELETE FROM SCTransmissionState"
-      CleanTransmission = DBDAO.ExecuteQuery(query)
+      CleanTransmission = DBDAO.ExecuteQuery(query) And CleanTransmission
       query = "DELETE FROM TransmissionState"
-      ' Each assignment overwrites the previous result, so only the TransmissionState delete
-      ' decides the return value.
-      CleanTransmission = DBDAO.ExecuteQuery(query)
+      ' Every delete runs; the result is True only when all three succeed.
+      CleanTransmission = DBDAO.ExecuteQuery(query) And CleanTransmission
     End If
     DBDAO.Dispose()
     Return CleanTransmission
